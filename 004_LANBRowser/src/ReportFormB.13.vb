@@ -1,0 +1,606 @@
+Imports Microsoft.Win32
+Imports System.DirectoryServices
+Imports System.Management
+Imports System.ServiceProcess
+
+
+Partial Public Class ReportFormB
+    Inherits System.Windows.Forms.Form
+
+
+    Private Sub ModifyLocalGroups(ByVal sender As Object, ByVal e As System.EventArgs)
+        Try
+            Dim ItemNo As Integer = ListView1.SelectedItems.Item(0).Index
+            ' The selected row is handed over through LoGroupStruct before the dialog opens. With
+            ' nothing selected, SelectedItems(0) throws and the error is shown in a message box.
+            LoGroupStruct.GrName = ListView1.Items(ItemNo).Text
+            LoGroupStruct.grDevice = ListView1.Items(ItemNo).SubItems(1).Text
+            Dim lgs As New loGroups
+            lgs.ShowDialog(Me)
+        Catch ex As Exception
+            MsgBox("Error opening local Group " & ex.Message)
+        End Try
+
+    End Sub
+
+    Private Sub DomainComputer_Move(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim Dtarget As String
+        If ListView1.Items.Count = 0 Then Exit Sub
+        If ListView1.SelectedItems.Count = 0 Then 'Nothing selected
+            Exit Sub
+        End If
+        Browsetarget = ListView1.SelectedItems.Item(0).SubItems(1).Text
+        Dtarget = Browsetarget
+        ' A CN= path becomes a DNS name. For example, "CN=PC1,OU=Sales,DC=ad,DC=example,DC=com"
+        ' becomes "ad.example.com".
+        If InStr(Browsetarget.ToUpper, "CN=") = 1 Then
+            Dim i As Integer
+            i = InStr(Dtarget.ToUpper, "DC=")
+            If i > 0 Then 'Make this a dns name
+                Dtarget = Mid(Dtarget, i + 3, Dtarget.Length)
+                Dtarget = Dtarget.Replace(",DC=", ".")
+                Browsetarget = Dtarget
+            End If
+        End If
+        If InStr(Browsetarget.ToUpper, "DC=") > 0 Then 'Under a domain
+            'View broken into DC's
+            Dim Strt As Integer
+            Strt = InStr(Browsetarget.ToUpper, "DC=")
+            ' A value with a leading DC= is stripped and upper-cased. For example,
+            ' "DC=ad,DC=example" becomes "AD.EXAMPLE".
+            If Strt = 1 Then Browsetarget = Mid(Browsetarget, 4, Browsetarget.Length)
+            Browsetarget = Browsetarget.ToUpper.Replace(",DC=", ".")
+        End If
+
+        Dim fSel As New FrmselOU
+        ' A result of 1 is DialogResult.OK. Any other result leaves every object where it is.
+        If fSel.ShowDialog(Me) <> 1 Then 'OK
+            Exit Sub
+        End If
+        ' An empty Browsetarget after the dialog ends the move before any object is touched.
+        If Browsetarget.Length = 0 Then Exit Sub
+        Dim i1 As Integer
+        Dim UName As String = String.Empty
+        Dim UDomain As String = String.Empty
+        fr = New frmResponse
+        fr.Show()
+        UserChanges = New Users_FromFrmMods
+        For Each i1 In ListView1.SelectedIndices
+            UName = ListView1.Items(i1).Text
+            UDomain = ListView1.Items(i1).SubItems(1).Text
+            UName = "LDAP://CN=" & UName & "," & UDomain
+            UserChanges.MoveComputer(UName, Browsetarget)
+        Next
+
+    End Sub
+
+    Private Sub MoveGlobalGroups(ByVal sender As Object, ByVal e As EventArgs)
+
+        If ListView1.Items.Count = 0 Then Exit Sub
+        If ListView1.SelectedItems.Count = 0 Then 'Nothing selected
+            Exit Sub
+        End If
+        Try
+            Dim i As Integer
+
+            Browsetarget = ListView1.SelectedItems.Item(0).SubItems(1).Text
+            Dim T As String = Browsetarget
+            i = InStr(T.ToUpper, "DC=")
+            ' For example, "OU=Groups,DC=ad,DC=example" gives "ad.example". A value without DC= is
+            ' used as it stands.
+            If i > 0 Then 'Make this a dns name
+                T = Mid(T, i + 3, T.Length)
+                T = T.Replace(",DC=", ".")
+            End If
+            Browsetarget = T 'Domainname
+            Dim Gsel As FrmselOU
+            Gsel = New FrmselOU
+            Gsel.ShowDialog(Me)
+            If Browsetarget.Length = 0 Then Exit Sub
+
+            Dim UName As String = String.Empty
+            Dim UDomain As String = String.Empty
+            fr = New frmResponse
+            fr.Show()
+            UserChanges = New Users_FromFrmMods
+            For Each i In ListView1.SelectedIndices
+                UName = ListView1.Items(i).Text
+                ' Groups are moved by their full LDAP path, not by the name in the first column.
+                UDomain = GetGroupLDAPPathfromIndex(i)
+                UserChanges.MoveGroup(UDomain, Browsetarget)
+            Next
+
+        Catch ex As Exception
+            MsgBox("Error " & ex.Message)
+        End Try
+
+    End Sub
+
+    Private Sub DomainUser_Move(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.Items.Count = 0 Then Exit Sub
+        If ListView1.SelectedItems.Count = 0 Then 'Nothing selected
+            Exit Sub
+        End If
+
+        Browsetarget = ListView1.SelectedItems.Item(0).SubItems(1).Text
+        Try
+            Dim fSel As FrmselOU
+            fSel = New FrmselOU
+            fSel.ShowDialog(Me)
+            If Browsetarget.Length = 0 Then Exit Sub
+
+            Dim i As Integer
+            Dim UName As String = String.Empty
+            Dim UDomain As String = String.Empty
+            fr = New frmResponse
+            fr.Show()
+            UserChanges = New Users_FromFrmMods
+            For Each i In ListView1.SelectedIndices
+                UName = ListView1.Items(i).Text
+                UDomain = GetUserLDAPPathfromIndex(i)
+                UserChanges.MoveUser(UDomain, Browsetarget)
+            Next
+
+        Catch ex As Exception
+            ' Errors here are written only to the log and are not shown to the user.
+            ZAddtolog("DomainUserMove warning " & ex.Message)
+        End Try
+
+    End Sub
+
+    Private Sub OcloseFile(ByVal sender As Object, ByVal e As EventArgs)
+
+        If ListView1.Items.Count = 0 Then Exit Sub
+        If ListView1.SelectedItems.Count = 0 Then 'Nothing selected
+            Exit Sub
+        End If
+
+        Try
+            fr = New frmResponse
+
+            Dim i As Integer
+            For Each i In ListView1.SelectedIndices
+                Dim s As String = ListView1.Items(i).Text
+                ' Val yields 0 for a non-numeric column, and that id is still passed to CloseFile.
+                Dim iFileID As Integer = Val(ListView1.Items(i).SubItems(1).Text)
+                Dim o As New W32OpenFiles
+                Dim ierr As Integer = o.CloseFile(s, iFileID)
+                ' CloseFile returns 0 on success. Any other value is an error code passed to
+                ' ErrText.
+                If ierr = 0 Then
+                    fr.TextBox1.Text = fr.TextBox1.Text & "Fileid " & iFileID.ToString & " closed."
+                    ZAddtoChangelog("Fileid " & iFileID.ToString & " on " & s & "  closed.")
+                Else
+                    fr.TextBox1.Text = fr.TextBox1.Text & "Error closing fileid " & iFileID.ToString & ".  Error " & ErrText(ierr)
+                End If
+
+            Next
+
+            ' The window is shown modally only after every selected file has been tried, and it is
+            ' disposed when closed.
+            fr.ShowDialog(Me)
+            fr.Dispose()
+
+        Catch ex As Exception
+
+        End Try
+    End Sub
+
+
+
+
+    Private Sub Startprocess(ByVal sender As Object, ByVal e As System.EventArgs)
+        fr = New frmResponse
+        Dim response As String = InputBox("Enter the process to run", "Start Process")
+        ' InputBox returns an empty string on Cancel, so both checks end the action.
+        If response Is Nothing Then Exit Sub
+        If response.Length = 0 Then Exit Sub
+        Dim s As String = response
+
+        Dim s1, s2 As String
+        Try
+            ' A quoted command keeps its quotes in s1. For example, "C:\Tools\app.exe" /q gives s1
+            ' = "C:\Tools\app.exe" and s2 = /q. When the closing quote is the last character, s2
+            ' is never assigned.
+            If InStr(s, Chr(34)) = 1 Then    'Parse the cmmand line assume quatation marks surround the command
+
+                Dim i As Integer = InStr(2, s, Chr(34))
+                If i = 0 Then  'Error
+                    MsgBox("Invalid syntax error in command " & response)
+                    Exit Sub
+                End If
+                s1 = Mid(s, 1, i)
+                If i < s.Length Then
+                    s2 = Mid(s, i + 1, s.Length)
+                    s2 = Trim(s2)
+                End If
+            Else
+                s = Trim(s)
+                ' An unquoted command splits at the first space. For example, notepad a.txt gives
+                ' s1 = notepad and s2 = a.txt.
+                Dim i As Integer = InStr(s, " ")
+                If i > 0 Then
+                    s1 = Mid(s, 1, i - 1)
+                    s2 = Mid(s, i + 1, s.Length)
+                Else
+                    s1 = s
+                    s2 = String.Empty
+                End If
+            End If
+        Catch ex As Exception
+            MsgBox("Invalid syntax error in command " & response & " Please try again")
+            Exit Sub
+        End Try
+        Dim i1, PrNo As Integer
+        Dim Device As String
+        Dim p As WProcess
+        For Each i1 In ListView1.SelectedIndices
+            p = New WProcess
+            PrNo = Val(ListView1.Items(i1).SubItems(2).Text)
+            Device = ListView1.Items(i1).Text
+            fr.Show()
+
+            Try
+                Dim st As String = p.StartProcess(Device, s1, s2)
+                ' Success is judged only by the absence of "FAILED TO START", in any case, in the
+                ' returned text.
+                If InStr(st.ToUpper, "FAILED TO START") = 0 Then
+                    fr.TextBox1.Text = fr.TextBox1.Text & " process " & s1 & " started on " & Device & vbCrLf
+                    ZAddtoChangelog(" process " & s1 & " started on " & Device)
+                Else
+                    fr.TextBox1.Text = fr.TextBox1.Text & " process " & s1 & " failed to start on " & Device & ".  " & vbCrLf
+                End If
+
+            Catch ex As Exception
+                MsgBox("Process Start failed on " & Device & " Reason " & ex.Message)
+            End Try
+        Next
+    End Sub
+
+    Private Sub killprocess(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim i1 As Integer
+        Dim icount As Integer = 0
+        fr = New frmResponse
+
+        Dim forexdelete() As Integer
+        For Each i1 In ListView1.SelectedIndices
+            Dim p As New WProcess
+            Dim PrNo As Integer = Val(ListView1.Items(i1).SubItems(2).Text)
+            Dim MachineName As String = ListView1.Items(i1).Text
+            fr.Show()
+            Try
+                Dim st As String = p.KillProcess(MachineName, PrNo)
+                ' A kill counts as successful only when the returned text contains "KILLED", in
+                ' any case.
+                If InStr(st.ToUpper, "KILLED") > 0 Then
+                    fr.TextBox1.Text = fr.TextBox1.Text & " processes " & PrNo.ToString & " killed on " & MachineName & vbCrLf
+                    ZAddtoChangelog("processes " & PrNo.ToString & " killed on " & MachineName)
+                    ' The array grows by one entry per successful kill. It stays Nothing when no
+                    ' kill succeeded, so the removal block below is skipped.
+                    ReDim Preserve forexdelete(icount)
+                    forexdelete(icount) = i1
+                    icount += 1 'Get ready for another
+                Else
+                    fr.TextBox1.Text = st & vbCrLf
+                End If
+
+            Catch ex As Exception
+                ' The response window is hidden while the message box is up and shown again
+                ' afterwards.
+                fr.Hide()
+                MsgBox("Process kill failed on " & MachineName & " Reason " & ex.Message)
+                fr.Show()
+            End Try
+
+        Next
+        Try
+            If Not forexdelete Is Nothing Then 'Remove them high to low
+
+                ' Working from the last recorded index back to the first keeps each remaining
+                ' index valid. The indices were recorded in the order SelectedIndices gave them,
+                ' so each removal only shifts rows after it.
+                For i1 = forexdelete.Length - 1 To 0 Step -1
+                    ListView1.Items.RemoveAt(forexdelete(i1))
+                Next
+
+            End If
+        Catch ex As Exception
+        End Try
+
+    End Sub
+
+    Private Sub ModifyGlobalGroups(ByVal sender As Object, ByVal e As System.EventArgs)
+
+        Dim ItemNo As Integer
+        Try
+            ItemNo = ListView1.SelectedItems.Item(0).Index
+            ' The group and its domain reach frmDMGroups through mDomainGroup. A DN domain is
+            ' turned into a DNS name first.
+            mDomainGroup.GroupName = ListView1.Items(ItemNo).Text
+            Dim Domain As String = ListView1.Items(ItemNo).SubItems(1).Text
+            Dim i As Integer = InStr(Domain.ToUpper, "DC=")
+            If i > 0 Then 'Make this a dns name
+                Domain = Mid(Domain, i + 3, Domain.Length)
+
+                Domain = Domain.Replace(",DC=", ".")
+            End If
+            mDomainGroup.Domain = Domain
+            Dim G As frmDMGroups = New frmDMGroups
+
+            If G.ShowDialog(Me) = 1 Then
+
+            End If
+
+        Catch ex As Exception
+            Cursor = Cursors.Default
+
+            MsgBox("Error " & ex.Message)
+
+
+        End Try
+    End Sub
+
+    Private Sub AddJob(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim tasknumber As Integer
+        tasknumber = AddtoTaskList("Schedule Jobs ", "Schedule Jobs", "NORMAL")
+        SetTaskStatus(tasknumber, TaskStatuses.AddJob)
+
+    End Sub
+
+    Private Sub Deletejob(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim HelpJob As New W32Schedulejobs
+        Dim i As Integer
+        ' Nothing is deleted unless Part11 returns True.
+        If Not Part11() Then Exit Sub
+        Try
+
+            Dim j As Integer
+            For Each j In ListView1.SelectedIndices
+                Dim device As String = ListView1.Items(j).Text
+                ' The device name is given a leading "\\" when it lacks one. For example, PC1
+                ' becomes \\PC1.
+                If InStr(device, "\\") <> 1 Then device = "\\" & device
+                ' The job number comes from the sixth column.
+                Dim jobno As Integer = Val(ListView1.Items(j).SubItems(5).Text)
+                i = HelpJob.DeleteJob(device, jobno)
+                If i <> 0 Then
+                    MsgBox("Error deleting " & jobno & " from " & device)
+                    Action_Addtolog("Error deleting " & jobno & " from " & device)
+                Else
+                    Action_Addtolog("Job " & jobno & " deleted from " & device)
+                    ZAddtoChangelog("Job " & jobno & " deleted from " & device)
+                End If
+
+            Next
+        Catch ex As Exception
+
+        End Try
+
+    End Sub
+
+    Private Function StartServ(ByVal Serv As ServiceController) As Boolean
+
+        ' A service already running counts as success, and no Start is issued.
+        If Serv.Status = ServiceControllerStatus.Running Then Return True
+
+        Serv.Start()
+        ZAddtoChangelog("Service " & Serv.MachineName & "\" & Serv.DisplayName & " start issued.")
+        Dim i As Integer = 0
+        Do While Serv.Status <> ServiceControllerStatus.Running
+            Application.DoEvents()
+            System.Threading.Thread.Sleep(500)
+            i = i + 1
+            If i > 30 Then Exit Do
+            ' ServiceController caches Status, so the loop only sees a change after Refresh. At
+            ' most 31 half-second polls, about 15.5 s, then False is returned without an
+            ' exception.
+            Serv.Refresh()
+        Loop
+        If Serv.Status = ServiceControllerStatus.Running Then Return True
+        Return False
+
+    End Function
+
+
+    Private Function StopServ(ByVal Serv As ServiceController) As Boolean
+
+        ' A service already stopped counts as success, and no Stop is issued.
+        If Serv.Status = ServiceControllerStatus.Stopped Then Return True
+
+        Serv.Stop()
+        ZAddtoChangelog("Service " & Serv.MachineName & "\" & Serv.DisplayName & " stop issued.")
+        Dim i As Integer = 0
+        Do While Serv.Status <> ServiceControllerStatus.Stopped
+            Application.DoEvents()
+            System.Threading.Thread.Sleep(500)
+            i += 1
+            If i > 30 Then Exit Do
+            ' Same polling as StartServ: Refresh is needed to see the new status, and the wait
+            ' ends after about 15.5 s.
+            Serv.Refresh()
+        Loop
+        If Serv.Status = ServiceControllerStatus.Stopped Then Return True
+        Return False
+
+    End Function
+
+
+
+
+    Private Sub InstallService(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then
+            MsgBox("You must select at least 1 device")
+            Exit Sub
+        End If
+
+        ' ServiceStartDevice is taken from the first selected row before the dialog opens.
+        ServiceStartDevice = ListView1.SelectedItems.Item(0).Text
+        Dim f As New frmInstallService()
+        If f.ShowDialog(Me) <> 1 Then Exit Sub
+
+        'Install the service
+        Dim ServiceNo As Integer = 0
+        Dim InstalledOn() As String
+        fr = New frmResponse
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Device As String = ListView1.Items(i).Text
+            Dim WasInstalled As Boolean = False
+            ' InstalledOn lists devices already installed on in this run, compared
+            ' case-insensitively. A device selected on several rows gets only one install.
+            If ServiceNo > 0 Then 'Check already done
+                Dim j As Integer
+                For j = 0 To ServiceNo - 1
+                    If InstalledOn(j).ToUpper = Device.ToUpper Then 'Already done
+                        fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf & "Service " & ServInstallXfer.DisplayName & " was already installed on " & Device
+                        WasInstalled = True
+                    End If
+                Next
+            End If
+            If Not WasInstalled Then
+                If CreateAService(Device, ServInstallXfer.Theservice, ServInstallXfer.DisplayName, ServInstallXfer.Description, &HF003F, ServInstallXfer.SVType, ServInstallXfer.Startype, 1, ServInstallXfer.TheExe, Nothing, 0, ServInstallXfer.Dependents, ServInstallXfer.Tuser, ServInstallXfer.TPASS) = True Then
+                    ReDim Preserve InstalledOn(ServiceNo)
+                    InstalledOn(ServiceNo) = Device
+                    ServiceNo += 1
+                    fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf & "Service successfully created"
+                    ZAddtolog("Service " & ServInstallXfer.DisplayName & " successfully installed on " & Device)
+
+
+                Else
+                    fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf & InstallServiceErrorString
+                    ZAddtolog("Service " & ServInstallXfer.DisplayName & " installed failed on " & Device & ". Reason " & InstallServiceErrorString)
+
+                End If
+            End If
+
+
+        Next
+        fr.ShowDialog(Me)
+
+    End Sub
+
+
+    Private Sub ModifyService(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+
+        Dim ItemNo As Integer = ListView1.SelectedItems.Item(0).Index
+        Dim Name As String = ListView1.SelectedItems.Item(0).Text
+        Dim SVC As ServiceController = GetSVC(ListView1.Items(ItemNo).Text, ListView1.Items(ItemNo).SubItems(1).Text)
+        Dim serv As New FrmServDetails
+        serv.TheServ = SVC
+        serv.ServProp = SVC
+        serv.ShowDialog(Me)
+
+    End Sub
+
+    Private Sub RemoveService(ByVal sender As Object, ByVal e As EventArgs)
+        If MsgBox("Warning - Delete selected services- Are you sure?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then
+            Exit Sub
+        End If
+        fr = New frmResponse
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Device As String = ListView1.Items(i).Text
+            Dim SVC As ServiceController = GetSVC(ListView1.Items(i).Text, ListView1.Items(i).SubItems(1).Text)
+            fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf
+            If DeleteServ(Device, SVC.ServiceName) Then 'Delete it
+
+                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & SVC.DisplayName & " removed successfully from " & Device
+                ZAddtolog("Service " & SVC.DisplayName & " removed successfully for " & Device)
+                ' On success the row is marked "*DELETED*" rather than taken out of the list.
+                UpdateStatus(SVC.MachineName, SVC.DisplayName, "*DELETED*")
+            Else
+                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & SVC.DisplayName & " removed failed."
+                ZAddtolog("Service " & SVC.DisplayName & " remove failed for " & Device)
+            End If
+
+        Next
+        fr.ShowDialog(Me)
+        fr = Nothing
+    End Sub
+
+    Private Sub db_stuff2() Handles db.Stuff2
+        Done = True
+    End Sub
+    Private Sub db_stuff3() Handles db.Stuff2
+        Done = True
+        Cancelled = True
+    End Sub
+
+    ''' <summary>
+    ''' Services are matched by display name, case-insensitively, and the first match wins. The
+    ''' function returns Nothing when nothing matches or the enumeration throws. A failure inside
+    ''' GetServices is not caught here.
+    ''' </summary>
+    Private Function GetSVC(ByVal Devname As String, ByVal DisPName As String) As ServiceController
+        Dim SVC() As ServiceController
+        Dim S As ServiceController
+        SVC = ServiceController.GetServices(Devname)
+        Try
+            For Each S In SVC
+                If S.DisplayName.ToUpper = DisPName.ToUpper Then
+                    Return S
+                End If
+            Next
+        Catch ex As Exception
+        End Try
+
+    End Function
+
+    Private Sub Shareprops(ByVal sender As Object, ByVal e As EventArgs)
+
+        If ListView1.SelectedItems.Count = 0 Then
+            Exit Sub
+        End If
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim sharename As String = ListView1.Items(i).Text
+            Dim computer As String = ListView1.Items(i).SubItems(1).Text
+            Dim s As New LaunchShareProps(sharename, computer)
+            ' Each share's properties run on their own thread. The 100 ms pause spaces out the
+            ' thread starts.
+            Dim FDGThread As New System.Threading.Thread(AddressOf s.Startit)
+            FDGThread.Start()
+            System.Threading.Thread.Sleep(100)
+        Next
+
+    End Sub
+
+
+    Private Sub NewShare(ByVal sender As Object, ByVal e As EventArgs)
+
+        If ListView1.SelectedItems.Count = 0 Then
+            MsgBox("Please select a device from the list to create a share")
+            Exit Sub
+        End If
+        Try
+            Dim ns As New frmNewShare
+            ns.DeviceName = ListView1.SelectedItems.Item(0).Text
+            If ns.ShowDialog(Me) = 1 Then 'OK
+
+            End If
+        Catch ex As Exception
+        End Try
+
+    End Sub
+
+    Private Sub CreateShare(ByVal sender As Object, ByVal e As System.EventArgs)
+        fr = New frmResponse
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim sharename As String = ListView1.Items(i).Text
+            Dim MachineName As String = ListView1.Items(i).SubItems(1).Text
+            Dim W As New W32Shares
+            fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf
+            ' Each selected row's share is stopped, with the share name in the first column and
+            ' the machine in the second. The returned text is logged and shown either way.
+            Dim s As String = W.StopSharing(sharename, MachineName)
+            ZAddtolog(s)
+            fr.TextBox1.Text = fr.TextBox1.Text & s
+
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+End Class

@@ -1,0 +1,550 @@
+Partial Class frmRegSearch
+    Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    Protected Overloads Overrides Sub Dispose(ByVal disposing As Boolean)
+        If disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(disposing)
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+
+    'NOTE: The following procedure is required by the Windows Form Designer
+    'It can be modified using the Windows Form Designer. 
+    'Do not modify it using the code editor.
+    Friend WithEvents Label1 As System.Windows.Forms.Label
+    Friend WithEvents Label2 As System.Windows.Forms.Label
+    Friend WithEvents ddbDomains As System.Windows.Forms.ComboBox
+    Friend WithEvents Label4 As System.Windows.Forms.Label
+    Friend WithEvents Label5 As System.Windows.Forms.Label
+    Friend WithEvents ddbDevices As System.Windows.Forms.ComboBox
+    Friend WithEvents bAdd As System.Windows.Forms.Button
+    Friend WithEvents bRemove As System.Windows.Forms.Button
+    Friend WithEvents bAddAll As System.Windows.Forms.Button
+    Friend WithEvents bRemoveAll As System.Windows.Forms.Button
+    Friend WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents coDevice As System.Windows.Forms.ColumnHeader
+    Friend WithEvents coType As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ListView2 As System.Windows.Forms.ListView
+    Friend WithEvents CosDevice As System.Windows.Forms.ColumnHeader
+    Friend WithEvents cosType As System.Windows.Forms.ColumnHeader
+    Friend WithEvents ProgressBar1 As System.Windows.Forms.ProgressBar
+    Friend WithEvents AllCount As System.Windows.Forms.Label
+    Friend WithEvents bnOk As System.Windows.Forms.Button
+    Friend WithEvents bnCancel As System.Windows.Forms.Button
+    Friend WithEvents bnHelp As System.Windows.Forms.Button
+    Friend WithEvents TabControl1 As System.Windows.Forms.TabControl
+    Friend WithEvents fqtab1 As System.Windows.Forms.TabPage
+    Friend WithEvents fqtab2 As System.Windows.Forms.TabPage
+    Friend WithEvents Button5 As System.Windows.Forms.Button
+    Friend WithEvents ListBox3 As System.Windows.Forms.ListBox
+    Friend WithEvents Label3 As System.Windows.Forms.Label
+    Friend WithEvents bnFav As System.Windows.Forms.Button
+    Friend WithEvents TextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents Button1 As System.Windows.Forms.Button
+    Friend WithEvents rbor As System.Windows.Forms.RadioButton
+    Friend WithEvents rband As System.Windows.Forms.RadioButton
+    Friend WithEvents WhereData As System.Windows.Forms.TextBox
+    Friend WithEvents Whereopts As System.Windows.Forms.ComboBox
+    Friend WithEvents Where1 As System.Windows.Forms.ComboBox
+    Friend WithEvents TreeView1 As System.Windows.Forms.TreeView
+    Friend WithEvents Label6 As System.Windows.Forms.Label
+    Friend WithEvents cbchild As System.Windows.Forms.CheckBox
+    Friend WithEvents cbcs As System.Windows.Forms.CheckBox
+    Friend WithEvents Label7 As System.Windows.Forms.Label
+    Friend WithEvents Label8 As System.Windows.Forms.Label
+    Friend WithEvents cbk As System.Windows.Forms.CheckBox
+    Friend WithEvents cbv As System.Windows.Forms.CheckBox
+    Friend WithEvents cbd As System.Windows.Forms.CheckBox
+    Friend WithEvents ImageList1 As System.Windows.Forms.ImageList
+    Friend WithEvents Label9 As System.Windows.Forms.Label
+    Friend WithEvents sfor As System.Windows.Forms.TextBox
+    <System.Diagnostics.DebuggerStepThrough()> Private Sub InitializeComponent()
+        Me.components = New System.ComponentModel.Container()
+        Dim resources As System.Resources.ResourceManager = New System.Resources.ResourceManager(GetType(frmRegSearch))
+        Me.bAdd = New System.Windows.Forms.Button()
+        Me.bRemove = New System.Windows.Forms.Button()
+        Me.bAddAll = New System.Windows.Forms.Button()
+        Me.bRemoveAll = New System.Windows.Forms.Button()
+        Me.Label1 = New System.Windows.Forms.Label()
+        Me.Label2 = New System.Windows.Forms.Label()
+        Me.bnOk = New System.Windows.Forms.Button()
+        Me.bnCancel = New System.Windows.Forms.Button()
+        Me.bnHelp = New System.Windows.Forms.Button()
+        Me.ddbDomains = New System.Windows.Forms.ComboBox()
+        Me.ddbDevices = New System.Windows.Forms.ComboBox()
+        Me.Label4 = New System.Windows.Forms.Label()
+        Me.Label5 = New System.Windows.Forms.Label()
+        Me.ListView1 = New System.Windows.Forms.ListView()
+        Me.coDevice = New System.Windows.Forms.ColumnHeader()
+        Me.coType = New System.Windows.Forms.ColumnHeader()
+        Me.ListView2 = New System.Windows.Forms.ListView()
+        Me.CosDevice = New System.Windows.Forms.ColumnHeader()
+        Me.cosType = New System.Windows.Forms.ColumnHeader()
+        Me.ProgressBar1 = New System.Windows.Forms.ProgressBar()
+        Me.AllCount = New System.Windows.Forms.Label()
+        Me.TabControl1 = New System.Windows.Forms.TabControl()
+        Me.fqtab1 = New System.Windows.Forms.TabPage()
+        Me.sfor = New System.Windows.Forms.TextBox()
+        Me.Label9 = New System.Windows.Forms.Label()
+        Me.cbd = New System.Windows.Forms.CheckBox()
+        Me.cbv = New System.Windows.Forms.CheckBox()
+        Me.cbk = New System.Windows.Forms.CheckBox()
+        Me.Label8 = New System.Windows.Forms.Label()
+        Me.Label7 = New System.Windows.Forms.Label()
+        Me.cbcs = New System.Windows.Forms.CheckBox()
+        Me.cbchild = New System.Windows.Forms.CheckBox()
+        Me.Label6 = New System.Windows.Forms.Label()
+        Me.TreeView1 = New System.Windows.Forms.TreeView()
+        Me.ImageList1 = New System.Windows.Forms.ImageList(Me.components)
+        Me.fqtab2 = New System.Windows.Forms.TabPage()
+        Me.Button1 = New System.Windows.Forms.Button()
+        Me.TextBox2 = New System.Windows.Forms.TextBox()
+        Me.rbor = New System.Windows.Forms.RadioButton()
+        Me.rband = New System.Windows.Forms.RadioButton()
+        Me.Button5 = New System.Windows.Forms.Button()
+        Me.ListBox3 = New System.Windows.Forms.ListBox()
+        Me.WhereData = New System.Windows.Forms.TextBox()
+        Me.Whereopts = New System.Windows.Forms.ComboBox()
+        Me.Where1 = New System.Windows.Forms.ComboBox()
+        Me.Label3 = New System.Windows.Forms.Label()
+        Me.bnFav = New System.Windows.Forms.Button()
+        Me.TabControl1.SuspendLayout()
+        Me.fqtab1.SuspendLayout()
+        Me.fqtab2.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'bAdd
+        '
+        Me.bAdd.Location = New System.Drawing.Point(232, 80)
+        Me.bAdd.Name = "bAdd"
+        Me.bAdd.Size = New System.Drawing.Size(80, 24)
+        Me.bAdd.TabIndex = 2
+        Me.bAdd.Text = "&Add"
+        '
+        'bRemove
+        '
+        Me.bRemove.Location = New System.Drawing.Point(232, 112)
+        Me.bRemove.Name = "bRemove"
+        Me.bRemove.Size = New System.Drawing.Size(80, 24)
+        Me.bRemove.TabIndex = 3
+        Me.bRemove.Text = "R&emove"
+        '
+        'bAddAll
+        '
+        Me.bAddAll.Location = New System.Drawing.Point(232, 144)
+        Me.bAddAll.Name = "bAddAll"
+        Me.bAddAll.Size = New System.Drawing.Size(80, 24)
+        Me.bAddAll.TabIndex = 4
+        Me.bAddAll.Text = "A&dd All"
+        '
+        'bRemoveAll
+        '
+        Me.bRemoveAll.Location = New System.Drawing.Point(232, 176)
+        Me.bRemoveAll.Name = "bRemoveAll"
+        Me.bRemoveAll.Size = New System.Drawing.Size(80, 24)
+        Me.bRemoveAll.TabIndex = 5
+        Me.bRemoveAll.Text = "Remo&ve All"
+        '
+        'Label1
+        '
+        Me.Label1.Location = New System.Drawing.Point(16, 64)
+        Me.Label1.Name = "Label1"
+        Me.Label1.Size = New System.Drawing.Size(200, 16)
+        Me.Label1.TabIndex = 6
+        Me.Label1.Text = "Available Devices"
+        '
+        'Label2
+        '
+        Me.Label2.Location = New System.Drawing.Point(328, 64)
+        Me.Label2.Name = "Label2"
+        Me.Label2.Size = New System.Drawing.Size(200, 16)
+        Me.Label2.TabIndex = 7
+        Me.Label2.Text = "Selected Devices"
+        '
+        'bnOk
+        '
+        Me.bnOk.Location = New System.Drawing.Point(312, 456)
+        Me.bnOk.Name = "bnOk"
+        Me.bnOk.Size = New System.Drawing.Size(72, 24)
+        Me.bnOk.TabIndex = 16
+        Me.bnOk.Text = "&Ok"
+        '
+        'bnCancel
+        '
+        Me.bnCancel.DialogResult = System.Windows.Forms.DialogResult.Cancel
+        Me.bnCancel.Location = New System.Drawing.Point(392, 456)
+        Me.bnCancel.Name = "bnCancel"
+        Me.bnCancel.Size = New System.Drawing.Size(72, 24)
+        Me.bnCancel.TabIndex = 17
+        Me.bnCancel.Text = "&Cancel"
+        '
+        'bnHelp
+        '
+        Me.bnHelp.Location = New System.Drawing.Point(472, 456)
+        Me.bnHelp.Name = "bnHelp"
+        Me.bnHelp.Size = New System.Drawing.Size(64, 24)
+        Me.bnHelp.TabIndex = 18
+        Me.bnHelp.Text = "&Help"
+        '
+        'ddbDomains
+        '
+        Me.ddbDomains.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ddbDomains.Location = New System.Drawing.Point(192, 8)
+        Me.ddbDomains.Name = "ddbDomains"
+        Me.ddbDomains.Size = New System.Drawing.Size(232, 21)
+        Me.ddbDomains.TabIndex = 20
+        '
+        'ddbDevices
+        '
+        Me.ddbDevices.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.ddbDevices.Location = New System.Drawing.Point(192, 32)
+        Me.ddbDevices.Name = "ddbDevices"
+        Me.ddbDevices.Size = New System.Drawing.Size(232, 21)
+        Me.ddbDevices.TabIndex = 21
+        '
+        'Label4
+        '
+        Me.Label4.Location = New System.Drawing.Point(24, 8)
+        Me.Label4.Name = "Label4"
+        Me.Label4.Size = New System.Drawing.Size(136, 16)
+        Me.Label4.TabIndex = 22
+        Me.Label4.Text = "Domains and Workgroups"
+        '
+        'Label5
+        '
+        Me.Label5.Location = New System.Drawing.Point(24, 32)
+        Me.Label5.Name = "Label5"
+        Me.Label5.Size = New System.Drawing.Size(152, 16)
+        Me.Label5.TabIndex = 23
+        Me.Label5.Text = "Device Types"
+        '
+        'ListView1
+        '
+        Me.ListView1.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.coDevice, Me.coType})
+        Me.ListView1.FullRowSelect = True
+        Me.ListView1.Location = New System.Drawing.Point(16, 80)
+        Me.ListView1.Name = "ListView1"
+        Me.ListView1.Size = New System.Drawing.Size(200, 120)
+        Me.ListView1.TabIndex = 24
+        Me.ListView1.View = System.Windows.Forms.View.Details
+        '
+        'coDevice
+        '
+        Me.coDevice.Text = "Device"
+        Me.coDevice.Width = 121
+        '
+        'coType
+        '
+        Me.coType.Text = "Type"
+        Me.coType.Width = 74
+        '
+        'ListView2
+        '
+        Me.ListView2.Columns.AddRange(New System.Windows.Forms.ColumnHeader() {Me.CosDevice, Me.cosType})
+        Me.ListView2.FullRowSelect = True
+        Me.ListView2.Location = New System.Drawing.Point(328, 80)
+        Me.ListView2.Name = "ListView2"
+        Me.ListView2.Size = New System.Drawing.Size(216, 120)
+        Me.ListView2.TabIndex = 25
+        Me.ListView2.View = System.Windows.Forms.View.Details
+        '
+        'CosDevice
+        '
+        Me.CosDevice.Text = "Device"
+        Me.CosDevice.Width = 138
+        '
+        'cosType
+        '
+        Me.cosType.Text = "Type"
+        Me.cosType.Width = 73
+        '
+        'ProgressBar1
+        '
+        Me.ProgressBar1.Location = New System.Drawing.Point(40, 488)
+        Me.ProgressBar1.Name = "ProgressBar1"
+        Me.ProgressBar1.Size = New System.Drawing.Size(496, 16)
+        Me.ProgressBar1.TabIndex = 26
+        Me.ProgressBar1.Visible = False
+        '
+        'AllCount
+        '
+        Me.AllCount.Location = New System.Drawing.Point(16, 208)
+        Me.AllCount.Name = "AllCount"
+        Me.AllCount.Size = New System.Drawing.Size(120, 16)
+        Me.AllCount.TabIndex = 27
+        '
+        'TabControl1
+        '
+        Me.TabControl1.Controls.Add(Me.fqtab1)
+        Me.TabControl1.Controls.Add(Me.fqtab2)
+        Me.TabControl1.Location = New System.Drawing.Point(16, 232)
+        Me.TabControl1.Name = "TabControl1"
+        Me.TabControl1.SelectedIndex = 0
+        Me.TabControl1.Size = New System.Drawing.Size(544, 216)
+        Me.TabControl1.TabIndex = 34
+        '
+        'fqtab1
+        '
+        Me.fqtab1.Controls.Add(Me.sfor)
+        Me.fqtab1.Controls.Add(Me.Label9)
+        Me.fqtab1.Controls.Add(Me.cbd)
+        Me.fqtab1.Controls.Add(Me.cbv)
+        Me.fqtab1.Controls.Add(Me.cbk)
+        Me.fqtab1.Controls.Add(Me.Label8)
+        Me.fqtab1.Controls.Add(Me.Label7)
+        Me.fqtab1.Controls.Add(Me.cbcs)
+        Me.fqtab1.Controls.Add(Me.cbchild)
+        Me.fqtab1.Controls.Add(Me.Label6)
+        Me.fqtab1.Controls.Add(Me.TreeView1)
+        Me.fqtab1.Location = New System.Drawing.Point(4, 22)
+        Me.fqtab1.Name = "fqtab1"
+        Me.fqtab1.Size = New System.Drawing.Size(536, 190)
+        Me.fqtab1.TabIndex = 0
+        Me.fqtab1.Text = "Parameters"
+        '
+        'sfor
+        '
+        Me.sfor.Location = New System.Drawing.Point(88, 168)
+        Me.sfor.Name = "sfor"
+        Me.sfor.Size = New System.Drawing.Size(352, 20)
+        Me.sfor.TabIndex = 11
+        Me.sfor.Text = ""
+        '
+        'Label9
+        '
+        Me.Label9.Location = New System.Drawing.Point(16, 168)
+        Me.Label9.Name = "Label9"
+        Me.Label9.Size = New System.Drawing.Size(64, 16)
+        Me.Label9.TabIndex = 10
+        Me.Label9.Text = "Search for:"
+        '
+        'cbd
+        '
+        Me.cbd.Location = New System.Drawing.Point(352, 104)
+        Me.cbd.Name = "cbd"
+        Me.cbd.Size = New System.Drawing.Size(136, 16)
+        Me.cbd.TabIndex = 9
+        Me.cbd.Text = "Search &data"
+        '
+        'cbv
+        '
+        Me.cbv.Location = New System.Drawing.Point(352, 88)
+        Me.cbv.Name = "cbv"
+        Me.cbv.Size = New System.Drawing.Size(136, 16)
+        Me.cbv.TabIndex = 8
+        Me.cbv.Text = "Search &values"
+        '
+        'cbk
+        '
+        Me.cbk.Location = New System.Drawing.Point(352, 72)
+        Me.cbk.Name = "cbk"
+        Me.cbk.Size = New System.Drawing.Size(136, 16)
+        Me.cbk.TabIndex = 7
+        Me.cbk.Text = "Search &keys"
+        '
+        'Label8
+        '
+        Me.Label8.Location = New System.Drawing.Point(16, 144)
+        Me.Label8.Name = "Label8"
+        Me.Label8.Size = New System.Drawing.Size(48, 16)
+        Me.Label8.TabIndex = 6
+        Me.Label8.Text = "Selected:"
+        '
+        'Label7
+        '
+        Me.Label7.Location = New System.Drawing.Point(72, 144)
+        Me.Label7.Name = "Label7"
+        Me.Label7.Size = New System.Drawing.Size(456, 16)
+        Me.Label7.TabIndex = 5
+        '
+        'cbcs
+        '
+        Me.cbcs.Location = New System.Drawing.Point(352, 56)
+        Me.cbcs.Name = "cbcs"
+        Me.cbcs.Size = New System.Drawing.Size(144, 16)
+        Me.cbcs.TabIndex = 4
+        Me.cbcs.Text = "&Case sensitive"
+        '
+        'cbchild
+        '
+        Me.cbchild.Location = New System.Drawing.Point(352, 40)
+        Me.cbchild.Name = "cbchild"
+        Me.cbchild.Size = New System.Drawing.Size(152, 16)
+        Me.cbchild.TabIndex = 3
+        Me.cbchild.Text = "&Recurse to child objects"
+        '
+        'Label6
+        '
+        Me.Label6.Location = New System.Drawing.Point(16, 8)
+        Me.Label6.Name = "Label6"
+        Me.Label6.Size = New System.Drawing.Size(312, 16)
+        Me.Label6.TabIndex = 2
+        Me.Label6.Text = "Select a Registry path Starting point"
+        '
+        'TreeView1
+        '
+        Me.TreeView1.HideSelection = False
+        Me.TreeView1.ImageList = Me.ImageList1
+        Me.TreeView1.Location = New System.Drawing.Point(16, 24)
+        Me.TreeView1.Name = "TreeView1"
+        Me.TreeView1.Size = New System.Drawing.Size(320, 104)
+        Me.TreeView1.Sorted = True
+        Me.TreeView1.TabIndex = 1
+        '
+        'ImageList1
+        '
+        Me.ImageList1.ImageSize = New System.Drawing.Size(16, 16)
+        Me.ImageList1.ImageStream = CType(resources.GetObject("ImageList1.ImageStream"), System.Windows.Forms.ImageListStreamer)
+        Me.ImageList1.TransparentColor = System.Drawing.Color.Transparent
+        '
+        'fqtab2
+        '
+        Me.fqtab2.Controls.Add(Me.Button1)
+        Me.fqtab2.Controls.Add(Me.TextBox2)
+        Me.fqtab2.Controls.Add(Me.rbor)
+        Me.fqtab2.Controls.Add(Me.rband)
+        Me.fqtab2.Controls.Add(Me.Button5)
+        Me.fqtab2.Controls.Add(Me.ListBox3)
+        Me.fqtab2.Controls.Add(Me.WhereData)
+        Me.fqtab2.Controls.Add(Me.Whereopts)
+        Me.fqtab2.Controls.Add(Me.Where1)
+        Me.fqtab2.Controls.Add(Me.Label3)
+        Me.fqtab2.Location = New System.Drawing.Point(4, 22)
+        Me.fqtab2.Name = "fqtab2"
+        Me.fqtab2.Size = New System.Drawing.Size(536, 190)
+        Me.fqtab2.TabIndex = 1
+        Me.fqtab2.Text = "Advanced"
+        '
+        'Button1
+        '
+        Me.Button1.Location = New System.Drawing.Point(456, 56)
+        Me.Button1.Name = "Button1"
+        Me.Button1.Size = New System.Drawing.Size(64, 24)
+        Me.Button1.TabIndex = 25
+        Me.Button1.Text = "C&lear"
+        '
+        'TextBox2
+        '
+        Me.TextBox2.Location = New System.Drawing.Point(24, 88)
+        Me.TextBox2.Multiline = True
+        Me.TextBox2.Name = "TextBox2"
+        Me.TextBox2.Size = New System.Drawing.Size(472, 72)
+        Me.TextBox2.TabIndex = 24
+        Me.TextBox2.Text = ""
+        '
+        'rbor
+        '
+        Me.rbor.Location = New System.Drawing.Point(288, 64)
+        Me.rbor.Name = "rbor"
+        Me.rbor.Size = New System.Drawing.Size(80, 16)
+        Me.rbor.TabIndex = 23
+        Me.rbor.Text = "O&r"
+        Me.rbor.Visible = False
+        '
+        'rband
+        '
+        Me.rband.Location = New System.Drawing.Point(200, 64)
+        Me.rband.Name = "rband"
+        Me.rband.Size = New System.Drawing.Size(56, 16)
+        Me.rband.TabIndex = 22
+        Me.rband.Text = "An&d"
+        Me.rband.Visible = False
+        '
+        'Button5
+        '
+        Me.Button5.Location = New System.Drawing.Point(456, 24)
+        Me.Button5.Name = "Button5"
+        Me.Button5.Size = New System.Drawing.Size(64, 24)
+        Me.Button5.TabIndex = 21
+        Me.Button5.Text = "&Add"
+        '
+        'ListBox3
+        '
+        Me.ListBox3.Location = New System.Drawing.Point(32, 144)
+        Me.ListBox3.Name = "ListBox3"
+        Me.ListBox3.Size = New System.Drawing.Size(464, 17)
+        Me.ListBox3.TabIndex = 20
+        '
+        'WhereData
+        '
+        Me.WhereData.Location = New System.Drawing.Point(336, 24)
+        Me.WhereData.Name = "WhereData"
+        Me.WhereData.Size = New System.Drawing.Size(112, 20)
+        Me.WhereData.TabIndex = 19
+        Me.WhereData.Text = ""
+        '
+        'Whereopts
+        '
+        Me.Whereopts.Location = New System.Drawing.Point(208, 24)
+        Me.Whereopts.Name = "Whereopts"
+        Me.Whereopts.Size = New System.Drawing.Size(120, 21)
+        Me.Whereopts.TabIndex = 18
+        '
+        'Where1
+        '
+        Me.Where1.Location = New System.Drawing.Point(56, 24)
+        Me.Where1.Name = "Where1"
+        Me.Where1.Size = New System.Drawing.Size(144, 21)
+        Me.Where1.TabIndex = 17
+        '
+        'Label3
+        '
+        Me.Label3.Location = New System.Drawing.Point(8, 24)
+        Me.Label3.Name = "Label3"
+        Me.Label3.Size = New System.Drawing.Size(48, 16)
+        Me.Label3.TabIndex = 16
+        Me.Label3.Text = "&Where"
+        '
+        'bnFav
+        '
+        Me.bnFav.Font = New System.Drawing.Font("Microsoft Sans Serif", 12.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.bnFav.ForeColor = System.Drawing.Color.Blue
+        Me.bnFav.Location = New System.Drawing.Point(544, 480)
+        Me.bnFav.Name = "bnFav"
+        Me.bnFav.Size = New System.Drawing.Size(24, 24)
+        Me.bnFav.TabIndex = 133
+        Me.bnFav.Text = "F"
+        '
+        'frmRegSearch
+        '
+        Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
+        Me.ClientSize = New System.Drawing.Size(570, 514)
+        Me.ControlBox = False
+        Me.Controls.Add(Me.bnFav)
+        Me.Controls.Add(Me.TabControl1)
+        Me.Controls.Add(Me.AllCount)
+        Me.Controls.Add(Me.ProgressBar1)
+        Me.Controls.Add(Me.ListView2)
+        Me.Controls.Add(Me.ListView1)
+        Me.Controls.Add(Me.Label5)
+        Me.Controls.Add(Me.Label4)
+        Me.Controls.Add(Me.ddbDevices)
+        Me.Controls.Add(Me.ddbDomains)
+        Me.Controls.Add(Me.bnHelp)
+        Me.Controls.Add(Me.bnCancel)
+        Me.Controls.Add(Me.bnOk)
+        Me.Controls.Add(Me.Label2)
+        Me.Controls.Add(Me.Label1)
+        Me.Controls.Add(Me.bRemoveAll)
+        Me.Controls.Add(Me.bAddAll)
+        Me.Controls.Add(Me.bRemove)
+        Me.Controls.Add(Me.bAdd)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedToolWindow
+        Me.MaximizeBox = False
+        Me.Name = "frmRegSearch"
+        Me.StartPosition = System.Windows.Forms.FormStartPosition.CenterScreen
+        Me.Text = "Select Devices and Domains"
+        Me.TabControl1.ResumeLayout(False)
+        Me.fqtab1.ResumeLayout(False)
+        Me.fqtab2.ResumeLayout(False)
+        Me.ResumeLayout(False)
+
+    End Sub
+
+End Class
