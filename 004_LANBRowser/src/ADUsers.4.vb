@@ -14,7 +14,6 @@ Partial Public Class ADUsers
     '
     '   ADS_UF_PASSWD_NOTREQD = 0x20
 
-    Const PASSWD_NOTREQD As Integer = &H20
 
     ''' <summary>
     ''' Enumerates the user accounts of TheDevOrDomain and raises UserDetailWinNTb once per account,

@@ -4,7 +4,6 @@ Imports System.Threading.Thread
 Imports System.DirectoryServices
 
 Partial Public Class ADUsers
-    Const PASSWD_NOTREQD = &H20
 
     ''' <summary>
     ''' Short listing of the accounts of a machine or domain over the WinNT provider. Only the name,

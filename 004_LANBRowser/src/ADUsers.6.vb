@@ -1,7 +1,6 @@
 Imports System.DirectoryServices
 
 Partial Public Class ADUsers
-    Private Const PASSWD_NOTREQD As Integer = 32
     ''' <summary>
     ''' Turns an ADSI LargeInteger file time into a local date string, or an empty string when the
     ''' value is unset.

@@ -1,7 +1,6 @@
 Imports System.DirectoryServices
 Imports System.Management
 Partial Public Class ADUsers
-    Private Const PASSWD_NOTREQD As Integer = &H20
 
     Public Shared Sub EnumerateAccountsDetailedB(ByVal TheDevOrDomain As String, ByVal TheNumber As Integer)
         Try

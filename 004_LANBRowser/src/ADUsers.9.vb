@@ -17,7 +17,6 @@ Partial Public Class ADUsers
 #Region "Variables"
     ' ***************************************************************************
     ' Variables
-    Private Const PASSWD_NOTREQD As Integer = &H20
 #End Region
 
 #Region "Enumerate user accounts (Detailed) - (No Return)"

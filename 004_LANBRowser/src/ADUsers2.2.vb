@@ -12,7 +12,7 @@ Partial Public Class ADUsers2
     ''' <summary>
     ''' Bit 0x10 of userAccountControl marks a locked-out account.
     ''' </summary>
-    Private Const LOCKOUT As Integer = &H10
+    Private Const LOCKOUT_FLAG As Integer = &H10
     ''' <summary>
     ''' Bit 0x20 of userAccountControl means no password is required.
     ''' </summary>
@@ -254,7 +254,7 @@ Partial Public Class ADUsers2
                         Else
                             Aus(8) = "No"
                         End If
-                        If (useraccountcontrol And LOCKOUT) Then
+                        If (useraccountcontrol And LOCKOUT_FLAG) Then
                             Aus(9) = "Yes"
                         Else
                             Aus(9) = "No"

@@ -4,7 +4,6 @@ Imports System.IO
 
 Partial Public Class ADUsers2
 
-    Private Const LOCKOUT As Integer = 10
 
     ''' <summary>
     ''' Writes one tab-separated line per user: name, the container as passed, description,

@@ -6,8 +6,6 @@ Partial Public Class ADUsers2
 
 
 
-    Private Const LOCKOUT As Integer = 10
-    Private Const PASSWD_NOTREQD As Integer = 32
     ''' <summary>
     ''' Reads every user account on the named computer or domain and raises one UserDetailWinNTb
     ''' event per account. A leading "\\" on the name is allowed, and the task number links

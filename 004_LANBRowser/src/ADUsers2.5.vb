@@ -7,11 +7,9 @@ Partial Public Class ADUsers2
     ''' Used here only as an array index. Changing it moves the field in slot 10 and leaves slot 10
     ''' unfilled, while the event still reads the new slot in that position.
     ''' </summary>
-    Private Const LOCKOUT As Integer = 10
     ''' <summary>
     ''' Used here only as an array index for slot 32. The same rule as LOCKOUT applies.
     ''' </summary>
-    Private Const PASSWD_NOTREQD As Integer = 32
 
     ''' <summary>
     ''' The short scan fills slots 0 to 4 only. Slots 5 to 44 stay Nothing, and the handler receives

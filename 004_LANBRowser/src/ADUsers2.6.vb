@@ -1,8 +1,6 @@
 Imports System.directoryServices
 Imports Microsoft.VisualBasic.Strings
 Partial Public Class ADUsers2
-    Private Const LOCKOUT As Integer = 10
-    Private Const PASSWD_NOTREQD As Integer = 32
     Private Shared MaxAge As Long
     ''' <summary>
     ''' Reads one account at path s and fills the detail slots. Each attribute failure is contained

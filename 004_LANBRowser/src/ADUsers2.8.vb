@@ -4,8 +4,6 @@ Imports System.DirectoryServices
 
 Partial Public Class ADUsers2
 
-    Private Const LOCKOUT As Integer = 10
-    Private Const PASSWD_NOTREQD As Integer = 32
 
 
     ''' <summary>

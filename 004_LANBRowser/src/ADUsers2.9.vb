@@ -4,7 +4,6 @@ Imports VB = Microsoft.VisualBasic
 
 
 Partial Public Class ADUsers2
-    Private Const LOCKOUT As Integer = 10
 
 
     ''' <summary>

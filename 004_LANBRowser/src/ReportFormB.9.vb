@@ -9,13 +9,7 @@ Imports ADODB
 Partial Public Class ReportFormB
     Inherits System.Windows.Forms.Form
 
-    Private LVwColumnsorter As ListViewColumnSorter
-    Private MyReportID As Integer
-    Private ReportFile As String
 
-    Friend WithEvents ListView1 As System.Windows.Forms.ListView
-    Friend WithEvents StatusBar1 As System.Windows.Forms.StatusBar
-    Friend WithEvents ListView2 As System.Windows.Forms.ListView
 
     Private Sub ProcessInstalledApps0()
         Me.Text = "Installed Applications"

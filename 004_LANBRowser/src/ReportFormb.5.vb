@@ -7,11 +7,6 @@ Imports System.Management
 Partial Public Class ReportFormB
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' Recreated at the start of every bulk action, so no state carries over from one action to the
-    ''' next.
-    ''' </summary>
-    Private Property UserChanges As Users_FromFrmMods
 
 
     ''' <summary>
