@@ -7,8 +7,8 @@ Imports System.DirectoryServices
 ''' </summary>
 Public Class CreateUsersAndGroups
     Const ADS_GROUP_TYPE_DOMAIN_LOCAL_GROUP As Integer = &H4
-    Const ADS_GROUP_TYPE_GLOBAL_GROUP = &H2
-    Const ADS_GROUP_TYPE_UNIVERSAL_GROUP = &H8
+    Const ADS_GROUP_TYPE_GLOBAL_GROUP As Integer = &H2
+    Const ADS_GROUP_TYPE_UNIVERSAL_GROUP As Integer = &H8
     ''' <summary>
     ''' &amp;H80000000 is the Integer sign bit, -2147483648.
     ''' </summary>
@@ -27,14 +27,14 @@ Public Class CreateUsersAndGroups
     Const ADS_FLAG_OBJECT_TYPE_PRESENT As Integer = &H1
     Const TOKEN_GROUPS_PROPERTY_GUID As String = "{46a9b11d-60ae-405a-b7e8-ff8a58d456d2}"
     Const WINDOWS_AUTH_ACCESS_SID As String = "S-1-5-32-560"
-    Const ADS_UF_DONT_EXPIRE_PASSWD = &H10000
-    Const ADS_UF_LOCKOUT = &H10
+    Const ADS_UF_DONT_EXPIRE_PASSWD As Integer = &H10000
+    Const ADS_UF_LOCKOUT As Integer = &H10
     Const PASSWORD_GUID As String = "{AB721A53-1E2F-11D0-9819-00AA0040529B}"
-    Const ADS_ACETYPE_ACCESS_DENIED_OBJECT = &H6
-    Const ADS_UF_ACCOUNTDISABLE = &H2
-    Const ADS_UF_PASSWORD_EXPIRED = &H800000
-    Const ADS_UF_PASSWD_CANT_CHANGE = 64
-    Const ADS_UF_TRUSTED_TO_AUTHENTICATE_FOR_DELEGATION = &H1000000
+    Const ADS_ACETYPE_ACCESS_DENIED_OBJECT As Integer = &H6
+    Const ADS_UF_ACCOUNTDISABLE As Integer = &H2
+    Const ADS_UF_PASSWORD_EXPIRED As Integer = &H800000
+    Const ADS_UF_PASSWD_CANT_CHANGE As Integer = 64
+    Const ADS_UF_TRUSTED_TO_AUTHENTICATE_FOR_DELEGATION As Integer = &H1000000
     'Misc. User flags
     Const ADS_UF_ENCRYPTED_TEXT_PASSWORD_ALLOWED As Integer = &H80
     Const SMARTCARD_REQUIRED As Integer = 262144

@@ -4,7 +4,7 @@ Imports Microsoft.VisualBasic
 Imports Microsoft.Win32
 Imports System
 Imports System.DirectoryServices
-Imports adsopath 'ActiveDs 2.5 Type Library
+Imports ActiveDs 'ActiveDs 2.5 Type Library
 Imports System.IO
 
 ''' <summary>

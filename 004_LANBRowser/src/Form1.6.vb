@@ -3,7 +3,7 @@ Imports System.Security.Principal
 Imports System.DirectoryServices
 Imports System.Runtime.InteropServices
 Imports System.Windows.Forms
-Imports Interop.ActiveDs
+Imports ActiveDs
 Imports System.ServiceProcess
 Imports System.Management
 Imports System.Threading

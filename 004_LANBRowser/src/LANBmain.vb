@@ -94,7 +94,7 @@ Module LANBmain
                     Dim sr As New StreamReader(DomainFilename)
 
                     rw = sr.ReadLine
-                    Dim netinfo As New LBtools.CNetEnum
+                    Dim netinfo As New CNetEnum
                     Do While Not rw Is Nothing
 
                         Dim D As New DomainList

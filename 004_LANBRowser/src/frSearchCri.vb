@@ -248,7 +248,7 @@ Public Class frSearchCri
     End Sub
     '------------------------------------------------------------------------------
     Private Sub StartIt_New()
-        Dim Domcol As Collection
+        Dim Domcol As DomainList
         Dim newnod As TreeNode
         Dim mytree As TreeNode
         Dim buf As String

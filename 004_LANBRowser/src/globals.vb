@@ -368,6 +368,11 @@ Module GLobals
     Public ShowWorkstations As Boolean
     Public ShowWindows As Boolean
     Public IncludeOpt As Integer = 0
+    Public Enum IncludeOpts
+        noinclude = 0
+        domonly = 1
+        includeall = 2
+    End Enum
     Public DiscoverMethod As Integer
 
     ''' <summary>
