@@ -9,6 +9,12 @@ Module LicModule
     Public TimeLeft As Integer
     Public LicKey As String
 
+    ' Host (host[:port]) of the licence and update requests: the LicServer setting, else the address as written.
+    Public Function LicServer() As String
+        LicServer = GLobals.GetRegSettings("LicServer")
+        If Len(LicServer) = 0 Then LicServer = "203.0.113.10"
+    End Function
+
     Public Function GetLicStatus() As Boolean
         Dim Lt As Integer
 
@@ -255,7 +261,7 @@ CloseOut:
         Dim iVal As Integer
         Dim readBuff() As Char
 
-        url = "http://203.0.113.10/cgi-bin/verifyug.pl?"
+        url = "http://" & LicServer() & "/cgi-bin/verifyug.pl?"
         Try
             If Lcode Is Nothing Then
                 Return False
@@ -330,7 +336,7 @@ CloseOut:
         Dim iVal As Integer
         Dim readBuff() As Char
 
-        url = "http://203.0.113.10/cgi-bin/verify12.pl?"
+        url = "http://" & LicServer() & "/cgi-bin/verify12.pl?"
         Try
             If Lcode Is Nothing Then
                 Return False
@@ -425,7 +431,7 @@ CloseOut:
             tl = tl.Replace(" ", "")
             tl = tl.Replace("-", "")
 
-            url = "http://203.0.113.10/cgi-bin/verify20.pl?"
+            url = "http://" & LicServer() & "/cgi-bin/verify20.pl?"
             url = url & tl
 
             req = WebRequest.Create(url)
@@ -523,7 +529,7 @@ CloseOut:
             tl = tl.Replace(" ", "")
             tl = tl.Replace("-", "")
 
-            url = "http://203.0.113.10/cgi-bin/verifyug.pl?"
+            url = "http://" & LicServer() & "/cgi-bin/verifyug.pl?"
             url = url & tl
 
             req = WebRequest.Create(url)

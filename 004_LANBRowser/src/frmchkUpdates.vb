@@ -55,9 +55,9 @@ Public Class frmchkUpdates
             serial = serial.Replace(" ", "")
             serial = serial.Replace("-", "")
             If System.IO.File.Exists(DefDir & "upgrade.dat") Then
-                myurl = "http://203.0.113.10/cgi-bin/dwelocu.pl?"
+                myurl = "http://" & LicModule.LicServer() & "/cgi-bin/dwelocu.pl?"
             Else
-                myurl = "http://203.0.113.10/cgi-bin/dweloc.pl?"
+                myurl = "http://" & LicModule.LicServer() & "/cgi-bin/dweloc.pl?"
             End If
 
             If LicModule.LicKey Is Nothing Then
