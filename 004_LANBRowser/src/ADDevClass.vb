@@ -601,7 +601,7 @@ endd:
                     pass = "Password=" & Chr(34)
                     options.Username = ""
                     options.Password = ""
-                    options.Impersonation = ImpersonationLevel.Impersonate
+                    options.Impersonation = System.Management.ImpersonationLevel.Impersonate
                     myscope = New ManagementScope("\\" & DevName & "\root\cimv2", options)
 
                 Catch ex As Exception
@@ -807,7 +807,7 @@ dError:
                 pass = "Password=" & Chr(34)
                 options.Username = ""
                 options.Password = ""
-                options.Impersonation = ImpersonationLevel.Impersonate
+                options.Impersonation = System.Management.ImpersonationLevel.Impersonate
 
                 myscope = New ManagementScope("\\" & DEVNAme & "\root\cimv2")
             Catch ex As Exception

@@ -364,7 +364,7 @@ Partial Public Class ADUsers
                 CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), _
                 CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), _
                 CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), _
-                CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), thenumber)
+                CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), thenumber)
             GLobals.ZAddtolog("Error EnumerateAccoutnsDetailed: " & Ex.Message)
         End Try
     End Sub

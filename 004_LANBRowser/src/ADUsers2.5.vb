@@ -26,7 +26,7 @@ Partial Public Class ADUsers2
             Dim objUserContainer As ActiveDs.IADsContainer
             Dim objUser As ActiveDs.IADs
             Dim strUserClass As String
-            Dim objUserPath As ActiveDs.IADs
+            Dim objUserPath As ActiveDs.IADsUser
 
             objUserContainer = GetObject(strADsPath)
             ' Only objects whose class reads "user", in any letter case, reach the handler. The
@@ -121,7 +121,7 @@ Partial Public Class ADUsers2
             Dim objUserContainer As ActiveDs.IADsContainer
             Dim objUser As ActiveDs.IADs
             Dim strUserClass As String
-            Dim objUserPath As ActiveDs.IADs
+            Dim objUserPath As ActiveDs.IADsUser
 
             objUserContainer = GetObject(strADsPath)
             objUserContainer.Filter = "array(user)"

@@ -329,7 +329,7 @@ Partial Public Class ADUsers2
             ' This is reached only by failures outside the inner Try blocks, such as creating the
             ' DirectoryEntry. The error text goes in the second argument and every detail field is
             ' empty.
-            RaiseEvent UserDetailWinNTbS(TheDevOrDomain, "ERROR " & ex.Message, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", thenumber)
+            RaiseEvent UserDetailWinNTbS(TheDevOrDomain, "ERROR " & ex.Message, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", thenumber)
             ZAddtolog("Error EnumerateAccoutnsDetailed: " & ex.Message)
         End Try
     End Sub

@@ -42,7 +42,7 @@ Partial Public Class ADUsers2
 
                 Dim headers As String = "Name" & vbTab & "Located in"
 
-                For i = 0 To TheProps.Length - 1
+                For i As Integer = 0 To TheProps.Length - 1
 
                     headers = headers & vbTab & TheProps(i)
 
@@ -70,7 +70,7 @@ Partial Public Class ADUsers2
 
             End Try
 
-            For i = 0 To TheProps.Length - 1
+            For i As Integer = 0 To TheProps.Length - 1
 
                 ' Matching is case-insensitive. Names not listed below produce "Unknown" rather
                 ' than an error.
@@ -562,7 +562,7 @@ Partial Public Class ADUsers2
                                 End If
 
 
-                                For ii = 0 To outstr.Length - 1
+                                For ii As Integer = 0 To outstr.Length - 1
                                     propvalues(i) = propvalues(i) & " " & outstr(ii)
                                 Next
                             End If
@@ -573,7 +573,7 @@ Partial Public Class ADUsers2
 
                             tempstring = String.Empty
 
-                            For j = 0 To propvalues.Length - 1
+                            For j As Integer = 0 To propvalues.Length - 1
 
                                 RaiseEvent UserPropsData(name, DomainString, "User properties failed " & ex.Message, thenumber, False)
 
@@ -595,7 +595,7 @@ Partial Public Class ADUsers2
 
             Try
                 Dim preout As String = String.Empty
-                For i = 0 To propvalues.Length - 1
+                For i As Integer = 0 To propvalues.Length - 1
                     If propvalues(i) Is Nothing Then propvalues(i) = String.Empty
                     preout = preout & propvalues(i)
                     ' Tabs go only between values, so the row has no trailing tab.

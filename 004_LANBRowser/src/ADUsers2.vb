@@ -279,7 +279,7 @@ Partial Public Class ADUsers2
         Dim ua As Integer
         Dim Pwd As String
         Dim FullName As String
-        Dim User As ActiveDs.IADs
+        Dim User As ActiveDs.IADsUser
 
         Dim Users As ActiveDs.IADsContainer
 
@@ -343,7 +343,7 @@ Partial Public Class ADUsers2
         Dim ua As Integer
         Dim Pwd As String
         Dim FullName As String
-        Dim User As ActiveDs.IADs
+        Dim User As ActiveDs.IADsUser
 
         Dim Users As ActiveDs.IADsContainer
 

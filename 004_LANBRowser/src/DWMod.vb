@@ -58,7 +58,7 @@ Module DWMod
     Public Function StopDWService() As Boolean
         Dim myservices() As System.ServiceProcess.ServiceController
         myservices = ServiceController.GetServices
-        For Each sc In myservices
+        For Each sc As ServiceController In myservices
 
             ' Service names are compared case-insensitively, so "devwatch" and "DEVWATCH" match
             ' the same service.
@@ -87,7 +87,7 @@ Module DWMod
     Public Function StartDWService() As Boolean
         Dim myservices() As System.ServiceProcess.ServiceController
         myservices = ServiceController.GetServices
-        For Each sc In myservices
+        For Each sc As ServiceController In myservices
 
             If sc.ServiceName.ToUpper = ServiceName.ToUpper Then
                 If sc.Status = ServiceControllerStatus.Stopped Then
@@ -163,7 +163,7 @@ Module DWMod
         Dim myservices() As System.ServiceProcess.ServiceController
         myservices = ServiceController.GetServices
 
-        For Each sc In myservices
+        For Each sc As ServiceController In myservices
 
             If sc.ServiceName.ToUpper = ServiceName.ToUpper Then
                 Select Case sc.Status
@@ -192,7 +192,7 @@ Module DWMod
         Dim myprocs() As Process = Process.GetProcesses
         Dim fFound As Boolean = False
         Dim pctr As Integer
-        For Each p In myprocs
+        For Each p As Process In myprocs
             If p.ProcessName.ToUpper = "DEVWATCHAPP" Then
                 fFound = True
                 Return True

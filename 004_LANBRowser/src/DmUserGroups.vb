@@ -136,8 +136,8 @@ Public Class DmUserGroups
         Dim strSQL As String
         Dim vtMember As Object
         Dim pMem As Object
-        Dim prv As ActiveDs.IADsPropertyValueClass
-        Dim trv As ActiveDs.IADsPropertyValueClass
+        Dim prv As ActiveDs.IADsPropertyValue
+        Dim trv As ActiveDs.IADsPropertyValue
         Dim primgroup As Object
         Dim tokengroup As Object
         Dim sellist(1) As String

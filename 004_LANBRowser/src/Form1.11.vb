@@ -23,13 +23,13 @@ Partial Public Class Form1
         ' One result per option. Each starts True, so an unmatched operator, or a test whose inner
         ' Try catches an error, leaves that option counting as a match.
         Dim opbits(SearchOp.Options.Length - 1) As Boolean
-        For n = 0 To opbits.Length - 1
+        For n As Integer = 0 To opbits.Length - 1
             opbits(n) = True
         Next
         Try
 
 
-            For i = 0 To count - 1
+            For i As Integer = 0 To count - 1
 
                 'usernamecol,devnamecol,desccol,deptcol,firstnamecol,fullnamecol,lastnamecol,othername
                 'disabledcol,isacctlockedcol,lastlogincol,lastfailedlogincol,badlogincountcol
@@ -112,7 +112,7 @@ Partial Public Class Form1
         ' Options combine strictly left to right with no precedence. A 2 can only raise the result
         ' to True, a 1 can only lower it to False, and a 0 leaves it unchanged. Example: results
         ' True, False, True with codes 1, 2 give True, then False, then True.
-        For i = 1 To count - 1
+        For i As Integer = 1 To count - 1
             ' Val maps a missing or non-numeric andoroption to 0, so that option has no effect on
             ' the result.
             Select Case Val(SearchOp.Options(i).andoroption)
@@ -198,7 +198,7 @@ Partial Public Class Form1
         End Try
         Dim LogDataSW As New StreamWriter(sDataFS)
         Dim msg = arr(0)
-        For count = 1 To arr.Length - 1
+        For count As Integer = 1 To arr.Length - 1
             msg &= vbTab & arr(count)
         Next
         LogDataSW.WriteLine(msg)

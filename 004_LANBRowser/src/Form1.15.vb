@@ -9,7 +9,7 @@ Imports System.Drawing
 Imports System.Threading
 Imports LANBRowser.WMIGLobals
 Imports System.ComponentModel
-Imports ActiveDs.IADs
+Imports ActiveDs
 Imports System.Collections
 #End Region
 Partial Public Class Form1

@@ -78,7 +78,7 @@ Partial Public Class LoUsrGroups
                 ListView1.Items.Add(litem)
             End Try
             Dim computr As Object = GetObject("WinNT://" + uname + ",computer")
-            For Each cdc As ActiveDs.IADs In computr
+            For Each cdc As ActiveDs.IADs In CType(computr, IEnumerable)
                 If cdc.Class.ToLower = "group" Then
                     ' Case-insensitive match against the member list, so ListView1 must be filled
                     ' before this loop runs.

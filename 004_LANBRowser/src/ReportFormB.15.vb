@@ -603,7 +603,7 @@ Partial Public Class ReportFormB
 
     Private Sub ppreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Dim lstring() As String
-        Dim tmpfilename = ConvertToFileh2()
+        Dim tmpfilename As String = ConvertToFileh2()
         If tmpfilename.Length = 0 Then
             Exit Sub
         End If
@@ -701,7 +701,7 @@ Partial Public Class ReportFormB
             Else
                 Dim lstring() As String
                 Try
-                    Dim tmpfilename = ConvertToFileh2()
+                    Dim tmpfilename As String = ConvertToFileh2()
                     If tmpfilename.Length = 0 Then
                         Exit Sub
                     End If

@@ -35,7 +35,7 @@ Module TServMod
                 pro.Timeout = New TimeSpan(120)
                 pro.Username = ""
                 pro.Password = ""
-                pro.Impersonation = ImpersonationLevel.Impersonate
+                pro.Impersonation = System.Management.ImpersonationLevel.Impersonate
 
 
                 W = New ManagementScope("\\" & DevName & "\root\cimv2")

@@ -32,7 +32,7 @@ Public Class W32CpuUtil
                 Pword = "Password=" & Chr(34)
                 mgmtopt.Username = ""
                 mgmtopt.Password = ""
-                mgmtopt.Impersonation = ImpersonationLevel.Impersonate
+                mgmtopt.Impersonation = System.Management.ImpersonationLevel.Impersonate
                 ' Builds a namespace path of the form \\PC1\root\cimv2.
                 scope = New ManagementScope("\\" & Dev & "\root\cimv2")
             Catch ex As Exception
@@ -119,7 +119,7 @@ Public Class W32CpuUtil
                 Pword = "Password=" & Chr(34)
                 mgmtopt.Username = ""
                 mgmtopt.Password = ""
-                mgmtopt.Impersonation = ImpersonationLevel.Impersonate
+                mgmtopt.Impersonation = System.Management.ImpersonationLevel.Impersonate
                 scope = New ManagementScope("\\" & Devname & "\root\cimv2")
             Catch ex As Exception
                 RaiseEvent ShowCpuUtil(Devname, EntryID, ex.Message)

@@ -314,7 +314,7 @@ Public Class CompSysInfo
                 connOptions.Timeout = New TimeSpan(120)
                 connOptions.Username = ""
                 connOptions.Password = ""
-                connOptions.Impersonation = ImpersonationLevel.Impersonate
+                connOptions.Impersonation = System.Management.ImpersonationLevel.Impersonate
                 mscope = New ManagementScope("\\" & DevName & "\root\cimv2")
             Catch ex As Exception
                 Return "N/A"
@@ -391,7 +391,7 @@ Public Class CompSysInfo
                 connOptions.Timeout = New TimeSpan(120)
                 connOptions.Username = ""
                 connOptions.Password = ""
-                connOptions.Impersonation = ImpersonationLevel.Impersonate
+                connOptions.Impersonation = System.Management.ImpersonationLevel.Impersonate
                 mscope = New ManagementScope("\\" & DevName & "\root\cimv2")
             Catch ex As Exception
                 Return "N/A"

@@ -62,7 +62,7 @@ Public Class fileaddsubdirs
             FILELIST = Directory.GetFiles(TheDir, "*.*")
 
 
-            For Each filtersstring In FILELIST
+            For Each filtersstring As String In FILELIST
                 If GLobals.CancelAddFiles = True Then
                     Exit Sub
                 End If

@@ -4,7 +4,6 @@ Imports Microsoft.Win32
 Imports System.ServiceProcess
 Imports System.Security.Principal
 Imports System.Runtime.InteropServices
-Imports System.Data.SqlClient
 
 ''' <summary>
 ''' Dialog that collects the devices or domains and the where conditions for the report named by

@@ -12,7 +12,7 @@ Partial Public Class frmLoUser
     ''' </summary>
     Private Sub WriteCurrentSettings()
         Dim dn, dadm As Integer
-        Dim userobj As ActiveDs.IADs
+        Dim userobj As ActiveDs.IADsUser
         ' LoUserToModify is bound through the WinNT provider. The ",user" suffix makes the path
         ' resolve to a user object rather than a group or computer of the same name.
         userobj = CType(GetObject("WinNT://" + GLobals.LoUserToModify + ",user"), ActiveDs.IADs)

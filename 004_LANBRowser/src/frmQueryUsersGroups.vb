@@ -130,7 +130,7 @@ Public Class frmQueryUsersGroups
     ''' copied while DoingDomains is True.
     ''' </summary>
     Private Sub GetFromList(ByVal S As String)
-        Dim lnglong As Long
+        Dim lnglong As Integer
         Dim blnShowProgress As Boolean
 
         If LANBmain.MainForm.ListView1.Items.Count = 0 Then Exit Sub

@@ -392,7 +392,7 @@ Public Class frmshareAddUsers
                     'Bad!Bad! Did not test for Null values in OU returned
                     Try
                         FType = o.Name
-                        gname = CStr(o.Description)
+                        gname = CStr(CType(o, Object).Description)
                         sPath = FixADSPath(o.ADsPath)
                     Catch ex As Exception
 
@@ -487,7 +487,7 @@ Public Class frmshareAddUsers
                     'Bad!Bad! Did not test for Null values in OU returned
                     Try
                         FType = o.Name
-                        gname = CStr(o.Description)
+                        gname = CStr(CType(o, Object).Description)
                         sPath = FixADSPath(o.ADsPath)
                     Catch ex As Exception
 
