@@ -264,6 +264,10 @@ Namespace ADODB
             If mPos < mRows.Count Then mPos += 1
         End Sub
 
+        Public Sub MoveLast()
+            If mRows.Count > 0 Then mPos = mRows.Count - 1
+        End Sub
+
         Public ReadOnly Property Fields() As Fields
             Get
                 Return mFields
