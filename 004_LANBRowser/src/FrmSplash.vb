@@ -6,7 +6,21 @@ Public Class FrmSplash
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
+        'Add any initialization after the InitializeComponent() call
+
     End Sub
 
+    Private Sub FrmSplash_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        Label2.Text = "Version " & Application.ProductVersion
+        Timer1.Start()
+    End Sub
+
+    ''' <summary>
+    ''' LANBmain.main shows the splash and waits until SPInitialized is True, then closes it.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
+        Timer1.Stop()
+        LANBmain.SPInitialized = True
+    End Sub
 
 End Class

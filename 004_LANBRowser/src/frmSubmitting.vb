@@ -6,7 +6,8 @@ Public Class frmSubmitting
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-    End Sub
+        'Add any initialization after the InitializeComponent() call
 
+    End Sub
 
 End Class
