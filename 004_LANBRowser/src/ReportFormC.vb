@@ -1118,4 +1118,13 @@ Public Class ReportFormC
 
 
     End Sub
+
+    ''' <summary>
+    ''' Opens the shell's properties sheet for FileName through PropsDLG.
+    ''' </summary>
+    Private Sub ShowProps(ByVal FileName As String)
+        PropsDLG = New ShowFilePropsDLG
+        PropsDLG.FilePath = FileName
+        PropsDLG.ShowProperties()
+    End Sub
 End Class

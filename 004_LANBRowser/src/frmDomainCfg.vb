@@ -121,7 +121,7 @@ Public Class frmDomainCfg
                 Dim lstyping As String = Me.Text
                 Me.Cursor = Cursors.WaitCursor
                 Me.Text = "Refreshing.."
-                GetDomainTypes3()
+                GetDomainTypes()
                 ' The scan changes the global lists, so the available lists are rebuilt from them.
                 Me.Propagate_list()
                 Me.Cursor = Cursors.Default

@@ -99,4 +99,17 @@ Public Class frmTraceRt
         Timer1.Enabled = True
     End Sub
 
+    ''' <summary>
+    ''' The first tick starts the trace to the address saved at load; hops arrive through
+    ''' Tr_TraceRoute while TraceRT2 runs. intimer keeps a later tick from starting another.
+    ''' </summary>
+    Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs)
+        If intimer Then Exit Sub
+        intimer = True
+        Timer1.Enabled = False
+        tr = New DBICMP
+        tr.SetTraceRouteVar(LocalTraceVar)
+        tr.TraceRT2()
+    End Sub
+
 End Class
