@@ -100,15 +100,31 @@ Namespace ADODB
         Private Function SearchBase(ByVal basePath As String) As String
             Dim rest As String = basePath.Substring(basePath.IndexOf("://") + 3)
             If rest.IndexOf("/"c) >= 0 OrElse rest.IndexOf("="c) >= 0 Then Return basePath
-            Dim rootDse As DirectoryEntry = Bind("LDAP://" & rest & "/RootDSE")
-            Try
-                Dim nc As Object = FirstValue(rootDse, "defaultNamingContext")
-                If nc Is Nothing Then nc = FirstValue(rootDse, "namingContexts")
-                If nc Is Nothing Then Return basePath
-                Return "LDAP://" & rest & "/" & CStr(nc)
-            Finally
-                rootDse.Dispose()
-            End Try
+            Dim nc As Object = RootDseValue(rest, "defaultNamingContext")
+            If nc Is Nothing Then nc = RootDseValue(rest, "namingContexts")
+            If nc Is Nothing Then Return basePath
+            Return "LDAP://" & rest & "/" & CStr(nc)
+        End Function
+
+        ''' <summary>A value of the server's root DSE: bound as "RootDSE" where the directory
+        ''' client knows that name, else as the empty DN that the root DSE has in LDAP.</summary>
+        Private Function RootDseValue(ByVal server As String, ByVal name As String) As Object
+            Dim prefix As String = "LDAP://"
+            If server.Length > 0 Then prefix = prefix & server & "/"
+            For Each path As String In New String() {prefix & "RootDSE", prefix.TrimEnd("/"c)}
+                Try
+                    Dim entry As DirectoryEntry = Bind(path)
+                    Try
+                        Dim v As Object = FirstValue(entry, name)
+                        If v IsNot Nothing Then Return v
+                    Finally
+                        entry.Dispose()
+                    End Try
+                Catch ex As Exception
+                    ' Not known under this name: the next form is tried.
+                End Try
+            Next
+            Return Nothing
         End Function
 
         Private Shared Function FirstValue(ByVal entry As DirectoryEntry, ByVal name As String) As Object
@@ -119,7 +135,10 @@ Namespace ADODB
         End Function
 
         Private Function FieldValue(ByVal r As SearchResult, ByVal name As String, ByVal multi As Dictionary(Of String, Boolean)) As Object
-            If String.Compare(name, "ADsPath", True) = 0 Then Return r.Path
+            If String.Compare(name, "ADsPath", True) = 0 Then
+                If r.Path.StartsWith("ldap://", StringComparison.OrdinalIgnoreCase) Then Return "LDAP://" & r.Path.Substring(7)
+                Return r.Path
+            End If
             If Not r.Properties.Contains(name) Then Return DBNull.Value
             Dim vals As ResultPropertyValueCollection = r.Properties(name)
             If vals.Count = 0 Then Return DBNull.Value
@@ -150,9 +169,7 @@ Namespace ADODB
             Try
                 Dim prefix As String = "LDAP://"
                 If server.Length > 0 Then prefix = prefix & server & "/"
-                Dim rootDse As DirectoryEntry = Bind(prefix & "RootDSE")
-                Dim subschema As Object = FirstValue(rootDse, "subschemaSubentry")
-                rootDse.Dispose()
+                Dim subschema As Object = RootDseValue(server, "subschemaSubentry")
                 If subschema IsNot Nothing Then
                     Dim schemaEntry As DirectoryEntry = Bind(prefix & CStr(subschema))
                     Dim s As New DirectorySearcher(schemaEntry, "(objectClass=*)", New String() {"attributeTypes"}, SearchScope.Base)
