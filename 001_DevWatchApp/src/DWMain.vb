@@ -45,6 +45,7 @@ Module DWMain
         regkey = Registry.LocalMachine.OpenSubKey(RegPath, False)
         Try
             DEFDir = regkey.GetValue("DEFDir")
+            DevWatchSvc.DWGMod.DEFDir = DEFDir ' read by the service part's checkers (W32Custom)
             CurrentDefault = regkey.GetValue("DefaultLoadFile")
             Default_ttl = regkey.GetValue("DefaultTTL")
             Default_tout = regkey.GetValue("DefaultTout")
@@ -422,7 +423,11 @@ Module DWMain
 
         Call GetMailRegSettings()
         ThisMachine = System.Environment.MachineName()
-        ServiceStatus = GetServiceStatus()
+        Try
+            ServiceStatus = GetServiceStatus()
+        Catch ex As Exception
+            ' No service manager to ask (Mono has none): the service counts as not found.
+        End Try
 
 
         tmp = New Form1

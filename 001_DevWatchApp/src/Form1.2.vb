@@ -27,8 +27,6 @@ Partial Public Class Form1
 
     Dim RST As Boolean = False
 
-    Dim pdoc As New System.Drawing.Printing.PrintDocument
-
 
     Dim FontSize2 As Single = 8
 

@@ -238,8 +238,8 @@ Partial Public Class Form1
         Listener.KillThread()
         t1.Abort()
         t1.Join()
-        RestartTimer.Interval = 1009
-        RestartTimer.Enabled = True
+        Intimer2 = True
+        Me.BeginInvoke(New MethodInvoker(AddressOf ArmRestartTimer))
     End Sub
     Private Function EventRecFromString(ByVal Index As Integer) As String
         Try

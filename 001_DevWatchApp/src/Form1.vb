@@ -3,7 +3,6 @@ Imports System.Threading.Thread
 Imports System.Management
 Imports System.ComponentModel
 Imports System.Math
-Imports Interop.ActiveDs
 Imports System.Security.Cryptography
 Imports System.Net.Sockets
 Imports System.Web
@@ -31,7 +30,7 @@ Partial Public Class Form1
     Dim WithEvents Lol2 As W32Lol
     Dim WithEvents Listener As dwc1
     Dim WithEvents fm As W32FileModified
-    Dim WithEvents pdoc As PrintDocument
+    Dim WithEvents pdoc As New PrintDocument
     Dim WithEvents OpenF As W32OpenFiles
     Dim WithEvents OpenF2 As W32OpenFiles
     Dim WithEvents CpuUtil As W32CpuUtil
@@ -62,14 +61,14 @@ Partial Public Class Form1
     Dim WithEvents ClearAlerts As System.Windows.Forms.MenuItem
     Dim WithEvents Cons2 As Connections
     Dim WithEvents proc As WProcess
-    Dim WithEvents lvEvents As System.Windows.Forms.ListView
+    Friend WithEvents lvEvents As System.Windows.Forms.ListView
     Dim WithEvents tpAlerts As System.Windows.Forms.TabPage
     Dim WithEvents ColumnHeader23 As System.Windows.Forms.ColumnHeader
     Dim WithEvents proc2 As WProcess
     Dim WithEvents cDevice As System.Windows.Forms.ColumnHeader
     Dim WithEvents ppreview As System.Windows.Forms.MenuItem
     Dim WithEvents PrintPreviewDialog1 As System.Windows.Forms.PrintPreviewDialog
-    Dim WithEvents ListView1 As System.Windows.Forms.ListView
+    Friend WithEvents ListView1 As System.Windows.Forms.ListView
     Dim WithEvents cStatus As System.Windows.Forms.ColumnHeader
     Dim WithEvents PageSetupDialog1 As System.Windows.Forms.PageSetupDialog
     Dim WithEvents pagesetup As System.Windows.Forms.MenuItem
@@ -96,9 +95,9 @@ Partial Public Class Form1
     Dim WithEvents setsend As System.Windows.Forms.MenuItem
     Dim WithEvents ColumnHeader5 As System.Windows.Forms.ColumnHeader
     Dim WithEvents cEventID As System.Windows.Forms.ColumnHeader
-    Dim WithEvents lvAlerts As System.Windows.Forms.ListView
+    Friend WithEvents lvAlerts As System.Windows.Forms.ListView
     Dim WithEvents notifym As System.Windows.Forms.MenuItem
-    Dim WithEvents ListBox1 As System.Windows.Forms.ListBox
+    Friend WithEvents ListBox1 As System.Windows.Forms.ListBox
     Dim WithEvents ColumnHeader6 As System.Windows.Forms.ColumnHeader
     Dim WithEvents cTypex As System.Windows.Forms.ColumnHeader
     Dim WithEvents setDesc As System.Windows.Forms.MenuItem

@@ -26,6 +26,7 @@ Public Class dwc1
         m_Done = True
     End Sub
     Public Sub Serv_Load()
+        m_Done = False
         m_szHostName = Dns.GetHostName
         m_LocalHost = Dns.GetHostByName(m_szHostName)
 
@@ -172,7 +173,8 @@ Public Class dwc1
             Zaddtolog("Error: " + ex.Message)
             RaiseEvent ReStartThread()
         Finally
-
+            ' Frees the port, so a restarted listener can bind it again.
+            If TcpListen IsNot Nothing Then TcpListen.Stop()
         End Try
 
         Zaddtolog("Listener thread finished...")

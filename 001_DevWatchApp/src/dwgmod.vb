@@ -161,6 +161,63 @@ Module DWGMod
         Dim CurrentlyAlerted As Boolean
         Dim LastRun As String
         Dim CurrentStatus As String
+        ' The checkers of the service part (DevWatchSvc) carry their own DWEntries: an entry passes between the two as the same fields.
+        Public Shared Widening Operator CType(ByVal e As DWEntries) As DevWatchSvc.DWGMod.DWEntries
+            Dim r As DevWatchSvc.DWGMod.DWEntries
+            r.node = e.node
+            r.service = e.service
+            r.param1 = e.param1
+            r.param2 = e.param2
+            r.param3 = e.param3
+            r.param4 = e.param4
+            r.starttime = e.starttime
+            r.endtime = e.endtime
+            r.interval = e.interval
+            r.intervalCtr = e.intervalCtr
+            r.timeleft = e.timeleft
+            r.DaysOfWeek = e.DaysOfWeek
+            r.mailuser = e.mailuser
+            r.popup = e.popup
+            r.SendMsgTo = e.SendMsgTo
+            r.action = e.action
+            r.Isactive = e.Isactive
+            r.Description = e.Description
+            r.TimesFailed = e.TimesFailed
+            r.OutageTotal = e.OutageTotal
+            r.UptimeTotal = e.UptimeTotal
+            r.CurrentlyAlerted = e.CurrentlyAlerted
+            r.LastRun = e.LastRun
+            r.CurrentStatus = e.CurrentStatus
+            Return r
+        End Operator
+        Public Shared Widening Operator CType(ByVal e As DevWatchSvc.DWGMod.DWEntries) As DWEntries
+            Dim r As DWEntries
+            r.node = e.node
+            r.service = e.service
+            r.param1 = e.param1
+            r.param2 = e.param2
+            r.param3 = e.param3
+            r.param4 = e.param4
+            r.starttime = e.starttime
+            r.endtime = e.endtime
+            r.interval = e.interval
+            r.intervalCtr = e.intervalCtr
+            r.timeleft = e.timeleft
+            r.DaysOfWeek = e.DaysOfWeek
+            r.mailuser = e.mailuser
+            r.popup = e.popup
+            r.SendMsgTo = e.SendMsgTo
+            r.action = e.action
+            r.Isactive = e.Isactive
+            r.Description = e.Description
+            r.TimesFailed = e.TimesFailed
+            r.OutageTotal = e.OutageTotal
+            r.UptimeTotal = e.UptimeTotal
+            r.CurrentlyAlerted = e.CurrentlyAlerted
+            r.LastRun = e.LastRun
+            r.CurrentStatus = e.CurrentStatus
+            Return r
+        End Operator
     End Structure
 
     Public Structure MailSettings

@@ -1,0 +1,20 @@
+''' <summary>
+''' Help > About: the program's name, version and copyright, taken from the assembly.
+''' </summary>
+Public Class dwAbout
+    Inherits System.Windows.Forms.Form
+
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        lbVersion.Text = "Version " & Application.ProductVersion
+        lbMachine.Text = "Running on " & DWMain.ThisMachine
+    End Sub
+
+    Private Sub bnOK_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnOK.Click
+        Me.DialogResult = System.Windows.Forms.DialogResult.OK
+    End Sub
+End Class
