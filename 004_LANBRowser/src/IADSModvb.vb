@@ -171,9 +171,10 @@ Module IADSModvb
 End Module
 
 
-    Class InsDevCls2
+    Class InsDevCls
         '    InsDevName can be ip address or device name or Netbios name
         Public Shared InsDevName As String
+        Public Shared Event ThreadEnded()
         Public Shared Event AddNewDevx(ByVal name As String, ByVal type As String, ByVal domain As String, ByVal version As String, ByVal ip As String, ByVal adpath As String)
 
         Public Shared Sub Doit()
@@ -219,6 +220,7 @@ End Module
             End Try
             ' Raised on every call, even when all lookups failed, so listeners always get a row.
             RaiseEvent AddNewDevx(hostname, DevType, DomName, Osver, DevName2, MyadPAth)
+            RaiseEvent ThreadEnded()
         End Sub
 
 

@@ -17,7 +17,7 @@ Public Class frmNewCopy
     End Sub
 
     Private fileCancel As Boolean = False
-    Dim lvs As ListViewColumnSortNC
+    Dim lvs As ListViewColumnSorter
     Dim Changed As Boolean = False
 #Region "Add files"
     Public Event StartCopy(ByVal Fname As String)
@@ -147,7 +147,7 @@ Public Class frmNewCopy
 
     Private Sub frmFileCompare_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim i As Integer
-        lvs = New ListViewColumnSortNC()
+        lvs = New ListViewColumnSorter()
         Me.ListView1.ListViewItemSorter = lvs
         For i = 0 To MainForm.ListView1.Items.Count - 1
             If MainForm.ListView1.Items(i).Text.ToUpper <> MyMachineName.ToUpper Then
