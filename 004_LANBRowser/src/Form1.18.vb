@@ -407,6 +407,32 @@ Partial Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' Starts a copy task from GlobalCollection, whose entries are "source TAB device" pairs as
+    ''' frmNewCopy or a task's refresh file leave them. They are written to a W32FileCopy job file,
+    ''' each source copied to the same path on its device: a file over an existing one, a folder
+    ''' (source ending in "\") created there. MCOPY runs the job on its own thread.
+    ''' </summary>
+    Private Sub SubmitCopyJob()
+        Dim jobfile As String = IO.Path.GetTempFileName()
+        Dim sw As New IO.StreamWriter(jobfile)
+        Do While GLobals.GlobalCollection.Count > 0
+            Dim f() As String = CStr(GLobals.GlobalCollection.Dequeue()).Split(Chr(9))
+            If f.Length >= 2 Then
+                If f(0).EndsWith("\") Then
+                    sw.WriteLine("FILE=" & f(0) & vbTab & f(1) & vbTab & f(0) & vbTab & "-" & vbTab & "Yes" & vbTab & vbTab)
+                Else
+                    sw.WriteLine("FILE=" & f(0) & vbTab & f(1) & vbTab & f(0) & vbTab & "Yes" & vbTab & "-" & vbTab & vbTab)
+                End If
+            End If
+        Loop
+        sw.Close()
+        Dim taskid As Integer = AddtoTaskListLocal("Copy Files", "COPY FILES")
+        MCOPY = New W32FileCopy
+        Dim copythread As New System.Threading.Thread(Sub() MCOPY.CopyFiles(jobfile, taskid))
+        copythread.Start()
+    End Sub
+
     Private Sub Mcopy_threadStatus(ByVal s As Integer, ByVal taskid As Integer)
         GLobals.SetTaskStatus(taskid, s)
     End Sub

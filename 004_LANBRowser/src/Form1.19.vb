@@ -129,6 +129,48 @@ Partial Public Class Form1
     End Sub
 
 
+    ''' <summary>
+    ''' Asks for a command line and starts it on every selected device through clsRunCmd on a
+    ''' worker thread. A command in double quotes may hold spaces; the rest of the line is passed
+    ''' as its arguments. Each device's result line goes to the FrmRunCmdResp window, whose Ok
+    ''' button is enabled when the run is done.
+    ''' </summary>
+    Private Sub RunaCommand()
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        Dim response As String = InputBox("Enter the command to run on the selected devices", "Run a Command")
+        If response Is Nothing Then Exit Sub
+        Dim Thecmd As String = Trim(response)
+        If Thecmd.Length = 0 Then Exit Sub
+        Dim parms As String = String.Empty
+        Dim pos As Integer
+        If InStr(Thecmd, Chr(34)) = 1 Then
+            pos = InStr(2, Thecmd, Chr(34))
+            If pos = 0 Then
+                MsgBox("Syntax error in command.  If entering a path with a white space, place double quotes around " & _
+                       "the command, followed by any arguments to pass to this command")
+                Exit Sub
+            End If
+            parms = Trim(Mid(Thecmd, pos + 1))
+            Thecmd = Mid(Thecmd, 1, pos)
+        ElseIf InStr(Thecmd, " ") > 0 Then
+            pos = InStr(Thecmd, " ")
+            parms = Mid(Thecmd, pos + 1)
+            Thecmd = Mid(Thecmd, 1, pos - 1)
+        End If
+        Dim devs(ListView1.SelectedItems.Count - 1) As String
+        For i As Integer = 0 To devs.Length - 1
+            devs(i) = ListView1.SelectedItems(i).Text
+        Next
+        frs = New FrmRunCmdResp
+        frs.Button1.Enabled = False
+        frs.Show()
+        cmdrun = New clsRunCmd(devs, Thecmd, parms)
+        AddHandler cmdrun.showmsg, AddressOf frs_showdata
+        AddHandler cmdrun.Done, AddressOf frs_Done
+        Dim runthread As New Thread(AddressOf cmdrun.Runit)
+        runthread.Start()
+    End Sub
+
     Private Sub runCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         RunaCommand()
 

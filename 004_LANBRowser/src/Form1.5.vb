@@ -456,6 +456,52 @@ Partial Public Class Form1
 
 
     End Sub
+    ''' <summary>
+    ''' Builds the device list anew from GLobals.SelectedDomains, under the cancel dialog. An entry
+    ''' holding "DC=" is an Active Directory domain or container: ADDevAdd walks it and reports each
+    ''' computer through NewDevList (sub-containers come back through NewDevList2). Any other entry
+    ''' is a workgroup or NT domain, enumerated through CNetEnum with the same server, workstation
+    ''' and Windows filters. Devices of the include list (Incdev.ini) are added as IncludeOpt says.
+    ''' </summary>
+    Private Sub DiscoverDevices()
+        ListView1.Items.Clear()
+        GLobals.CancelUp = True
+        ccl = New CancelClass
+        Dim dlgthread As New Thread(AddressOf ccl.StartCancelDlg)
+        dlgthread.SetApartmentState(ApartmentState.STA)
+        dlgthread.Start()
+        ADDevAdd = New ADDevClass
+        ADDevAdd.LoadExclusions()
+        Dim dom As String
+        For Each dom In GLobals.SelectedDomains
+            If GLobals.CancelUp = False Then Exit For
+            If InStr(dom.ToUpper, "DC=") > 0 Then
+                ccl.AddTxtToThread1("Searching " & dom)
+                ADDevAdd.GetDirectoryDevs(dom, GLobals.ShowServers, GLobals.ShowWorkstations, GLobals.ShowWindows, True)
+            Else
+                ccl.AddTxtToThread1("Searching " & dom)
+                Dim netenum As New CNetEnum
+                Dim count As Integer = netenum.DEVICES(dom, GLobals.ShowServers, GLobals.ShowWorkstations, GLobals.ShowWindows)
+                For i As Integer = 0 To count - 1
+                    If GLobals.CancelUp = False Then Exit For
+                    Try
+                        ADDevAdd_NewDevList(netenum.GetDevName(i), AdDomainController(netenum.GetDeviceType(i), dom), dom, netenum.GetVersion(i))
+                    Catch ex As Exception
+                        GLobals.ZAddtolog("DiscoverDevices: " & netenum.GetDevName(i) & " in " & dom & " not added. " & ex.Message)
+                    End Try
+                Next
+            End If
+            If (GLobals.IncludeOpt And GLobals.IncludeOpts.domonly) = GLobals.IncludeOpts.domonly Then ReadInclude2(dom)
+        Next
+        If (GLobals.IncludeOpt And GLobals.IncludeOpts.domonly) = GLobals.IncludeOpts.includeall Then ReadInclude()
+        ' The dialog may still be opening on its own thread; it is closed once it is up.
+        Do While dlgthread.IsAlive AndAlso Not ccl.CheckIfUp()
+            Thread.Sleep(50)
+        Loop
+        GLobals.OkToClose = True
+        If dlgthread.IsAlive Then ccl.SendCloseToDLG()
+        UpdateStatusBarCount()
+    End Sub
     Private Sub Start_Here_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Start_Here.Click
         SearchForDevices()
         UpdateStatusBarCount()

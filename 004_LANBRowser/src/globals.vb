@@ -368,10 +368,14 @@ Module GLobals
     Public ShowWorkstations As Boolean
     Public ShowWindows As Boolean
     Public IncludeOpt As Integer = 0
+    ''' <summary>
+    ''' Values of IncludeOpt as bits, the way SaveSearchOpts stores them: 1 uses the include list,
+    ''' 2 limits it to the selected domains (4, non-Windows devices, is kept in IncNonWin).
+    ''' </summary>
     Public Enum IncludeOpts
         noinclude = 0
-        domonly = 1
-        includeall = 2
+        includeall = 1
+        domonly = 3
     End Enum
     Public DiscoverMethod As Integer
 
