@@ -11,13 +11,6 @@ Public Class FrmRunCmdResp
     End Sub
 
     ''' <summary>
-    ''' Raised by the window's owner side when a run ends and for each line of output; the
-    ''' owner's handlers enable Button1 and add the line to TextBox1.
-    ''' </summary>
-    Public Event Done()
-    Public Event showdata(ByVal s As String)
-
-    ''' <summary>
     ''' Button1 stays disabled while the command runs; the caller enables it when the run is done.
     ''' </summary>
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
