@@ -281,8 +281,19 @@ Friend Class DWDeviceList
 
     End Sub
 
-    Private Function GETTimeLeft(ByVal Interval As String) As Integer
-
+    ''' <summary>
+    ''' Seconds in "hh:mm:ss" or "hhmmss" (as Form1.ConvertInttoTimeLeft): "013015" gives 5415;
+    ''' missing or non-numeric parts count as 0.
+    ''' </summary>
+    Friend Function GETTimeLeft(ByVal Interval As String) As Integer
+        Dim parts() As String
+        If InStr(Interval, ":") > 0 Then
+            parts = Interval.Split(":"c)
+            ReDim Preserve parts(2)
+        Else
+            parts = New String() {Mid(Interval, 1, 2), Mid(Interval, 3, 2), Mid(Interval, 5, 2)}
+        End If
+        GETTimeLeft = Math.Max(Val(parts(0)), 0) * 3600 + Math.Max(Val(parts(1)), 0) * 60 + Math.Max(Val(parts(2)), 0)
     End Function
 
     ''' <summary>

@@ -29,8 +29,7 @@ Public Class dwc1
     End Sub
 
     ''' <summary>
-    ''' m_Done is Shared and nothing here sets it back to False, so after KillThread any listener
-    ''' started later leaves its loop at once.
+    ''' m_Done is Shared; StartStuff sets it back to False for the next listener.
     ''' </summary>
     Sub KillThread()
         m_Done = True
@@ -60,6 +59,7 @@ Public Class dwc1
         ' A new thread is foreground by default, so it keeps the process alive until its loop
         ' ends.
         ListenerThread = New System.Threading.Thread(AddressOf Listener)
+        m_Done = False
 
         'Starts threads
         ListenerThread.Start()
@@ -146,8 +146,8 @@ Public Class dwc1
                                 If Debugging Then Zaddtolog("Parse warning >" & Data & "<")
                             End Try
                             j = 0
-                            While DataToSend2.Length = 0 And j < 100
-                                System.Windows.Forms.Application.DoEvents()
+                            While DataToSend2 Is Nothing And j < 100
+                                Doevents()
                                 System.Threading.Thread.Sleep(100)
                                 j += 1
                             End While
@@ -156,6 +156,7 @@ Public Class dwc1
                             If j > 99 Then
                                 Zaddtolog("Listener: ct > 99  Raising restart event")
                                 Client.Close()
+                                t.Stop()
                                 If Debugging Then
                                     Throw New Exception("DatatoSend has been waiting too long")
                                 End If
@@ -185,6 +186,7 @@ Public Class dwc1
 
                 End If
             End While
+            t.Stop()
         Catch ex As Exception
             ' Any exception ends this thread; ReStartThread lets the owner start a fresh one.
             Zaddtolog("ListenerThread Exception:" & ex.Message)
@@ -194,8 +196,14 @@ Public Class dwc1
         Zaddtolog("Listener thread finished...")
     End Sub
 
+    ''' <summary>
+    ''' A service has no display: under Mono, WinForms then fails to start and DoEvents throws,
+    ''' which is passed over here.
+    ''' </summary>
     Public Function Doevents() As Object
-
-        System.Windows.Forms.Application.DoEvents()
+        Try
+            System.Windows.Forms.Application.DoEvents()
+        Catch ex As TypeInitializationException
+        End Try
     End Function
 End Class
