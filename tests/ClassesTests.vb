@@ -1,0 +1,93 @@
+' Tests of LANBRowser's worker classes whose work runs here: the copy job (W32FileCopy, as Form1's
+' SubmitCopyJob and frmNewCopy hand it a job file), the file properties search (FilePropsEnum, with
+' Form1's way of searching each subfolder it reports) and the local process start (WProcessLocal,
+' through clsRunCmd as "Run a command" uses it). They work in a folder of their own under /tmp.
+Imports LANBRowser
+
+Public Class ClassesTests
+
+    Private Shared Function NewDir(ByVal name As String) As String
+        Dim d As String = Path.Combine("/tmp", name & "_" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(Path.Combine(d, "tasks"))
+        LANBRowser.GLobals.DefDir = d & "/"
+        Return d
+    End Function
+
+    <Fact>
+    Public Sub CopyJob_CopiesFilesAndKeepsExistingOnesUnlessReplace()
+        Dim d As String = NewDir("classes_copy")
+        File.WriteAllText(Path.Combine(d, "a.txt"), "new a")
+        File.WriteAllText(Path.Combine(d, "b.txt"), "new b")
+        Directory.CreateDirectory(Path.Combine(d, "to"))
+        File.WriteAllText(Path.Combine(d, "to", "b.txt"), "old b")
+        Dim job As String = Path.Combine(d, "job.txt")
+        ' Lines as frmNewCopy.SaveIt writes them: source, device, remote name, replace, create dir, execute.
+        Dim dev As String = Environment.MachineName
+        File.WriteAllLines(job, {
+            "FILE=" & d & "/a.txt" & vbTab & dev & vbTab & d & "/to/a.txt" & vbTab & "Yes" & vbTab & "-" & vbTab & vbTab,
+            "FILE=" & d & "/b.txt" & vbTab & dev & vbTab & d & "/to/b.txt" & vbTab & "-" & vbTab & "-" & vbTab & vbTab})
+        Dim task As Integer = LANBRowser.GLobals.AddtoTaskList("Copy Files", "COPY FILES", "NORMAL")
+        Dim msgs As New System.Collections.Generic.List(Of String)
+        Dim states As New System.Collections.Generic.List(Of Integer)
+        Dim mcopy As New W32FileCopy
+        AddHandler mcopy.Statusmsg, Sub(s As String, t As Integer) msgs.Add(s)
+        AddHandler mcopy.threadStatus, Sub(s As Integer, t As Integer) states.Add(s)
+
+        Dim errors As Integer = mcopy.CopyFiles(job, task)
+
+        Assert.Equal(0, errors)
+        Assert.Equal("new a", File.ReadAllText(Path.Combine(d, "to", "a.txt")))
+        Assert.Equal("old b", File.ReadAllText(Path.Combine(d, "to", "b.txt")))
+        Assert.Contains(msgs, Function(m) m.Contains("not replaced"))
+        Assert.Equal({CInt(LANBRowser.GLobals.TaskStatuses.running), CInt(LANBRowser.GLobals.TaskStatuses.finished)}, states.ToArray())
+        Directory.Delete(d, True)
+    End Sub
+
+    <Fact>
+    Public Sub FileProps_ReportsFilesOfTheMaskInSubfolders()
+        Dim d As String = NewDir("classes_fp")
+        Directory.CreateDirectory(Path.Combine(d, "sub"))
+        File.WriteAllText(Path.Combine(d, "sub", "x.dll"), "12345")
+        File.WriteAllText(Path.Combine(d, "sub", "y.txt"), "no")
+        ' "\\tmp\<folder>" is the folder under / once Mono maps the backslashes (MONO_IOMAP=all).
+        Dim share As String = Path.GetFileName(d)
+        Dim info As LANBRowser.GLobals.FilePropertyStruct
+        info.DevicePaths = share
+        info.DeviceMask = "*.dll"
+        info.recall = True
+        Dim found As New System.Collections.Generic.List(Of String)
+        Dim fp As New FilePropsEnum
+        AddHandler fp.Finfo, Sub(server, filename, name, pn, pv, cn, fv, fd, ofn, lc, inn, dbg, fsize, created, modified, tasknum) found.Add(name & " " & fsize & " " & pn)
+        AddHandler fp.SearchSubDir, Sub(server As String, filename As String, ByRef ntinfo As LANBRowser.GLobals.FilePropertyStruct, tasknum As Integer) fp.SearchDrive(server, filename, ntinfo, tasknum)
+        fp.GetExclusions("FILEQUERY2")
+
+        fp.SearchDrive("tmp", share, info, LANBRowser.GLobals.AddtoTaskList("FileProperty Information", "FileProperties", "NORMAL"))
+
+        Assert.Equal({"x.dll 5 "}, found.ToArray())
+        Directory.Delete(d, True)
+    End Sub
+
+    <Fact>
+    Public Sub RunCommand_StartsTheProcessOnThisMachine()
+        Dim d As String = NewDir("classes_run")
+        Dim marker As String = Path.Combine(d, "started")
+        Dim run As New clsRunCmd({Environment.MachineName}, "/usr/bin/touch", marker)
+        Dim msgs As New System.Collections.Generic.List(Of String)
+        Dim done As Boolean = False
+        AddHandler run.showmsg, Sub(s As String) msgs.Add(s)
+        AddHandler run.Done, Sub() done = True
+
+        run.Runit()
+
+        Assert.True(done)
+        Assert.Single(msgs)
+        Assert.Contains("started on " & Environment.MachineName, msgs(0))
+        Dim waited As Integer = 0
+        While Not File.Exists(marker) And waited < 50
+            Threading.Thread.Sleep(100)
+            waited += 1
+        End While
+        Assert.True(File.Exists(marker))
+        Directory.Delete(d, True)
+    End Sub
+End Class
