@@ -603,4 +603,363 @@ Partial Public Class ReportFormB
         fr.Dispose()
     End Sub
 
+#Region "Report actions"
+    ''' <summary>
+    ''' Service controls of the SERVICES report. Each runs on the service of every selected row
+    ''' (device in column 0, display name in column 1), sets the row's status as W32Services
+    ''' writes it ("Started", "Paused", "" for stopped) and lists the outcome in a response window.
+    ''' </summary>
+    Private Sub StartService(ByVal sender As Object, ByVal e As System.EventArgs)
+        ServiceAction(0)
+    End Sub
+
+    Private Sub StopService(ByVal sender As Object, ByVal e As System.EventArgs)
+        ServiceAction(1)
+    End Sub
+
+    Private Sub PauseService(ByVal sender As Object, ByVal e As System.EventArgs)
+        ServiceAction(2)
+    End Sub
+
+    Private Sub ResumeService(ByVal sender As Object, ByVal e As System.EventArgs)
+        ServiceAction(3)
+    End Sub
+
+    Private Sub ServiceAction(ByVal action As Integer)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        fr = New frmResponse
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Device As String = ListView1.Items(i).Text
+            Dim Servname As String = ListView1.Items(i).SubItems(1).Text
+            Try
+                Dim SVC As ServiceController = GetSVC(Device, Servname)
+                If SVC Is Nothing Then
+                    fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " not found on " & Device & vbCrLf
+                Else
+                    Select Case action
+                        Case 0
+                            If StartServ(SVC) Then
+                                UpdateStatus(Device, Servname, "Started")
+                                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " started on " & Device & vbCrLf
+                            Else
+                                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " did not start on " & Device & vbCrLf
+                            End If
+                        Case 1
+                            If StopServ(SVC) Then
+                                UpdateStatus(Device, Servname, "")
+                                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " stopped on " & Device & vbCrLf
+                            Else
+                                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " did not stop on " & Device & vbCrLf
+                            End If
+                        Case 2
+                            SVC.Pause()
+                            ZAddtoChangelog("Service " & Device & "\" & Servname & " pause issued.")
+                            SVC.WaitForStatus(ServiceControllerStatus.Paused, TimeSpan.FromSeconds(15))
+                            UpdateStatus(Device, Servname, "Paused")
+                            fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " paused on " & Device & vbCrLf
+                        Case 3
+                            SVC.Continue()
+                            ZAddtoChangelog("Service " & Device & "\" & Servname & " continue issued.")
+                            SVC.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(15))
+                            UpdateStatus(Device, Servname, "Started")
+                            fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " resumed on " & Device & vbCrLf
+                    End Select
+                End If
+            Catch ex As Exception
+                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " on " & Device & ": " & ex.Message & vbCrLf
+                ZAddtolog("ServiceAction " & Servname & " on " & Device & ": " & ex.Message)
+            End Try
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Restarts the service of the first selected row: its dependents are stopped first, then it
+    ''' and its dependents are started again, under the wait dialog of db.
+    ''' </summary>
+    Private Sub RestartService(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        Dim Device As String = ListView1.SelectedItems(0).Text
+        Dim SVC As ServiceController = GetSVC(Device, ListView1.SelectedItems(0).SubItems(1).Text)
+        If SVC Is Nothing Then
+            MsgBox("Service " & ListView1.SelectedItems(0).SubItems(1).Text & " not found on " & Device)
+            Exit Sub
+        End If
+        Done = False
+        Cancelled = False
+        db = New swClass
+        Dim waitthread As New System.Threading.Thread(AddressOf db.StartWait)
+        waitthread.Start()
+        If StopDependentservices(SVC) AndAlso RestartDependentServices(SVC) Then
+            ZAddtoChangelog("Service " & Device & "\" & SVC.DisplayName & " restarted.")
+        End If
+        If waitthread.IsAlive Then db.CancelIT()
+    End Sub
+
+    ''' <summary>
+    ''' IIS controls of the IIS report (device column 0, site column 1, bindings column 2, type
+    ''' column 3 "WWW" or "FTP", status column 5). The state W32IISInfo reads back becomes the
+    ''' row's status.
+    ''' </summary>
+    Private Sub StartIIS(ByVal sender As Object, ByVal e As System.EventArgs)
+        IISAction(0)
+    End Sub
+
+    Private Sub StopIIS(ByVal sender As Object, ByVal e As System.EventArgs)
+        IISAction(1)
+    End Sub
+
+    Private Sub PauseIIS(ByVal sender As Object, ByVal e As System.EventArgs)
+        IISAction(2)
+    End Sub
+
+    Private Sub ContIIS(ByVal sender As Object, ByVal e As System.EventArgs)
+        IISAction(3)
+    End Sub
+
+    Private Sub IISAction(ByVal action As Integer)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        fr = New frmResponse
+        Dim iis As New W32IISInfo
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Device As String = ListView1.Items(i).Text
+            Dim Site As String = ListView1.Items(i).SubItems(1).Text
+            Dim result As String
+            If ListView1.Items(i).SubItems(3).Text.ToUpper = "FTP" Then
+                result = iis.FTPAction(Device, Site, action)
+            Else
+                result = iis.WebAction(Device, Site, action)
+            End If
+            Select Case result
+                Case "Starting", "Started", "Stopping", "Stopped", "Pausing", "Paused", "Continuing"
+                    ListView1.Items(i).SubItems(5).Text = result
+            End Select
+            fr.TextBox1.Text = fr.TextBox1.Text & Site & " on " & Device & ": " & result & vbCrLf
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Opens each selected site in the default browser (ftp:// for FTP sites). The first binding
+    ''' "address:port:host header" gives the port and, when set, the host name; otherwise the
+    ''' device name is used.
+    ''' </summary>
+    Private Sub BrowseIIS(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim host As String = ListView1.Items(i).Text
+            Dim port As String = String.Empty
+            Dim b() As String = Trim(ListView1.Items(i).SubItems(2).Text).Split(" "c)(0).Split(":"c)
+            If b.Length >= 2 AndAlso Val(b(1)) > 0 Then port = ":" & b(1)
+            If b.Length >= 3 AndAlso b(2).Length > 0 Then host = b(2)
+            Dim url As String
+            If ListView1.Items(i).SubItems(3).Text.ToUpper = "FTP" Then
+                url = "ftp://" & host & port & "/"
+            Else
+                url = "http://" & host & port & "/"
+            End If
+            Try
+                System.Diagnostics.Process.Start(url)
+            Catch ex As Exception
+                MsgBox("Error opening " & url & " " & ex.Message)
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Ends the selected sessions of the connections report (server column 0, client machine
+    ''' column 1, user column 2) through Connections.DELConnection, which takes 0 as success.
+    ''' </summary>
+    Private Sub DisconectUser(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        If MsgBox("Disconnect the selected sessions?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+        fr = New frmResponse
+        Dim conx As New Connections
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Server As String = ListView1.Items(i).Text
+            Dim Client As String = ListView1.Items(i).SubItems(1).Text
+            Dim User As String = ListView1.Items(i).SubItems(2).Text
+            Dim ierr As Integer = conx.DELConnection("\\" & Server, Client, User, True)
+            If ierr = 0 Then
+                fr.TextBox1.Text = fr.TextBox1.Text & "Session of " & User & " from " & Client & " on " & Server & " disconnected." & vbCrLf
+                ZAddtoChangelog("Session of " & User & " from " & Client & " on " & Server & " disconnected.")
+            Else
+                fr.TextBox1.Text = fr.TextBox1.Text & "Error disconnecting " & User & " from " & Server & ".  " & ErrText(ierr) & vbCrLf
+            End If
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Terminal services session controls (server column 0, session id column 2).
+    ''' </summary>
+    Private Sub DisconnectTermServ(ByVal sender As Object, ByVal e As System.EventArgs)
+        TermServAction(0, String.Empty)
+    End Sub
+
+    Private Sub LogoffTermServ(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        If MsgBox("Log off the selected sessions?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+        TermServAction(1, String.Empty)
+    End Sub
+
+    Private Sub msgTermServ(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        Dim msg As String = InputBox("Enter the message to send", "Send Message")
+        If msg Is Nothing OrElse msg.Length = 0 Then Exit Sub
+        TermServAction(2, msg)
+    End Sub
+
+    Private Sub TermServAction(ByVal action As Integer, ByVal msg As String)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        fr = New frmResponse
+        Dim wts As New WTSClass
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Server As String = ListView1.Items(i).Text
+            Dim Sessid As Integer = CInt(Val(ListView1.Items(i).SubItems(2).Text))
+            Dim ierr As Integer
+            Dim what As String
+            Select Case action
+                Case 0
+                    ierr = wts.DisConnectSession(Server, Sessid)
+                    what = "disconnected"
+                Case 1
+                    ierr = wts.LogoffSession(Server, Sessid)
+                    what = "logged off"
+                Case Else
+                    ierr = wts.SendMessage(Server, Sessid, "Message from " & GLobals.MyUserName, msg)
+                    what = "sent the message"
+            End Select
+            If ierr = 0 Then
+                fr.TextBox1.Text = fr.TextBox1.Text & "Session " & Sessid.ToString & " on " & Server & " " & what & "." & vbCrLf
+                If action < 2 Then ZAddtoChangelog("Session " & Sessid.ToString & " on " & Server & " " & what & ".")
+            Else
+                fr.TextBox1.Text = fr.TextBox1.Text & "Session " & Sessid.ToString & " on " & Server & ": " & ErrText(ierr) & vbCrLf
+            End If
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Local group membership of the LOCAL GROUPS report (group column 0, device column 1):
+    ''' the selected groups go to frmAddToGroup / frmRemfromGroup through their input file,
+    ''' one "ENTRY TAB device TAB group" line each after the "DOMAIN" line.
+    ''' </summary>
+    Private Sub Addtogroup(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        Dim f As New frmAddToGroup
+        f.GroupToAddtoINputfile = WriteGroupEntries()
+        f.ShowDialog(Me)
+        f.Dispose()
+    End Sub
+
+    Private Sub RemoveFromgroup(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        Dim f As New frmRemfromGroup
+        f.GroupToAddtoINputfile = WriteGroupEntries()
+        f.ShowDialog(Me)
+        f.Dispose()
+    End Sub
+
+    Private Function WriteGroupEntries() As String
+        Dim fname As String = System.IO.Path.GetTempFileName()
+        Dim sw As New System.IO.StreamWriter(fname)
+        sw.WriteLine("DOMAIN" & vbTab & GLobals.MyDomainName)
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            sw.WriteLine("ENTRY" & vbTab & ListView1.Items(i).SubItems(1).Text & vbTab & ListView1.Items(i).Text)
+        Next
+        sw.Close()
+        Return fname
+    End Function
+
+    ''' <summary>
+    ''' Cancels the pending shutdown of every selected device of the SHUTDOWN report.
+    ''' </summary>
+    Private Sub AbortShutdown(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        fr = New frmResponse
+        Dim sd As New zShutdown
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Device As String = ListView1.Items(i).Text
+            If sd.AbortShutdown(Device) Then
+                fr.TextBox1.Text = fr.TextBox1.Text & "Shutdown of " & Device & " aborted." & vbCrLf
+                ZAddtoChangelog("Shutdown of " & Device & " aborted.")
+            Else
+                fr.TextBox1.Text = fr.TextBox1.Text & "Unable to abort the shutdown of " & Device & ".  " & ErrText(Err.LastDllError) & vbCrLf
+            End If
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Clears the event logs of the selected rows (device column 0, log column 1), each
+    ''' device and log once.
+    ''' </summary>
+    Private Sub ClearEventlog(ByVal sender As Object, ByVal e As System.EventArgs)
+        If ListView1.SelectedItems.Count = 0 Then Exit Sub
+        If MsgBox("Warning - Clear the selected event logs- Are you sure?", MsgBoxStyle.YesNo) <> MsgBoxResult.Yes Then Exit Sub
+        fr = New frmResponse
+        Dim cleared As New Collection
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim Device As String = ListView1.Items(i).Text
+            Dim LogName As String = ListView1.Items(i).SubItems(1).Text
+            Dim key As String = (Device & "\" & LogName).ToUpper
+            If Not cleared.Contains(key) Then
+                cleared.Add(key, key)
+                Try
+                    Dim el As New EventLog(LogName, Device)
+                    el.Clear()
+                    el.Close()
+                    fr.TextBox1.Text = fr.TextBox1.Text & LogName & " log on " & Device & " cleared." & vbCrLf
+                    ZAddtoChangelog(LogName & " log on " & Device & " cleared.")
+                Catch ex As Exception
+                    fr.TextBox1.Text = fr.TextBox1.Text & "Error clearing " & LogName & " log on " & Device & ".  " & ex.Message & vbCrLf
+                End Try
+            End If
+        Next
+        fr.ShowDialog(Me)
+        fr.Dispose()
+    End Sub
+
+    ''' <summary>
+    ''' Shell properties of the files of the file reports: column 1 is the path, either a full
+    ''' UNC path or one relative to the device in column 0.
+    ''' </summary>
+    Private Sub ShowFileProps(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim FilePath As String = ListView1.Items(i).SubItems(1).Text
+            If InStr(FilePath, "\\") <> 1 Then FilePath = "\\" & ListView1.Items(i).Text & "\" & FilePath
+            PropsDLG = New ShowFilePropsDLG
+            PropsDLG.FilePath = FilePath
+            PropsDLG.ShowProperties()
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Opens the process list of each selected device of the CPU report, as LaunchProcesses does
+    ''' for the main list.
+    ''' </summary>
+    Private Sub ShowProcesses(ByVal sender As Object, ByVal e As System.EventArgs)
+        Dim i As Integer
+        For Each i In ListView1.SelectedIndices
+            Dim lc As New LaunchProcesses(ListView1.Items(i).Text)
+            Dim nt As New System.Threading.Thread(AddressOf lc.Startit)
+            nt.Start()
+        Next
+    End Sub
+#End Region
+
 End Class

@@ -36,6 +36,15 @@ Public Class WTSClass
 
         End Function
 
+    <DllImport("wtsapi32.dll", SetLastError:=True)> _
+        Private Shared Function WTSLogoffSession(ByVal hServer As Integer, ByVal SessionId As Integer, ByVal bWait As Boolean) As Integer
+        End Function
+
+    <DllImport("wtsapi32.dll", SetLastError:=True, CharSet:=CharSet.Unicode, EntryPoint:="WTSSendMessageW")> _
+        Private Shared Function WTSSendMessage(ByVal hServer As Integer, ByVal SessionId As Integer, ByVal pTitle As String, ByVal TitleLength As Integer, _
+        ByVal pMessage As String, ByVal MessageLength As Integer, ByVal Style As Integer, ByVal Timeout As Integer, ByRef pResponse As Integer, ByVal bWait As Boolean) As Integer
+        End Function
+
     Private Declare Function WTSDisconnectSessionO Lib "wtsapi32" (ByRef hServer As Integer, ByVal SessionId As Integer, ByVal bWait As Boolean) As Boolean
 
 
@@ -87,6 +96,42 @@ Public Class WTSClass
     ''' is raised after the server is opened. A zero or negative handle skips the disconnect and
     ''' returns 0.
     ''' </summary>
+    ''' <summary>
+    ''' Logs the session off; returns 0 on success, otherwise the Win32 error code (2 on an
+    ''' exception), as DisConnectSession does.
+    ''' </summary>
+    Public Function LogoffSession(ByVal Server As String, ByVal Sessionid As Integer) As Integer
+        Try
+            Dim winServer As Integer = WTSOpenServer(Server)
+            If winServer <= 0 Then Return Marshal.GetLastWin32Error()
+            Dim LastError As Integer = 0
+            If WTSLogoffSession(winServer, Sessionid, True) = 0 Then LastError = Marshal.GetLastWin32Error()
+            WTSCloseServer(winServer)
+            Return LastError
+        Catch ex As Exception
+            Return 2
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Shows a message box (OK only) in the session without waiting for the answer; returns 0 on
+    ''' success, otherwise the Win32 error code (2 on an exception).
+    ''' </summary>
+    Public Function SendMessage(ByVal Server As String, ByVal Sessionid As Integer, ByVal Title As String, ByVal Msg As String) As Integer
+        Try
+            Dim winServer As Integer = WTSOpenServer(Server)
+            If winServer <= 0 Then Return Marshal.GetLastWin32Error()
+            Dim LastError As Integer = 0
+            Dim response As Integer
+            ' Lengths are in bytes; the strings go as UTF-16, two bytes per character.
+            If WTSSendMessage(winServer, Sessionid, Title, Title.Length * 2, Msg, Msg.Length * 2, 0, 0, response, False) = 0 Then LastError = Marshal.GetLastWin32Error()
+            WTSCloseServer(winServer)
+            Return LastError
+        Catch ex As Exception
+            Return 2
+        End Try
+    End Function
+
     Public Function DisConnectSession(Server As String, Sessionid As Integer) As Integer
         Dim winServer As Integer, Result As Integer, LastError As Integer
 
