@@ -2,8 +2,7 @@ Option Strict Off
 Option Explicit On 
 
 Imports System.IO
-Imports LANBSharedMain.Globals
-Imports LANBSharedMain.DisplayInf
+Imports LANBRowser.GLobals
 Imports System.Management
 Imports Microsoft.Win32
 Partial Public Class Form1
