@@ -476,13 +476,13 @@ Partial Public Class ReportFormB
         End Try
     End Sub
     ''' <summary>
-    ''' Creates a new DBICMP on each call and returns the result of get_resolveip unchanged.
+    ''' Creates a new DBICMP on each call and returns the result of its resolveip property unchanged.
     ''' </summary>
     Private Function ResolveIP(ByVal Devname As String) As String
         Dim DBID = New DBICMP
         Dim ipadds As String
 
-        ipadds = DBID.get_resolveip(Devname)
+        ipadds = DBID.resolveip(Devname)
         DBID = Nothing
         Return ipadds
     End Function
