@@ -107,7 +107,7 @@ Partial Public Class Form1
         LocUser_Ent()
     End Sub
 
-    Private Sub Remtime_SHowData(ByVal Server As String, ByVal GMTTIme As String, ByVal LocalTime As String, ByVal tasknumber As Integer)
+    Private Sub Remtime_SHowData(ByVal Server As String, ByVal GMTTIme As String, ByVal LocalTime As String, ByVal tasknumber As Integer) Handles Remtime.SHowData
         'use file because it crashed if done directly
         Dim tstr As Object
         'check searchassumes much
@@ -191,7 +191,7 @@ Partial Public Class Form1
         s.Close()
 
     End Sub
-    Private Sub atjobs_SHowData(ByVal Device As String, ByVal commnd As String, ByVal daysofmonth As String, ByVal daysofweek As String, ByVal flags As String, ByVal jobid As Integer, ByVal jobtime As String, ByVal tasknumber As Integer)
+    Private Sub atjobs_SHowData(ByVal Device As String, ByVal commnd As String, ByVal daysofmonth As String, ByVal daysofweek As String, ByVal flags As String, ByVal jobid As Integer, ByVal jobtime As String, ByVal tasknumber As Integer) Handles atjobs.SHowData
         'use file because it crashed if done directly
         Dim tstr As Object
         'check searchassumes much
@@ -505,7 +505,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub procs_ProcessString(ByVal Devn As String, ByVal procname As String, ByVal pid As String, ByVal Cpupcnt As Object, ByVal CpuTime As String, ByVal MemUsg As String, ByVal pMemusg As String, ByVal baseprio As String, ByVal mytask As Integer)
+    Private Sub procs_ProcessString(ByVal Devn As String, ByVal procname As String, ByVal pid As String, ByVal Cpupcnt As Object, ByVal CpuTime As String, ByVal MemUsg As String, ByVal pMemusg As String, ByVal baseprio As String, ByVal mytask As Integer) Handles Procs.ProcessString
         ' With Option Strict Off, Cpupcnt is converted implicitly to a String when the array is
         ' built.
         Dim mydata() As String = {Devn, procname, pid, Cpupcnt, CpuTime, MemUsg, pMemusg, baseprio}

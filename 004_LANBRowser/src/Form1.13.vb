@@ -480,7 +480,7 @@ Partial Public Class Form1
     ''' Filename, UserID. Rows rejected by the task's stored search parameters are skipped. When no
     ''' parameters are stored, every row is written.
     ''' </summary>
-    Private Sub opf_ShowOpenFIles(ByVal device As String, ByVal FileID As String, ByVal Filename As String, ByVal UserID As String, ByVal Tasknum As Integer)
+    Private Sub opf_ShowOpenFIles(ByVal device As String, ByVal FileID As String, ByVal Filename As String, ByVal UserID As String, ByVal Tasknum As Integer) Handles OPF.ShowOpenFIles
         Dim cpar As GLobals.SearchParameters
         Dim mess(3) As String
         mess(0) = device

@@ -313,7 +313,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub W32FileProps_Finfo(ByVal server As String, ByVal Filename As String, ByVal name As String, ByVal productname As String, ByVal productversion As String, ByVal companyname As String, ByVal fileversion As String, ByVal Filedescription As String, ByVal originalfilename As String, ByVal legalCopyRight As String, ByVal internalname As String, ByVal isdebug As String, ByVal fsize As String, ByVal created As String, ByVal modified As String, ByVal tasknum As Integer)
+    Private Sub W32FileProps_Finfo(ByVal server As String, ByVal Filename As String, ByVal name As String, ByVal productname As String, ByVal productversion As String, ByVal companyname As String, ByVal fileversion As String, ByVal Filedescription As String, ByVal originalfilename As String, ByVal legalCopyRight As String, ByVal internalname As String, ByVal isdebug As String, ByVal fsize As String, ByVal created As String, ByVal modified As String, ByVal tasknum As Integer) Handles W32Fileprops.Finfo
         ' Strips "\\", the server name and the next "\" from the path. Example: server "SRV1" and
         ' "\\SRV1\c$\x\a.dll" start at character 8, giving "c$\x\a.dll". This assumes the server
         ' argument has no leading backslashes.
@@ -351,7 +351,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub W32FileProps_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As FilePropertyStruct, ByVal mytasknumber As Integer)
+    Private Sub W32FileProps_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As FilePropertyStruct, ByVal mytasknumber As Integer) Handles W32Fileprops.SearchSubDir
         W32Fileprops.SearchDrive(servername, filename, ntinfo, mytasknumber)
     End Sub
 #Region "FileContents"

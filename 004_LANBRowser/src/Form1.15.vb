@@ -441,7 +441,7 @@ Partial Public Class Form1
     Private Sub term_serv_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
     
-    Private Sub wts_userinfo_showdata(ByVal SourceMachine As String, ByVal host As String, ByVal Sessid As String, ByVal state As String, ByVal user As String, ByVal domain As String, ByVal c As String, ByVal d As String, ByVal MyNumber As Integer)
+    Private Sub wts_userinfo_showdata(ByVal SourceMachine As String, ByVal host As String, ByVal Sessid As String, ByVal state As String, ByVal user As String, ByVal domain As String, ByVal c As String, ByVal d As String, ByVal MyNumber As Integer) Handles WTS_UserInfo.showdata
         Dim SearchStuff As SearchParameters
         ' SearchOk sees the fields in this order: source machine, host, session, state, user,
         ' domain, then c and d. The log line uses the same order.
@@ -469,7 +469,7 @@ Partial Public Class Form1
         wrt.WriteLine(mstring)
         wrt.Close()
     End Sub
-    Private Sub wtts_ShowData(ByVal SourceMachine As String, ByVal Sessid As String, ByVal Machine As String, ByVal State As String, ByVal Mynumber As Integer)
+    Private Sub wtts_ShowData(ByVal SourceMachine As String, ByVal Sessid As String, ByVal Machine As String, ByVal State As String, ByVal Mynumber As Integer) Handles wtts.ShowData
         Dim value1() As String = {SourceMachine, Sessid, Machine, State}
         WTS_UserInfo = New WTS
         WTS_UserInfo.EnumerateWTSSessionInfo(SourceMachine, State, Machine, Sessid, Mynumber)
@@ -484,7 +484,7 @@ Partial Public Class Form1
     End Sub
     Private WithEvents servs As WTS
     Private WithEvents wtts As WTSClass
-    Private Sub servs_showservs(ByVal name As String, ByVal MyNumber As Integer)
+    Private Sub servs_showservs(ByVal name As String, ByVal MyNumber As Integer) Handles servs.showservs
         wtts = New WTSClass
         wtts.GetWTSSessions2(name, MyNumber)
     End Sub
@@ -612,7 +612,7 @@ Partial Public Class Form1
     Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
         Schedule_Job()
     End Sub
-    Private Sub atjobs_s_ShowDatab(ByVal output As String, ByVal tasknumber As Integer)
+    Private Sub atjobs_s_ShowDatab(ByVal output As String, ByVal tasknumber As Integer) Handles atjobs_S.ShowDatab
         Dim sdf As Object = GetTaskLogFile(tasknumber)
         Dim fl As FileStream
         Try

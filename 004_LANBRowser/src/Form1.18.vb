@@ -433,11 +433,21 @@ Partial Public Class Form1
         copythread.Start()
     End Sub
 
-    Private Sub Mcopy_threadStatus(ByVal s As Integer, ByVal taskid As Integer)
+    ''' <summary>
+    ''' frmNewCopy's Start: the job file it saved goes to MCOPY on its own thread, as a new task.
+    ''' </summary>
+    Private Sub Fcopy_StartCopy(ByVal Fname As String) Handles Fcopy.StartCopy
+        Dim taskid As Integer = AddtoTaskListLocal("Copy Files", "COPY FILES")
+        MCOPY = New W32FileCopy
+        Dim copythread As New System.Threading.Thread(Sub() MCOPY.CopyFiles(Fname, taskid))
+        copythread.Start()
+    End Sub
+
+    Private Sub Mcopy_threadStatus(ByVal s As Integer, ByVal taskid As Integer) Handles MCOPY.threadStatus
         GLobals.SetTaskStatus(taskid, s)
     End Sub
 
-    Private Sub Mcopy_Statusmsg(ByVal s As String, ByVal taskid As Integer)
+    Private Sub Mcopy_Statusmsg(ByVal s As String, ByVal taskid As Integer) Handles MCOPY.Statusmsg
         GLobals.AddTaskinfo(taskid, s)
 
         Dim FS As IO.FileStream

@@ -476,7 +476,7 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub Evl_SendEventLog(ByVal Device As String, ByVal Eventlogtype As String, ByVal Status As String, ByVal zdate As String, ByVal ztime As String, ByVal zsource As String, ByVal Cat As String, ByVal EventID As String, ByVal comp As String, ByVal zUser As String, ByVal ztext As String, ByVal tasknumber As Integer)
+    Private Sub Evl_SendEventLog(ByVal Device As String, ByVal Eventlogtype As String, ByVal Status As String, ByVal zdate As String, ByVal ztime As String, ByVal zsource As String, ByVal Cat As String, ByVal EventID As String, ByVal comp As String, ByVal zUser As String, ByVal ztext As String, ByVal tasknumber As Integer) Handles evl.SendEventLog
 
         Dim ztextrpl As String
         ' Tabs and CR LF pairs in the message become spaces so each event stays one tab-separated
