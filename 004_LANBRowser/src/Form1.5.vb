@@ -481,7 +481,12 @@ Partial Public Class Form1
             Else
                 ccl.AddTxtToThread1("Searching " & dom)
                 Dim netenum As New CNetEnum
-                Dim count As Integer = netenum.DEVICES(dom, GLobals.ShowServers, GLobals.ShowWorkstations, GLobals.ShowWindows)
+                Dim count As Integer = 0
+                Try
+                    count = netenum.DEVICES(dom, GLobals.ShowServers, GLobals.ShowWorkstations, GLobals.ShowWindows)
+                Catch ex As Exception
+                    GLobals.ZAddtolog("DiscoverDevices: unable to enumerate " & dom & ". " & ex.Message)
+                End Try
                 For i As Integer = 0 To count - 1
                     If GLobals.CancelUp = False Then Exit For
                     Try
