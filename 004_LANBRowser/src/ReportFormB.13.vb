@@ -691,6 +691,7 @@ Partial Public Class ReportFormB
         Cancelled = False
         db = New swClass
         Dim waitthread As New System.Threading.Thread(AddressOf db.StartWait)
+        waitthread.SetApartmentState(System.Threading.ApartmentState.STA)
         waitthread.Start()
         If StopDependentservices(SVC) AndAlso RestartDependentServices(SVC) Then
             ZAddtoChangelog("Service " & Device & "\" & SVC.DisplayName & " restarted.")
