@@ -64,6 +64,28 @@ Public Class DwEvents
         Me.Hide()
     End Sub
 
+    Private Sub MenuItem2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem2.Click
+        ' Saves the event records as CSV, one line per record with all of its columns.
+        Dim saveFile1 As New SaveFileDialog()
+        saveFile1.DefaultExt = ".CSV"
+        saveFile1.Filter = "Comma separated(*.csv)|*.csv|All files(*.*)|*.*"
+        If (saveFile1.ShowDialog(Me) = DialogResult.OK) Then
+            Try
+                Dim strm As New IO.StreamWriter(saveFile1.FileName)
+                For i As Integer = 0 To lvEvents.Items.Count - 1
+                    Dim fields(lvEvents.Items(i).SubItems.Count - 1) As String
+                    For c As Integer = 0 To fields.Length - 1
+                        fields(c) = lvEvents.Items(i).SubItems(c).Text
+                    Next
+                    strm.WriteLine(String.Join(",", fields))
+                Next
+                strm.Close()
+            Catch ex As Exception
+                MsgBox("Error saving file " & ex.Message)
+            End Try
+        End If
+    End Sub
+
     Private Sub events_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles events_help.Click
         Help.ShowHelp(Me, DWMain.Helpfile, "dweventlog.htm")
 

@@ -10,7 +10,7 @@ Public Class dwAbout
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        lbVersion.Text = "Version " & Application.ProductVersion
+        lbVersion.Text = "Version " & My.Application.Info.Version.ToString
         lbMachine.Text = "Running on " & DWMain.ThisMachine
     End Sub
 

@@ -99,14 +99,14 @@ Partial Class frmToolEdit
         Me.Label5.Font = New System.Drawing.Font("Microsoft Sans Serif", 9.0!, System.Drawing.FontStyle.Bold, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.Label5.Location = New System.Drawing.Point(16, 168)
         Me.Label5.Name = "Label5"
-        Me.Label5.Size = New System.Drawing.Size(480, 16)
+        Me.Label5.Size = New System.Drawing.Size(480, 24)
         Me.Label5.TabIndex = 8
-        Me.Label5.Text = "Enter $IPADDRESS to pass the fifth column of the entry to the command"
+        Me.Label5.Text = "Enter $IPADDRESS to pass the entry's Param1 to the command"
         '
         'frmToolEdit
         '
         Me.AutoScaleBaseSize = New System.Drawing.Size(5, 13)
-        Me.ClientSize = New System.Drawing.Size(506, 201)
+        Me.ClientSize = New System.Drawing.Size(506, 217)
         Me.ControlBox = False
         Me.Controls.Add(Me.Label5)
         Me.Controls.Add(Me.Label4)
