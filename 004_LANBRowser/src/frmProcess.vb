@@ -23,7 +23,9 @@ Public Class frmProcess
         If Dev Is Nothing Then Dev = String.Empty
         If Dev.StartsWith("\\") Then Dev = Mid(Dev, 3)
         Me.Text = "Processes on " & Dev
-        Me.Show()
+    End Sub
+
+    Private Sub frmProcess_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         RefreshList()
     End Sub
 

@@ -27,8 +27,10 @@ Public Class selSearch
     ''' </summary>
     Public Event Showdata(ByVal name As String, ByVal loc As String, ByVal otype As String, ByVal rdata As String)
 
-    Private Sub selSearch_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        Me.Show()
+    ''' <summary>
+    ''' The search runs once the window is up, so the user sees it working.
+    ''' </summary>
+    Private Sub selSearch_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Shown
         Me.Cursor = Cursors.WaitCursor
         Label1.Text = "Searching for " & SearchFor & "*"
         Application.DoEvents()
