@@ -1,15 +1,15 @@
 ' Tests of LANBRowser's worker classes whose work runs here: the copy job (W32FileCopy, as Form1's
 ' SubmitCopyJob and frmNewCopy hand it a job file), the file properties search (FilePropsEnum, with
 ' Form1's way of searching each subfolder it reports) and the local process start (WProcessLocal,
-' through clsRunCmd as "Run a command" uses it). They work in a folder of their own under /tmp.
+' through clsRunCmd as "Run a command" uses it). They work in a folder of their own under /tmp and
+' leave DefDir alone (other test classes set it).
 Imports LANBRowser
 
 Public Class ClassesTests
 
     Private Shared Function NewDir(ByVal name As String) As String
         Dim d As String = Path.Combine("/tmp", name & "_" & Guid.NewGuid.ToString("N").Substring(0, 8))
-        Directory.CreateDirectory(Path.Combine(d, "tasks"))
-        LANBRowser.GLobals.DefDir = d & "/"
+        Directory.CreateDirectory(d)
         Return d
     End Function
 
