@@ -45,10 +45,17 @@ Public Class WTS
         If Len(hservname) = 0 Then hservname = Nothing
 
         ' Reserved must be 0 and Version must be 1 for this API.
-        If WTSEnumerateServers(hservname, 0, 1, ppdata, count) = 0 Then
-            Throw New Exception(String.Format("WTSEnumerateServers error. Error Code: {0}.", _
-                Marshal.GetLastWin32Error()))
-        End If
+        ' A failure is noted in the task (the job thread must not end on it).
+        Try
+            If WTSEnumerateServers(hservname, 0, 1, ppdata, count) = 0 Then
+                GLobals.AddTaskinfo(MyNumber, String.Format("WTSEnumerateServers error on {0}. Error Code: {1}.", _
+                    Host, Marshal.GetLastWin32Error()))
+                Exit Sub
+            End If
+        Catch ex As Exception
+            GLobals.AddTaskinfo(MyNumber, "WTSEnumerateServers error on " & Host & ". " & ex.Message)
+            Exit Sub
+        End Try
         ' Each WTS_SERVER_INFO holds one pointer to the server name.
         For i = 0 To count - 1
             Dim namePtr As IntPtr = Marshal.ReadIntPtr(ppdata, i * IntPtr.Size)
@@ -62,10 +69,16 @@ Public Class WTS
     ''' showdata with the session's station name (Machine) and state.
     ''' </summary>
     Public Overloads Sub EnumerateWTSSessionInfo(ByVal Host As String, ByVal State As String, ByVal Machine As String, ByVal Sessid As String, ByVal MyNumber As Integer)
-        Dim hServer As IntPtr = WTSOpenServer(Host)
+        Dim hServer As IntPtr
+        Try
+            hServer = WTSOpenServer(Host)
+        Catch ex As Exception
+            RaiseEvent showdata(Host, "ERROR " & ex.Message, Sessid, State, "", "", "", "", MyNumber)
+            Exit Sub
+        End Try
         If hServer = IntPtr.Zero Then
-            Throw New Exception(String.Format("WTSOpenServer error. Error Code: {0}.", _
-                Marshal.GetLastWin32Error()))
+            RaiseEvent showdata(Host, "ERROR " & Marshal.GetLastWin32Error().ToString, Sessid, State, "", "", "", "", MyNumber)
+            Exit Sub
         End If
         Dim sid As Integer = CInt(Val(Sessid))
         Dim user As String = QuerySessionString(hServer, sid, WTSUserName)
