@@ -201,6 +201,7 @@ Friend Class DWDeviceList
             Dim fi As New System.IO.FileInfo(FN)
             If fi.Length = 0 Then
                 DWGMod.Zaddtolog("LoadEntries:" & FN & " is empty")
+                sr.Close()
                 Exit Sub
             End If
 

@@ -558,7 +558,10 @@ againX:
             EmailSend.emailto = dw.mailuser
             EmailSend.SMTPServer = MailStuff._mMailServer
             Zaddtolog("Sending email notification to " & dw.mailuser & " for node " & dw.node)
-            EmailSend.SendStuff()
+            ' As in Form1: the mail goes out on its own thread, so a slow mail server holds up no
+            ' check.
+            Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
+            thr.Start()
         End If
     End Sub
 
