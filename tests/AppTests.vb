@@ -1,0 +1,340 @@
+' Tests of DevWatchApp's console (Form1) as DWMain.main opens it: the entry list loaded from DEFDir and
+' saved, checks run from the Devices and Timer menus with their alert rows and mail, the server that
+' answers LANBrowser on 127.0.0.1:13000 and its restart, the notification menus and My Tools.
+' Each test works in a folder of its own under /tmp; the SMTP server on 127.0.0.1:25 is the test's own.
+Imports System.Net
+Imports System.Net.Sockets
+Imports System.Reflection
+Imports System.Text
+Imports System.Threading
+Imports System.Windows.Forms
+Imports DevWatchApp
+
+<Collection("DevWatch settings and port 13000")>
+Public Class AppTests
+
+    Private Shared Function NewDir() As String
+        Dim d As String = Path.Combine("/tmp", "apptests_" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(d)
+        Return d & "/"
+    End Function
+
+    ''' <summary>A DWMain.ini line: node, service, active, param1..3, description, popup, send, mail, action, interval, start, end, days.</summary>
+    Private Shared Function Entry(ByVal node As String, ByVal service As String, ByVal p1 As String, Optional ByVal mail As String = "-", Optional ByVal interval As String = "000030") As String
+        Return String.Join(vbTab, {node, service, "Y", p1, "", "", "-", "N", "-", mail, "-", interval, "", "", "SUNMONTUEWEDTHUFRISAT"})
+    End Function
+
+    ''' <summary>
+    ''' Opens the console as DWMain.main does once the settings are read: DEFDir holds DWMain.ini.
+    ''' </summary>
+    Private Shared Function OpenConsole(ByVal defdir As String, ByVal ParamArray lines() As String) As Form1
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(DWMain.RegPath).Close()
+        File.WriteAllLines(defdir & "DWMain.ini", lines)
+        DWMain.DEFDir = defdir
+        DevWatchSvc.DWGMod.DEFDir = defdir
+        DWMain.ThisMachine = Environment.MachineName
+        DWGMod.MyLogfile = defdir & "Devwatch20.log"
+        DWMain.UsingCommandLIne = False
+        DWMain.Entries = Nothing
+        Dim f As New Form1
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Shared Sub Click(ByVal f As Form, ByVal item As String)
+        CType(f.GetType().GetProperty(item, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MenuItem).PerformClick()
+    End Sub
+
+    Private Shared Sub SelectRows(ByVal f As Form1, ByVal ParamArray rows() As Integer)
+        For Each it As ListViewItem In f.ListView1.Items
+            it.Selected = rows.Contains(it.Index)
+        Next
+    End Sub
+
+    Private Shared Sub Pump(ByVal ms As Integer)
+        Dim till As Date = Now.AddMilliseconds(ms)
+        While Now < till
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+    End Sub
+
+    ''' <summary>
+    ''' One message to the console's server, as LANBrowser sends it; the form keeps pumping meanwhile.
+    ''' Returns what came back within the wait (the server answers once its handler has queued a reply).
+    ''' </summary>
+    Private Shared Function Send(ByVal msg As String) As String
+        Dim reply As New StringBuilder
+        Dim io As New Thread(Sub()
+                                 Try
+                                     Using c As New TcpClient("127.0.0.1", 13000)
+                                         Dim s As NetworkStream = c.GetStream()
+                                         Dim b() As Byte = Encoding.ASCII.GetBytes(msg)
+                                         s.Write(b, 0, b.Length)
+                                         s.ReadTimeout = 3000
+                                         Dim buf(4095) As Byte
+                                         Dim n As Integer = s.Read(buf, 0, buf.Length)
+                                         While n > 0
+                                             SyncLock reply
+                                                 reply.Append(Encoding.ASCII.GetString(buf, 0, n))
+                                             End SyncLock
+                                             n = s.Read(buf, 0, buf.Length)
+                                         End While
+                                     End Using
+                                 Catch ex As Exception
+                                 End Try
+                             End Sub)
+        io.Start()
+        While io.IsAlive
+            Application.DoEvents()
+            Thread.Sleep(20)
+        End While
+        Return reply.ToString()
+    End Function
+
+    Private Shared Sub WaitForServer()
+        For i As Integer = 1 To 100
+            Try
+                Using c As New TcpClient("127.0.0.1", 13000)
+                End Using
+                Pump(300)
+                Exit Sub
+            Catch ex As SocketException
+                Pump(100)
+            End Try
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Answers the next prompt (InputBox or MsgBox) of the program: types the text, if any, and presses its Ok/Yes button.
+    ''' </summary>
+    Private Shared Function Answer(ByVal text As String) As System.Windows.Forms.Timer
+        Dim t As New System.Windows.Forms.Timer()
+        t.Interval = 150
+        AddHandler t.Tick, Sub()
+                               For Each f As Form In Application.OpenForms
+                                   If TypeOf f Is Form1 OrElse f.GetType().Name = "frmPopup" OrElse Not f.Modal Then Continue For
+                                   For Each c As Control In f.Controls
+                                       If TypeOf c Is TextBox AndAlso text IsNot Nothing Then c.Text = text
+                                   Next
+                                   For Each c As Control In f.Controls
+                                       If TypeOf c Is Button AndAlso (c.Text.Replace("&", "").ToUpper = "OK" OrElse c.Text.Replace("&", "").ToUpper = "YES") Then
+                                           CType(c, Button).PerformClick()
+                                           Exit Sub
+                                       End If
+                                   Next
+                               Next
+                           End Sub
+        t.Start()
+        Return t
+    End Function
+
+    <Fact>
+    Public Sub EntryList_IsLoadedAtStartAndSavedBack()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"), Entry("host2", "PORTSCANTCP", "8080"))
+        Try
+            Assert.Equal(2, f.ListView1.Items.Count)
+            Assert.Equal("host2", f.ListView1.Items(1).Text)
+            Assert.Equal("PORTSCANTCP", f.ListView1.Items(1).SubItems(1).Text)
+
+            DWMain.CurrentDefault = d & "saved.ini"
+            Click(f, "Save_file")
+            Dim back() As DWGMod.DWEntries = Nothing
+            Assert.Equal("Ok", New DWDeviceList().LoadEntryList(d & "saved.ini", back))
+            Assert.Equal({"host1", "host2"}, back.Select(Function(x) x.node).ToArray())
+            Assert.Equal({"30", "8080"}, back.Select(Function(x) x.param1).ToArray())
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub PortCheck_FailsWithAlertRowAndMail_ThenRecovers()
+        Dim d As String = NewDir()
+        Dim port As Integer = 18913
+        DWGMod.MailStuff._mMailServer = "127.0.0.1"
+        DWGMod.MailStuff._mEmailAccount = "devwatch@example.org"
+        Dim smtp As New TcpListener(IPAddress.Loopback, 25)
+        smtp.Start()
+        Dim mail As New StringBuilder
+        Dim smtpThread As New Thread(Sub() SmtpSession(smtp, mail))
+        smtpThread.IsBackground = True
+        smtpThread.Start()
+        Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", port.ToString, "ops@example.org"))
+        Dim svc As TcpListener = Nothing
+        Try
+            SelectRows(f, 0)
+            Click(f, "runselectedEntries_devices")
+            Assert.Equal("closed", f.ListView1.Items(0).SubItems(2).Text)
+            Assert.Equal(1, f.lvAlerts.Items.Count)
+            Assert.Equal("Port " & port & " on 127.0.0.1 is not open", f.lvAlerts.Items(0).SubItems(4).Text)
+            Assert.True(DWMain.Entries(0).CurrentlyAlerted)
+            Dim till As Date = Now.AddSeconds(10)
+            While smtpThread.IsAlive And Now < till
+                Pump(50)
+            End While
+            Assert.Contains("RCPT TO:<ops@example.org>", mail.ToString())
+            Assert.Contains("Port " & port & " on 127.0.0.1 is not open", mail.ToString())
+
+            svc = New TcpListener(IPAddress.Loopback, port)
+            svc.Start()
+            Click(f, "runselectedEntries_devices")
+            Assert.Equal("Open", f.ListView1.Items(0).SubItems(2).Text)
+            Assert.Equal(0, f.lvAlerts.Items.Count)
+        Finally
+            If svc IsNot Nothing Then svc.Stop()
+            smtp.Stop()
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Timer_ChecksAnEntryWhenItsIntervalRunsOut()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", "18914", interval:="000001"))
+        Try
+            Click(f, "start_timer")
+            Pump(2500)
+            Click(f, "Stop_Timer")
+            Assert.Equal("closed", f.ListView1.Items(0).SubItems(2).Text)
+            Assert.Equal(1, f.lvAlerts.Items.Count)
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Server_AnswersAddEntryAndRequestEntries()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"))
+        Try
+            WaitForServer()
+            Dim fields As String = String.Join(vbTab, {"host2", "PORTSCANTCP", "Y", "8080", "", "", "Web", "N", "-", "-", "-", "000100", "", "", "MONTUE"})
+            Assert.Equal("ADDENTRY:Ok" & Chr(27), Send("ADDENTRY:" & vbTab & fields))
+            Assert.Equal(2, f.ListView1.Items.Count)
+            Assert.StartsWith("Duplicate entry for host2/PORTSCANTCP/8080", Send("ADDENTRY:" & vbTab & fields))
+
+            Dim reply As String = Send("REQUESTENTRIES:")
+            Assert.StartsWith("REQUESTENTRIES:" & d & "~tmp", reply)
+            Dim lines() As String = File.ReadAllLines(reply.Substring(15).TrimEnd(Chr(27)))
+            Assert.Equal(2, lines.Length)
+            Assert.Equal(20, lines(1).Split(CChar(vbTab)).Length)
+            Assert.StartsWith("host2" & vbTab & "PORTSCANTCP" & vbTab, lines(1))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Server_StartsAgainAfterACommandFails()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d)
+        Try
+            WaitForServer()
+            ' A MODENTRY without its fields makes the handler throw: the server thread ends and restarts.
+            Send("MODENTRY:")
+            WaitForServer()
+            Dim fields As String = String.Join(vbTab, {"host3", "PING", "Y", "30", "30", "", "-", "N", "-", "-", "-", "000100", "", "", "MON"})
+            Assert.Equal("ADDENTRY:Ok" & Chr(27), Send("ADDENTRY:" & vbTab & fields))
+            Assert.Contains("Restarting Server Thread", f.ListBox1.Items.Cast(Of String))
+        Finally
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub NotificationAndDescriptionMenus_ChangeEverySelectedEntry()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"), Entry("host2", "PING", "30"), Entry("host3", "PING", "30"))
+        Dim t As System.Windows.Forms.Timer = Nothing
+        Try
+            Dim desc1 As String = DWMain.Entries(1).Description
+            SelectRows(f, 0, 2)
+            t = Answer("ops@example.org")
+            Click(f, "setemail")
+            Click(f, "setDesc")
+            Click(f, "setpopup")
+            t.Stop()
+            Assert.Equal({"ops@example.org", "", "ops@example.org"}, DWMain.Entries.Select(Function(x) x.mailuser).ToArray())
+            Assert.Equal({"ops@example.org", desc1, "ops@example.org"}, DWMain.Entries.Select(Function(x) x.Description).ToArray())
+            Assert.Equal({True, False, True}, DWMain.Entries.Select(Function(x) x.popup).ToArray())
+            Assert.Equal("ops@example.org", f.ListView1.Items(2).SubItems(11).Text)
+        Finally
+            If t IsNot Nothing Then t.Dispose()
+            f.Close()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub MyTools_AddedToolIsSavedAndOnTheMenu()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d)
+        Dim tools As New frmMyTools
+        Dim t As New System.Windows.Forms.Timer()
+        t.Interval = 150
+        AddHandler t.Tick, Sub()
+                               For Each o As Form In Application.OpenForms
+                                   If TypeOf o Is frmToolEdit Then
+                                       CType(o, frmToolEdit).tbname.Text = "Lister"
+                                       CType(o, frmToolEdit).tbcmd.Text = "ls $DEVICE"
+                                       CType(o, frmToolEdit).bnok.PerformClick()
+                                       Exit Sub
+                                   End If
+                               Next
+                           End Sub
+        Try
+            tools.Show()
+            t.Start()
+            tools.bnAdd.PerformClick()
+            t.Stop()
+            Assert.Equal({"NAME=Lister" & vbTab & "CMD=ls $DEVICE"}, File.ReadAllLines(d & "DWTools.ini"))
+            f.GetToolsList()
+            Dim menu As MenuItem = CType(GetType(Form1).GetProperty("MyTools", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MenuItem)
+            Assert.Equal({"&Manage my tools", "Lister"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToArray())
+        Finally
+            t.Dispose()
+            tools.Close()
+            f.Close()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' A one-message SMTP server: answers each command and keeps what the client sent.
+    ''' </summary>
+    Private Shared Sub SmtpSession(ByVal l As TcpListener, ByVal mail As StringBuilder)
+        Try
+            Using c As TcpClient = l.AcceptTcpClient()
+                Dim r As New StreamReader(c.GetStream())
+                Dim w As New StreamWriter(c.GetStream())
+                w.NewLine = vbCrLf
+                w.AutoFlush = True
+                w.WriteLine("220 localhost")
+                Dim indata As Boolean = False
+                Dim line As String = r.ReadLine()
+                While line IsNot Nothing
+                    SyncLock mail
+                        mail.AppendLine(line)
+                    End SyncLock
+                    If indata Then
+                        If line = "." Then
+                            indata = False
+                            w.WriteLine("250 queued")
+                        End If
+                    ElseIf line.ToUpper.StartsWith("DATA") Then
+                        indata = True
+                        w.WriteLine("354 go ahead")
+                    ElseIf line.ToUpper.StartsWith("QUIT") Then
+                        w.WriteLine("221 bye")
+                        Exit While
+                    Else
+                        w.WriteLine("250 ok")
+                    End If
+                    line = r.ReadLine()
+                End While
+            End Using
+        Catch ex As Exception
+        End Try
+    End Sub
+End Class
