@@ -1,0 +1,199 @@
+' Tests of the LANBRowser dialogs that hold logic, opened as their callers open them: the device
+' picker of the file compare window, the permission password change of the settings window, the
+' account search picker, the entry correction dialog, the column chooser and the splash that
+' LANBmain.main waits on. Modal dialogs are answered by a Driver that acts on them from
+' Application.Idle, which the dialogs' own message loops raise.
+Imports System.Collections.Generic
+Imports System.Linq
+Imports System.Windows.Forms
+Imports LANBRowser
+
+Public Class FormsTests
+
+    ''' <summary>
+    ''' Runs each step on the first open, visible form whose type name matches, in order. A step may
+    ''' open a nested dialog (a message box); the next step then answers it from that dialog's loop,
+    ''' but only on a form that the running step did not already have before it.
+    ''' </summary>
+    Private Class Driver
+        Private ReadOnly Steps As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
+        Private ReadOnly Running As New Stack(Of List(Of Form))
+
+        Public Sub New()
+            AddHandler Application.Idle, AddressOf OnIdle
+        End Sub
+
+        Public Sub [When](ByVal typeName As String, ByVal act As Action(Of Form))
+            Steps.Enqueue(New KeyValuePair(Of String, Action(Of Form))(typeName, act))
+        End Sub
+
+        Public ReadOnly Property Pending As Integer
+            Get
+                Return Steps.Count
+            End Get
+        End Property
+
+        Public Sub Done()
+            RemoveHandler Application.Idle, AddressOf OnIdle
+        End Sub
+
+        Private Sub OnIdle(ByVal sender As Object, ByVal e As EventArgs)
+            If Steps.Count = 0 Then Exit Sub
+            Dim f As Form
+            For Each f In Application.OpenForms
+                If f.Visible AndAlso f.GetType.Name = Steps.Peek.Key AndAlso Not (Running.Count > 0 AndAlso Running.Peek.Contains(f)) Then
+                    Dim act As Action(Of Form) = Steps.Dequeue().Value
+                    Running.Push(New List(Of Form)(Application.OpenForms.Cast(Of Form)()))
+                    act(f)
+                    Running.Pop()
+                    Exit Sub
+                End If
+            Next
+        End Sub
+    End Class
+
+    Private Shared Sub Settings()
+        Dim d As String = Path.Combine("/tmp", "forms_" & Guid.NewGuid.ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(d)
+        GLobals.DefDir = d & "/"
+        GLobals.Systemlog = Path.Combine(d, "sys.log")
+        GLobals.Changelog = Path.Combine(d, "change.log")
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+    End Sub
+
+    <Fact>
+    Public Sub DevicePicker_AddsEachDeviceOnceToTheCompareList()
+        Settings()
+        Dim fc As New frmFileCompare
+        fc.Show()
+        fc.TabControl1.SelectedTab = fc.TabPage2
+        Dim drv As New Driver
+        drv.When("frmseldevicesforCompare", Sub(f As Form)
+                                                 Dim p As frmseldevicesforCompare = CType(f, frmseldevicesforCompare)
+                                                 p.TextBox1.Text = "pc1; \\pc2;PC1"
+                                                 p.Button1.PerformClick()
+                                             End Sub)
+        fc.bnAdd.PerformClick()
+        drv.Done()
+        Dim names As New List(Of String)
+        Dim li As ListViewItem
+        For Each li In fc.ListView1.Items
+            names.Add(li.Text)
+        Next
+        fc.Dispose()
+        Assert.Equal(0, drv.Pending)
+        Assert.Equal({"pc1", "pc2"}, names.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub PermissionPassword_WrongOneRefused_MismatchedNewOneRefused_ThenChanged()
+        Settings()
+        GLobals.AllowPermPWD = "old"
+        Dim fs As New FrmSettings
+        fs.Show()
+        fs.TabControl1.SelectedTab = fs.TabPage3
+        Dim drv As New Driver
+        Dim messages As New List(Of String)
+        Dim closeBox As Action(Of Form) = Sub(f As Form)
+                                               messages.Add(f.Text)
+                                               f.Close()
+                                           End Sub
+        Dim afterMismatch As String = Nothing
+        drv.When("MessageBoxForm", closeBox)
+        fs.apwd.Text = "wrong"
+        fs.bnchange.PerformClick()
+        Assert.False(fs.bnchgpass.Enabled)
+
+        fs.apwd.Text = "OLD"
+        fs.bnchange.PerformClick()
+        Assert.True(fs.bnchgpass.Enabled)
+
+        drv.When("pwdform", Sub(f As Form)
+                                Dim p As pwdform = CType(f, pwdform)
+                                p.TextBox1.Text = "new1"
+                                p.TextBox2.Text = "new2"
+                                p.Button1.PerformClick()
+                                afterMismatch = LANBmain.NewPassword
+                            End Sub)
+        drv.When("MessageBoxForm", closeBox)
+        drv.When("pwdform", Sub(f As Form)
+                                Dim p As pwdform = CType(f, pwdform)
+                                p.TextBox1.Text = "new1"
+                                p.TextBox2.Text = "new1"
+                                p.Button1.PerformClick()
+                            End Sub)
+        fs.bnchgpass.PerformClick()
+        drv.Done()
+        fs.Dispose()
+        Assert.Equal(0, drv.Pending)
+        Assert.Equal("", afterMismatch)
+        Assert.Equal(2, messages.Count)
+        Assert.Equal("new1", GLobals.AllowPermPWD)
+        Assert.Equal("", LANBmain.NewPassword)
+    End Sub
+
+    <Fact>
+    Public Sub AccountSearch_RaisesOnlyThePickedAccounts()
+        Dim s As New selSearch
+        s.SearchRoot = String.Empty
+        s.SearchFor = "bo"
+        Dim got As New List(Of String)
+        AddHandler s.Showdata, Sub(n As String, l As String, t As String, d As String) got.Add(l & "\" & n & "|" & t & "|" & d)
+        s.Show()
+        s.AddResult("bob", "CORP", "user", "Bob")
+        s.AddResult("boss", "CORP", "group", "Bosses")
+        s.ListView1.Items(1).Selected = True
+        s.Button1.PerformClick()
+        Assert.Equal(DialogResult.OK, s.DialogResult)
+        s.Dispose()
+        Assert.Equal({"CORP\boss|group|Bosses"}, got.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub EntryCorrection_HandsOnEachNameOrTheRemoval()
+        Dim got As New List(Of String)
+        Dim c As New frmSelCorrect
+        c.EntryName = "bobb"
+        AddHandler c.ModEntry, Sub(n As String, r As Boolean) got.Add(n & "|" & r.ToString)
+        c.Show()
+        Assert.Equal("bobb", c.TextBox1.Text)
+        c.TextBox1.Text = "bob; ann"
+        c.Button1.PerformClick()
+        c.Dispose()
+        c = New frmSelCorrect
+        c.EntryName = "bobb"
+        AddHandler c.ModEntry, Sub(n As String, r As Boolean) got.Add(n & "|" & r.ToString)
+        c.Show()
+        c.Button2.PerformClick()
+        c.Dispose()
+        Assert.Equal({"bob|False", "ann|False", "bobb|True"}, got.ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub ColumnChooser_KeepsMandatoryColumns()
+        GLobals.SelectColumns = {"DEVICE", "NAME", "SIZE"}
+        GLobals.MandatoryColumns = {"DEVICE"}
+        Dim f As New ReportFrmSelColumns
+        f.Show()
+        f.CLB.SetItemChecked(0, False)
+        f.CLB.SetItemChecked(2, False)
+        f.Button1.PerformClick()
+        f.Dispose()
+        Assert.Equal({"DEVICE", "NAME"}, GLobals.SelectColumns)
+    End Sub
+
+    <Fact>
+    Public Sub Splash_SetsTheFlagMainWaitsOn()
+        LANBmain.SPInitialized = False
+        Dim f As New FrmSplash
+        f.Show()
+        Dim until As Date = Date.Now.AddSeconds(10)
+        Do Until LANBmain.SPInitialized Or Date.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        f.Close()
+        Assert.True(LANBmain.SPInitialized)
+    End Sub
+
+End Class
