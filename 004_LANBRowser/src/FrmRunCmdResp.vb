@@ -1,4 +1,9 @@
+''' <summary>
+''' The response window of a command run on devices: its caller keeps Button1 disabled while the
+''' command runs and enables it when the run is done.
+''' </summary>
 Public Class FrmRunCmdResp
+    Inherits frmResponse
 
     Public Sub New()
         MyBase.New()
@@ -6,19 +11,6 @@ Public Class FrmRunCmdResp
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        'Add any initialization after the InitializeComponent() call
-
-    End Sub
-
-    ''' <summary>
-    ''' Button1 stays disabled while the command runs; the caller enables it when the run is done.
-    ''' </summary>
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        If Me.Modal Then
-            Me.DialogResult = DialogResult.OK
-        Else
-            Me.Close()
-        End If
     End Sub
 
 End Class

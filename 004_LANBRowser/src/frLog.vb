@@ -13,12 +13,19 @@ Public Class frLog
     Private WithEvents b As MonDWLogfile
     Private Delegate Sub AddLineDelegate(ByVal s As String)
 
+    ''' <summary>
+    ''' The log this window shows: the system log (frmchLog shows the change log).
+    ''' </summary>
+    Protected Overridable Function LogFile() As String
+        Return GLobals.Systemlog
+    End Function
+
     Private Sub frLog_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
-        LoadLog(GLobals.Systemlog)
+        LoadLog(LogFile())
     End Sub
 
     ''' <summary>
-    ''' Shows the system log, newest line first, and then follows the file for new lines.
+    ''' Shows the log, newest line first, and then follows the file for new lines.
     ''' </summary>
     Private Sub LoadLog(ByVal fileN As String)
         ListBox1.Items.Clear()
@@ -65,7 +72,7 @@ Public Class frLog
     End Sub
 
     Private Sub refresh_file_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles refresh_file.Click
-        LoadLog(GLobals.Systemlog)
+        LoadLog(LogFile())
     End Sub
 
     Private Sub close_file_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles close_file.Click

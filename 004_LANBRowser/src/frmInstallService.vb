@@ -66,20 +66,16 @@ Public Class frmInstallService
         Return unc
     End Function
 
+    ''' <summary>
+    ''' An account and its password apply to "This account"; the desktop option to Local System.
+    ''' </summary>
     Private Sub rbthisaccount_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles rbthisaccount.CheckedChanged
-        If rbthisaccount.Checked Then
-            Me.tbaccount.Enabled = True
-            Me.tbpwd1.Enabled = True
-            Me.tbpwd2.Enabled = True
-            Me.intwithdesktop.Enabled = False
-            Me.bbrowse.Enabled = True
-        Else
-            Me.tbaccount.Enabled = False
-            Me.tbpwd1.Enabled = False
-            Me.tbpwd2.Enabled = False
-            Me.intwithdesktop.Enabled = True
-            Me.bbrowse.Enabled = False
-        End If
+        Dim named As Boolean = rbthisaccount.Checked
+        tbaccount.Enabled = named
+        tbpwd1.Enabled = named
+        tbpwd2.Enabled = named
+        bbrowse.Enabled = named
+        intwithdesktop.Enabled = Not named
     End Sub
 
     ''' <summary>

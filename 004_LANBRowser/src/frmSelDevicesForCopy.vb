@@ -11,7 +11,8 @@ Public Class frmSelDevicesForCopy
     End Sub
 
     ''' <summary>
-    ''' Raised once on OK with the device typed in, or else the device picked from the list.
+    ''' Raised on OK for the device chosen: here once, with the device typed in or else the one
+    ''' picked from the list (frmseldevicesforCompare raises it for each of several).
     ''' </summary>
     Public Event AddDev(ByVal devname As String)
 
@@ -41,15 +42,32 @@ Public Class frmSelDevicesForCopy
         If ListView1.SelectedItems.Count > 0 Then Button1.PerformClick()
     End Sub
 
-    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim dev As String = TextBox1.Text.Trim
-        If dev.StartsWith("\\") Then dev = Mid(dev, 3)
+    Protected Function DevName(ByVal s As String) As String
+        s = s.Trim
+        If s.StartsWith("\\") Then s = Mid(s, 3)
+        Return s
+    End Function
+
+    Protected Sub RaiseAddDev(ByVal dev As String)
+        RaiseEvent AddDev(dev)
+    End Sub
+
+    ''' <summary>
+    ''' Raises AddDev for the chosen devices and returns how many.
+    ''' </summary>
+    Protected Overridable Function PickDevices() As Integer
+        Dim dev As String = DevName(TextBox1.Text)
         If dev.Length = 0 And ListView1.SelectedItems.Count > 0 Then dev = ListView1.SelectedItems(0).Text
-        If dev.Length = 0 Then
+        If dev.Length = 0 Then Return 0
+        RaiseAddDev(dev)
+        Return 1
+    End Function
+
+    Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
+        If PickDevices() = 0 Then
             MsgBox("Please enter or select a device")
             Exit Sub
         End If
-        RaiseEvent AddDev(dev)
         Me.DialogResult = DialogResult.OK
     End Sub
 
