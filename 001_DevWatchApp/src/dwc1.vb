@@ -9,7 +9,7 @@ Public Class dwc1
     Public Event ReStartThread()
     Private Shared ListenerPort As Integer = 8080
     Private Shared SenderPort As Integer = 8080
-    Private Shared m_Done As Boolean = False
+    Private m_Done As Boolean = False ' each server's own, so a new one starts and an old one stops on its own flag
 
     Public Event ReceivedData(ByVal S As String)
     Private Shared m_Client As TcpClient
@@ -26,7 +26,6 @@ Public Class dwc1
         m_Done = True
     End Sub
     Public Sub Serv_Load()
-        m_Done = False
         m_szHostName = Dns.GetHostName
         m_LocalHost = Dns.GetHostByName(m_szHostName)
 
