@@ -165,6 +165,38 @@ Public Class AppTests
     End Sub
 
     <Fact>
+    Public Sub Add_PutsTheDialogsEntryOnTheList()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"))
+        Dim t As New System.Windows.Forms.Timer()
+        t.Interval = 150
+        AddHandler t.Tick, Sub()
+                               For Each o As Form In Application.OpenForms
+                                   If TypeOf o Is frmEntryAdd Then
+                                       Dim a As frmEntryAdd = CType(o, frmEntryAdd)
+                                       a.tbnode.Text = "web1"
+                                       a.cbServ.SelectedItem = "PORTSCANTCP"
+                                       a.tbParm1.Text = "443"
+                                       a.bnOK.PerformClick()
+                                       Exit Sub
+                                   End If
+                               Next
+                           End Sub
+        Try
+            t.Start()
+            Click(f, "add_devices")
+            t.Stop()
+            Assert.Equal(2, DWMain.Entries.Length)
+            Assert.Equal({"web1", "PORTSCANTCP", "443", "000500"}, {DWMain.Entries(1).node, DWMain.Entries(1).service, DWMain.Entries(1).param1, DWMain.Entries(1).interval})
+            Assert.Equal("web1", f.ListView1.Items(1).Text)
+            Assert.Equal("2 entries", f.Controls.OfType(Of StatusBar).First().Panels(0).Text)
+        Finally
+            t.Dispose()
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub PortCheck_FailsWithAlertRowAndMail_ThenRecovers()
         Dim d As String = NewDir()
         Dim port As Integer = 18913
