@@ -28,6 +28,14 @@ Public Class AppTests
     ''' Opens the console as DWMain.main does once the settings are read: DEFDir holds DWMain.ini.
     ''' </summary>
     Private Shared Function OpenConsole(ByVal defdir As String, ByVal ParamArray lines() As String) As Form1
+        Prepare(defdir, lines)
+        Dim f As New Form1
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Shared Sub Prepare(ByVal defdir As String, ByVal ParamArray lines() As String)
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(DWMain.RegPath).Close()
         File.WriteAllLines(defdir & "DWMain.ini", lines)
         DWMain.DEFDir = defdir
@@ -36,11 +44,7 @@ Public Class AppTests
         DWGMod.MyLogfile = defdir & "Devwatch20.log"
         DWMain.UsingCommandLIne = False
         DWMain.Entries = Nothing
-        Dim f As New Form1
-        f.Show()
-        Application.DoEvents()
-        Return f
-    End Function
+    End Sub
 
     ''' <summary>Closes the console and waits until its server has let port 13000 go.</summary>
     Private Shared Sub CloseConsole(ByVal f As Form1)
@@ -160,6 +164,28 @@ Public Class AppTests
             Assert.Equal({"host1", "host2"}, back.Select(Function(x) x.node).ToArray())
             Assert.Equal({"30", "8080"}, back.Select(Function(x) x.param1).ToArray())
         Finally
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Start_WithLANBrowsersListFile_LoadsItAndDeletesTheTemporaryFile()
+        Dim d As String = NewDir()
+        Dim list As String = d & "~tmp4711.tmp"
+        File.WriteAllLines(list, {Entry("host9", "HTTPGET", "/index.html")})
+        Prepare(d, Entry("host1", "PING", "30"))
+        ' DEVWatchapp.exe <file>, as LANBrowser starts it: main keeps the words of its command line.
+        DWMain.UsingCommandLIne = True
+        DWMain.CommandLineString = {list}
+        Dim f As New Form1
+        Try
+            f.Show()
+            Application.DoEvents()
+            Assert.Equal({"host9"}, DWMain.Entries.Select(Function(x) x.node).ToArray())
+            Assert.Equal(list, DWMain.CurrentDefault)
+            Assert.False(File.Exists(list))
+        Finally
+            DWMain.UsingCommandLIne = False
             CloseConsole(f)
         End Try
     End Sub
