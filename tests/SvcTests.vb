@@ -19,7 +19,7 @@ Public Class SvcTests
         Directory.CreateDirectory(defdir)
         File.WriteAllText(Path.Combine(defdir, "DWMain.ini"), iniLines)
         Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\MelreNor\Devwatch\Settings")
-        k.SetValue("DEFDir", defdir)
+        k.SetValue("DEFDir", defdir & "\")
         k.SetValue("mMailServer", "127.0.0.1")
         k.SetValue("mEmailAccount", "devwatch@localhost")
         k.Close()
@@ -28,14 +28,13 @@ Public Class SvcTests
         psi.UseShellExecute = False
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Process.Start(psi).WaitForExit()
-        For i As Integer = 1 To 100
-            Try
-                Dim c As New TcpClient("127.0.0.1", 13000)
-                c.Close()
+        ' Its own listener is up once its log says so (the port may still be held by another).
+        Dim logfile As String = Path.Combine(defdir, "DevWatch20.log")
+        For i As Integer = 1 To 200
+            Thread.Sleep(100)
+            If File.Exists(logfile) AndAlso File.ReadAllText(logfile).Contains("Waiting for a connection") Then
                 Return CInt(File.ReadAllText(lockfile).Trim)
-            Catch ex As Exception
-                Thread.Sleep(100)
-            End Try
+            End If
         Next
         Throw New Exception("service did not start")
     End Function
