@@ -253,7 +253,7 @@ Module DWGMod
                     SecurityContextDomain = regkey.GetValue("SecurityContextDomain")
                     Dim ts As String = regkey.GetValue("SecurityContextPassword")
                     ' The password is stored scrambled. A missing value makes unscramblepw fail on
-                    ' Nothing, show a message box and return "".
+                    ' Nothing, log the error and return "".
                     SecurityContextPassword = unscramblepw(ts)
                 End If
             Catch syc As Exception
@@ -336,7 +336,7 @@ Module DWGMod
             Next x
             Return newPass
         Catch sper As Exception
-            MsgBox("Error reading password " & sper.Message)
+            Zaddtolog("Error reading password " & sper.Message)
             Return ""
         End Try
     End Function
@@ -355,7 +355,7 @@ Module DWGMod
             Next x
             Return newPass
         Catch sper As Exception
-            MsgBox("An error was found with your license code.  Please email support. ")
+            Zaddtolog("An error was found with your license code.  Please email support. ")
             Return ""
         End Try
     End Function
