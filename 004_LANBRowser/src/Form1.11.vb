@@ -428,14 +428,14 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem15_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Services_Ent.Click
         Ent_Services()
     End Sub
 
 
 
 
-    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Eventlogs_enterprise.Click
         doeventlogE()
     End Sub
 
@@ -446,7 +446,7 @@ Partial Public Class Form1
                                     ByVal LoginScript As String, ByVal Homedir As String, ByVal MaxStorage As String, ByVal hoomepage As String, ByVal ugroups As String, ByVal TheNumber As Integer)
     End Sub
 
-    Private Sub Groups_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Groups_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Groups_Enterprise.Click
 
         Dim frm2 As New frmDetailedQuery
         GLobals.DetailedQuery = "Groups"
@@ -487,12 +487,12 @@ Partial Public Class Form1
         submit_form.Visible = False
     End Sub
 
-    Private Sub Connections_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Connections_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Connections_Enterprise.Click
         Connect_Ent()
     End Sub
 
 
-    Private Sub DiskInfo_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub DiskInfo_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles DiskInfo_Enterprise.Click
         DoDiskInfoE()
     End Sub
 
@@ -507,7 +507,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Shares_enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Shares_enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Shares_enterprise.Click
         Ent_Shares()
     End Sub
 
@@ -516,12 +516,12 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Netinfo_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Netinfo_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Netinfo_Enterprise.Click
         donetworkinfo()
     End Sub
 
 
-    Private Sub Openfiles_enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Openfiles_enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Openfiles_enterprise.Click
         DoOpenfiles()
     End Sub
 
@@ -533,7 +533,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Processes_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Processes_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Processes_ent.Click
         doprocessesEnt()
     End Sub
 
@@ -549,7 +549,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub RemoteTime_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub RemoteTime_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles RemoteTime_ent.Click
         GLobals.DetailedQuery = "RemoteTime"
         Dim frm2 As New frmDetailedQuery
 
@@ -566,7 +566,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub searchfor_hotfix_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub searchfor_hotfix_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles searchfor_hotfix_ent.Click
         GLobals.DetailedQuery = "Search For Hotfix"
         Dim frm3 As New frmDetailedQuery2
 
@@ -580,7 +580,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Display_hotfix_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Display_hotfix_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Display_hotfix_ent.Click
         GLobals.DetailedQuery = "Display Hotfix"
         Dim frm2 As New frmDetailedQuery
 
@@ -614,7 +614,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub Shutdown_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Shutdown_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Shutdown_ent.Click
         DoShutDown()
     End Sub
 

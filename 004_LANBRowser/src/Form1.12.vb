@@ -103,7 +103,7 @@ Partial Public Class Form1
             LocalUsers_Ent()
         End If
     End Sub
-    Private Sub LocUsers_Users_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LocUsers_Users_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LocUsers_Users_Ent.Click
         LocUser_Ent()
     End Sub
 
@@ -272,7 +272,7 @@ Partial Public Class Form1
         s.Close()
     End Sub
 
-    Private Sub domGroups_Groups_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub domGroups_Groups_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles domGroups_Groups_Ent.Click
         GLobals.DetailedQuery = "DomainGroups"
         Dim z As New frmQueryUsersGroups
         If z.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then

@@ -14,7 +14,7 @@ Imports System.ServiceProcess
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-    Private Sub LocGroups_Groups_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LocGroups_Groups_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LocGroups_Groups_Ent.Click
 
         DetailedQuery = "LocalGroups"
         Dim frmQuery As New frmDetailedQuery
@@ -25,7 +25,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub LoggedOnLocally_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub LoggedOnLocally_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LoggedOnLocally_Ent.Click
 
         DetailedQuery = "LoggedOnLocally"
         Dim frmQuery As New frmDetailedQuery

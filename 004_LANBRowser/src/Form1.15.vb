@@ -218,10 +218,10 @@ Partial Public Class Form1
         ' Runs on both the reuse path and the re-create path.
         Timer1.Start()
     End Sub
-    Private Sub MenuItem6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem6_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem6.Click
         Dofavs()
     End Sub
-    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem4_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem4.Click
 
         Dim wmiparms As String
         Dim wmiqu As New WMIQuery1
@@ -609,7 +609,7 @@ Partial Public Class Form1
             thrd.Start()
         End If
     End Sub
-    Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem8_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem8.Click
         Schedule_Job()
     End Sub
     Private Sub atjobs_s_ShowDatab(ByVal output As String, ByVal tasknumber As Integer) Handles atjobs_S.ShowDatab

@@ -153,21 +153,21 @@ Partial Public Class Form1
         If Debugging Then ZAddtolog("task " & TaskNumber & " started.")
     End Sub
 
-    Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem7.Click
         DoschedJobs()
     End Sub
 
-    Private Sub createUsers_Tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub createUsers_Tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles createUsers_Tools.Click
         Dim cu As New FrmCreateUsers
         cu.ShowDialog()
     End Sub
 
-    Private Sub createGroups_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub createGroups_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles createGroups_tools.Click
         Dim fcg As New frmCreateGroups
         fcg.ShowDialog()
     End Sub
 
-    Private Sub ListView1_ItemDrag(ByVal sender As Object, ByVal e1 As System.Windows.Forms.ItemDragEventArgs)
+    Private Sub ListView1_ItemDrag(ByVal sender As Object, ByVal e1 As System.Windows.Forms.ItemDragEventArgs) Handles ListView1.ItemDrag
 
         ' The texts are sent as a String array, the only format ListView1_DragEnter accepts.
         Dim SelectedAct(ListView1.SelectedItems.Count - 1) As String
@@ -182,7 +182,7 @@ Partial Public Class Form1
         ListView1.DoDragDrop(SelectedAct, DragDropEffects.Move)
     End Sub
 
-    Private Sub ListView1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs)
+    Private Sub ListView1_DragEnter(ByVal sender As Object, ByVal e As System.Windows.Forms.DragEventArgs) Handles ListView1.DragEnter
         ' Accept only a list of strings.
         If (e.Data.GetDataPresent("System.String[]")) Then
             e.Effect = DragDropEffects.Move
@@ -191,7 +191,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub searchbyou_computer_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub searchbyou_computer_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles searchbyou_computer_ent.Click
         GLobals.DetailedQuery = "DomainComputers"
 
         Dim fdq As New frmQueryUsersGroups
@@ -204,7 +204,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Computer_searchbyComp_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Computer_searchbyComp_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Computer_searchbyComp_ent.Click
         docompinfo()
     End Sub
 
@@ -220,11 +220,11 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ShowServ_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub ShowServ_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ShowServ_tools.Click
         OpenServices()
     End Sub
 
-    Private Sub InstServ_Tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub InstServ_Tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles InstServ_Tools.Click
         Dim zt As Integer
         Dim ztstr As String
         Dim fis As frmInstallService
@@ -260,7 +260,7 @@ Partial Public Class Form1
             servInstallResp.ShowDialog(Me)
         End If
     End Sub
-    Private Sub mnNewshare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnNewshare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnNewshare.Click
         Dim fns As New frmNewShare
         fns.DeviceName = ListView1.SelectedItems(0).Text
         Dim rv As DialogResult
@@ -279,7 +279,7 @@ Partial Public Class Form1
         tp = W32MapDrives.WNetDisconnectDialog(Me.Handle.ToInt32, 1)
     End Sub
 
-    Private Sub disShares_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub disShares_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles disShares.Click
         OpenShares()
     End Sub
     Private Sub CPUUTIL_ShowCpuUtil(ByVal Devname As String, ByVal Entryid As Integer, ByVal CpuUtiliz As String)
@@ -501,7 +501,7 @@ Partial Public Class Form1
         If Debugging Then ZAddtolog("task " & TaskNumber & " started.")
     End Sub
 
-    Private Sub mnCPu_util_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub mnCPu_util_Ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnCPu_util_Ent.Click
 
         GLobals.DetailedQuery = "CPU UTILIZATION"
         Dim fdq As New frmDetailedQuery
@@ -515,7 +515,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub CpuUtil_Tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub CpuUtil_Tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles CpuUtil_Tools.Click
         GLobals.DetailedQuery = "CPU UTILIZATION"
         ' cpuUtilThread1 takes its server list from GLobals.GlobalCollection and then clears it.
         GetGlobalSelections(GLobals.DetailedQuery)
@@ -525,7 +525,7 @@ Partial Public Class Form1
         cputhread.Start()
     End Sub
 
-    Private Sub searchReg_registry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub searchReg_registry_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles searchReg_registry.Click
         GLobals.DetailedQuery = "SEARCH REGISTRY"
         Dim fdq As New frmRegSearch
 
@@ -732,11 +732,11 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub TOC_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub TOC_Help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles TOC_Help.Click
         Help.ShowHelp(Me, GLobals.Helpfile, HelpNavigator.TableOfContents)
     End Sub
 
-    Private Sub index_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub index_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles index_help.Click
         Help.ShowHelp(Me, GLobals.Helpfile, HelpNavigator.Index)
     End Sub
 

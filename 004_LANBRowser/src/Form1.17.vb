@@ -28,7 +28,7 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Private Sub installedApps_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub installedApps_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles installedApps_tools.Click
         doinstalledprograms()
     End Sub
     Private Sub Enclusions_Ent_Click(ByVal sender As Object, ByVal e As System.EventArgs)
@@ -248,7 +248,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub MgMytools_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub MgMytools_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles MgMytools.Click
         Dim fmytools As New frmMyTools
 
         fmytools.ShowDialog(Me)
@@ -585,7 +585,7 @@ Partial Public Class Form1
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs)
 
     End Sub
-    Private Sub Bydomain_termserv_ent_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Bydomain_termserv_ent_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Bydomain_termserv_ent.Click
         Dim fdetailed As frmDetailedQuery
         Dim tt As Thread
         ' DetailedQuery is set before the dialog is created and shown.
@@ -616,7 +616,7 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub termserv_bydev_ent_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub termserv_bydev_ent_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles termserv_bydev_ent.Click
         DoTermServ()
     End Sub
     Private Sub DoTermServ()
@@ -629,7 +629,7 @@ Partial Public Class Form1
             DoTermServbyDev()
         End If
     End Sub
-    Private Sub TerminalServ_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub TerminalServ_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles TerminalServ_tools.Click
         ' Uses its own query name, skips the dialog and takes the current selection.
         GLobals.DetailedQuery = "TERMINASERVICESD"
         GetGlobalSelections(DetailedQuery)

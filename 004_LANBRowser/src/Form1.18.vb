@@ -233,7 +233,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub QuickEditUser_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub QuickEditUser_Click_2(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles user_qedit.Click
         Dim inputresults As String
         inputresults = InputBox("Enter the username in the form MACHINE\username or DOMAIN\Username", "Quick Edit")
         If inputresults Is Nothing Then
@@ -503,7 +503,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub openfiles_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub openfiles_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles openfiles_tools.Click
 
         DoOpenfiles()
 
@@ -513,7 +513,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub MenuItem16_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem16_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         Try
             Dim nhwnd As IntPtr
             nhwnd = New IntPtr
@@ -535,11 +535,11 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub checkupdates_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub checkupdates_help_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles checkupdates_help.Click
         Dim f As New frmchkUpdates
         f.ShowDialog(Me)
     End Sub
-    Private Sub QuickEditGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub QuickEditGroup_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Group_Qedit.Click
         Dim inputresults As String
         inputresults = InputBox("Enter the Group name in the form MACHINE\groupname or DOMAIN\Groupname", "Quick Edit")
         If inputresults Is Nothing Then
@@ -586,7 +586,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub enable_qedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub enable_qedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles enable_qedit.Click
         Dim inputresults As String
         inputresults = InputBox("Enter the username in the form MACHINE\username or DOMAIN\Username", "Quick Edit")
 
@@ -628,7 +628,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub resetpwd_qedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub resetpwd_qedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles resetpwd_qedit.Click
         Dim inputresults As String
         inputresults = InputBox("Enter the username in the form MACHINE\username or DOMAIN\Username", "Quick Edit")
 
@@ -668,7 +668,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub lockacct_qedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub lockacct_qedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lockacct_qedit.Click
         Dim inputresults As String
         inputresults = InputBox("Enter the username in the form MACHINE\username or DOMAIN\Username", "Quick Edit")
 
@@ -710,7 +710,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub unlockqedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub unlockqedit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles unlockqedit.Click
         Dim inputresults As String
         inputresults = InputBox("Enter the username in the form MACHINE\username or DOMAIN\Username", "Quick Edit")
 
@@ -756,7 +756,7 @@ Partial Public Class Form1
     Private Sub subnetmenu_Popup(ByVal sender As Object, ByVal e As System.EventArgs)
 
     End Sub
-    Private Sub connectas_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub connectas_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles connectas_tools.Click
         If ListView1.SelectedItems.Count = 0 Then Exit Sub
         Dim cq As New frmConnectAs
         GetGlobalSelections("ConnectAs")
@@ -787,7 +787,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Form1_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs)
+    Private Sub Form1_HelpRequested(ByVal sender As System.Object, ByVal hlpevent As System.Windows.Forms.HelpEventArgs) Handles Me.HelpRequested
         Help.ShowHelp(Me, GLobals.Helpfile, "main.htm")
     End Sub
 End Class

@@ -16,7 +16,7 @@ Partial Public Class Form1
     Private WithEvents IIS1 As W32IISInfo
     Private WithEvents frs As FrmRunCmdResp
 
-    Private Sub sendmsg_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub sendmsg_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles sendmsg_tools.Click
         'creates an object to do the message sending
 
         Dim nsend As New ClsNetSend
@@ -171,13 +171,13 @@ Partial Public Class Form1
         runthread.Start()
     End Sub
 
-    Private Sub runCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub runCommand_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles runCommand.Click
         RunaCommand()
 
 
 
     End Sub
-    Private Sub iisinfo_ent_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub iisinfo_ent_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles iisinfo_ent.Click
 
         DetailedQuery = "IIS"
         Dim Frm As New frmDetailedQuery
@@ -278,18 +278,18 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub IIS_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub IIS_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles IIS_tools.Click
 
         DetailedQuery = "IIS"
         GetGlobalSelections("IIS")
         ShowTaskList(DetailedQuery)
         IISinfo_Ent2()
     End Sub
-    Private Sub allprog_installedapps_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub allprog_installedapps_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles allprog_installedapps_ent.Click
 
         doinstalledprogramsE()
     End Sub
-    Private Sub searchfor_instapp_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub searchfor_instapp_ent_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles searchfor_instapp_ent.Click
 
         DetailedQuery = "Program Search"
         Dim Frm As New frmInstSearch
@@ -299,7 +299,7 @@ Partial Public Class Form1
         End If
 
     End Sub
-    Private Sub remotetime_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub remotetime_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles remotetime_tools.Click
         DetailedQuery = "RemoteTime"
         GetGlobalSelections("IIS")
         ShowTaskList(DetailedQuery)
@@ -328,7 +328,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Private Sub hotfix_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub hotfix_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles hotfix_tools.Click
         DIsplayHotfix_tools()
 
 

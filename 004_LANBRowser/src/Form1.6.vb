@@ -17,7 +17,7 @@ Partial Public Class Form1
     ''' Builds the right-click menu from the device type in column 1 of the first selected row.
     ''' Other selected rows do not affect which entries appear.
     ''' </summary>
-    Private Sub ListView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseUp
 
         If e.Button <> MouseButtons.Right Then
             Exit Sub
