@@ -193,7 +193,7 @@ Module DWMod
         Dim fFound As Boolean = False
         Dim pctr As Integer
         For Each p As Process In myprocs
-            If p.ProcessName.ToUpper = "DEVWATCHAPP" Then
+            If IsDWProcess(p, "DEVWATCHAPP") Or IsDWProcess(p, "DEVWATCHSVC") Then
                 fFound = True
                 Return True
             End If
@@ -218,6 +218,35 @@ Module DWMod
         Else
         End If
 
+    End Function
+
+    ''' <summary>
+    ''' True when p runs the program ProgName (no ".exe", any case): on Windows by its process
+    ''' name; under Mono, whose processes are all "mono" (mono-service runs the service so too), by
+    ''' the program on its command line in /proc.
+    ''' </summary>
+    Public Function IsDWProcess(ByVal p As Process, ByVal ProgName As String) As Boolean
+        If p.ProcessName.ToUpper = ProgName.ToUpper Then Return True
+        Try
+            Dim cmdline As String = "/proc/" & p.Id.ToString & "/cmdline"
+            Return p.ProcessName.ToUpper.StartsWith("MONO") AndAlso IO.File.Exists(cmdline) _
+                AndAlso IO.File.ReadAllText(cmdline).ToUpper.Contains(ProgName.ToUpper & ".EXE")
+        Catch ex As Exception
+            Return False
+        End Try
+    End Function
+
+    Private Declare Function LockWindowUpdate32 Lib "user32" Alias "LockWindowUpdate" (ByVal Handle As Int32) As Int32
+    ''' <summary>
+    ''' user32's repaint lock for the DevWatch lists. Where there is no user32 (Mono off Windows)
+    ''' the lists are filled without it; their BeginUpdate/EndUpdate still hold the repaint.
+    ''' </summary>
+    Public Function LockWindowUpdate(ByVal Handle As Int32) As Int32
+        Try
+            Return LockWindowUpdate32(Handle)
+        Catch ex As DllNotFoundException
+            Return 0
+        End Try
     End Function
 End Module
 

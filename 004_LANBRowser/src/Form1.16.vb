@@ -669,7 +669,7 @@ Partial Public Class Form1
         Dim tfile As String = DefDir & "~tmp" & Int(Rnd() * 7254).ToString & ".tmp"
         Return tfile
     End Function
-    Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub MenuItem10_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem10.Click
         Dim i, j As Integer
         Dim ptsubkey As String
         Dim ptreg As RegistryKey

@@ -37,7 +37,7 @@ Partial Public Class Form1
         fExclude.ShowDialog()
     End Sub
 
-    Private Sub SendToDW_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub SendToDW_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles SendToDW_tools.Click
         If Me.ListView1.SelectedItems.Count = 0 Then
             Exit Sub
         End If
@@ -187,7 +187,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub launchdevwatch_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub launchdevwatch_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles launchdevwatch_devwatch.Click
         Dim ps() As System.Diagnostics.Process
         Dim p As System.Diagnostics.Process
         Dim File_Exists As Boolean
@@ -197,7 +197,7 @@ Partial Public Class Form1
         File_Exists = False
         For Each p In ps
 
-            If p.ProcessName.ToUpper = "DEVWATCHAPP" Then
+            If IsDWProcess(p, "DEVWATCHAPP") Then
                 File_Exists = True
                 Exit For
             End If
@@ -213,7 +213,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub devwatch_top_Select(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub devwatch_top_Select(ByVal sender As Object, ByVal e As System.EventArgs) Handles devwatch_top.Select
         Me.Cursor = Cursors.WaitCursor
         Dim ps() As System.Diagnostics.Process
         Dim p As System.Diagnostics.Process
@@ -224,7 +224,7 @@ Partial Public Class Form1
             File_Exists = False
             For Each p In ps
 
-                If p.ProcessName.ToUpper = "DEVWATCHAPP" Then
+                If IsDWProcess(p, "DEVWATCHAPP") Then
                     File_Exists = True
                     Exit For
                 End If
@@ -710,7 +710,7 @@ Partial Public Class Form1
         SetFormLocationAndSize()
     End Sub
 
-    Private Sub alarms_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub alarms_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles alarms_devwatch.Click
         Try
             Dim h As IntPtr
             ' Reading Handle throws when frma is Nothing or was disposed by closing, and the catch
@@ -733,7 +733,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub events_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub events_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles events_devwatch.Click
         Try
             Dim h As IntPtr
             ' Same reuse rule as the alarms window, here for frmev.
@@ -761,7 +761,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub stop_service_settings_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub stop_service_settings_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles stop_service_settings_devwatch.Click
         ' The popup is killed before the service is stopped.
         tDWPopupKill()
         If StopDWService() = False Then
@@ -832,7 +832,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub start_service_settings_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub start_service_settings_devwatch_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles start_service_settings_devwatch.Click
 
         ' The popup is started, unless one from DefDir is already running, before the service is
         ' started.
@@ -843,7 +843,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub serv_settings_devwatch_Select(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub serv_settings_devwatch_Select(ByVal sender As Object, ByVal e As System.EventArgs) Handles serv_settings_devwatch.Select
 
         Dim sts As Integer
         Dim bInstalled As Boolean
@@ -867,7 +867,7 @@ Partial Public Class Form1
                     File_Exists = False
                     For Each p In ps
 
-                        If p.ProcessName.ToUpper = "DEVWATCHAPP" Then
+                        If IsDWProcess(p, "DEVWATCHAPP") Then
                             File_Exists = True
                             Exit For
                         End If

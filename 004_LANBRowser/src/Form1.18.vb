@@ -7,7 +7,7 @@ Partial Public Class Form1
     Private WithEvents Fcopy As frmNewCopy
     Private WithEvents ADQ As ADQueryClass
 
-    Private Sub viewentries_devwatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub viewentries_devwatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewentries_devwatch.Click
         Try
             Dim nhwnd As IntPtr
             nhwnd = New IntPtr
@@ -30,7 +30,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub Log_devwatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Log_devwatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Log_devwatch.Click
         Try
             Dim nhwnd As IntPtr
             nhwnd = New IntPtr

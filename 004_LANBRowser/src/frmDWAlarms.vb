@@ -16,7 +16,6 @@ Partial Public Class frmDWAlarms
     ''' </summary>
     Dim WithEvents n As TCPClA
     Private fname As String = String.Empty
-    Private Declare Function LockWindowUpdate Lib "user32" (ByVal Handle As Int32) As Int32
     ''' <summary>
     ''' The form must be stored in the global first, because the restore step and TCPClA both reach
     ''' the form only through it.

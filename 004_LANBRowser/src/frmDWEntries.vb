@@ -426,7 +426,6 @@ Public Class frmDWEntries
             mySB.Panels(1).Text = "LoadEntries: Error:" & ex.Message
         End Try
     End Sub
-    Private Declare Function LockWindowUpdate Lib "user32" (ByVal Handle As Integer) As Integer
 
     ''' <summary>
     ''' Loads all entries from the file named in the reply, one tab-separated record per line.

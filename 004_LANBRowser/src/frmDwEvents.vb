@@ -17,8 +17,6 @@ Partial Class frmDwEvents
 
     Private WithEvents n As TCPCli
 
-    Private Declare Function LockWindowUpdate Lib "user32" Alias "LockWindowUpdate" _
-        (ByVal Handle As Int32) As Int32
 
     Private Sub n_Addevents(ByVal aline As String) Handles n.Addevents
 
