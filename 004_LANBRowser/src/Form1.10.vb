@@ -261,7 +261,7 @@ Partial Public Class Form1
         End Select
     End Sub
 
-    Private Sub adu2_UserPropsData(ByVal Username As String, ByVal domain As String, ByVal propinfo As String, ByVal Mynumber As Integer, ByVal istitle As Boolean)
+    Private Sub adu2_UserPropsData(ByVal Username As String, ByVal domain As String, ByVal propinfo As String, ByVal Mynumber As Integer, ByVal istitle As Boolean) Handles ADU2.UserPropsData
         Dim s As String = propinfo
         Dim sp As SearchParameters
         Dim j As Integer
@@ -402,7 +402,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ADU_UserInfoz(ByVal Username As String, ByVal Domain As String, ByVal usercomment As String, ByVal fullname As String, ByVal isdisabled As String, ByVal tasknumber As Integer)
+    Private Sub ADU_UserInfoz(ByVal Username As String, ByVal Domain As String, ByVal usercomment As String, ByVal fullname As String, ByVal isdisabled As String, ByVal tasknumber As Integer) Handles ADU.UserInfoz
         Dim sp As SearchParameters
         Dim lvi As ListViewItem
         Dim astringofitems(4) As String

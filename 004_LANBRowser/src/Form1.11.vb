@@ -179,7 +179,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub dusers_UserDetailWinNTbL(ByVal Username As String, ByVal devname As String, ByVal description As String, ByVal fullname As String, ByVal disabled As String, ByVal IsAcctLocked As String, _
     ByVal LastLogin As String, ByVal homedir As String, ByVal LoginScript As String, ByVal profile As String, _
-        ByVal maxstorage As String, ByVal adspath As String, ByVal groups As String, ByVal TheNumber As Integer)
+        ByVal maxstorage As String, ByVal adspath As String, ByVal groups As String, ByVal TheNumber As Integer) Handles DUsers.UserDetailWinNTbL
         ' create file name
         Dim MySearchParms As GLobals.SearchParameters
         Dim mynumber As Integer = TheNumber
@@ -219,7 +219,7 @@ Partial Public Class Form1
     ByVal graceloginallowed As String, ByVal graceloginsleft As String, ByVal profile As String, ByVal maxstorage As String, ByVal adspath As String, ByVal manager As String, _
     ByVal nameprefix As String, ByVal namesuffix As String, ByVal officelocations As String, ByVal picture As String, ByVal postaladdress As String, ByVal postalcodes As String, _
     ByVal telephonemobile As String, ByVal telephonenumber As String, ByVal telephonehome As String, ByVal telephonePager As String, ByVal Title As String, ByVal uHomedir As String, _
-    ByVal groups As String, ByVal mynumber As Integer)
+    ByVal groups As String, ByVal mynumber As Integer) Handles DUsers.UserDetailWinNTb
         Dim MySearchParms As GLobals.SearchParameters
         ' The array bound 44 and the loop bound below must change together. The loop uses a fixed
         ' 44, not arr.Length - 1.
@@ -275,7 +275,7 @@ Partial Public Class Form1
                                  ByVal telephonemobile As String, _
                                  ByVal telephonenumber As String, ByVal telephonehome As String, _
                                  ByVal telephonePager As String, ByVal Title As String, ByVal uHomedir As String, _
-                                 ByVal groups As String, ByVal myNumber As Integer)
+                                 ByVal groups As String, ByVal myNumber As Integer) Handles DUsers.UserDetailWinNTbS
         Dim MySearchParms As GLobals.SearchParameters
         Dim arr As String() = New String(36) {Username, devname, description, Dept, firstname, fullname, lastname, othername, disabled, IsAcctLocked, LastLogin, lastfailedlogin, _
         badlogincount, expirationdate, PassExpireDate, _
@@ -375,7 +375,7 @@ Partial Public Class Form1
     ByVal graceloginallowed As String, ByVal graceloginsleft As String, ByVal profile As String, ByVal maxstorage As String, ByVal adspath As String, ByVal manager As String, _
     ByVal nameprefix As String, ByVal namesuffix As String, ByVal officelocations As String, ByVal picture As String, ByVal postaladdress As String, ByVal postalcodes As String, _
     ByVal telephonemobile As String, ByVal telephonenumber As String, ByVal telephonehome As String, ByVal telephonePager As String, ByVal Title As String, ByVal uHomedir As String, _
-    ByVal groups As String, ByVal mynumber As Integer)
+    ByVal groups As String, ByVal mynumber As Integer) Handles ADU.UserDetailWinNTb
         Dim MySearchParms As GLobals.SearchParameters
 
         Dim arr As String() = New String(44) {Username, devname, description, Dept, firstname, fullname, lastname, othername, disabled, IsAcctLocked, LastLogin, LastLogoff, lastfailedlogin, badloginaddress, badlogincount, _
@@ -623,7 +623,7 @@ Partial Public Class Form1
     ''' Two-column row (device name, shutdown status). The criteria column numbers for this task are
     ''' 0 and 1.
     ''' </summary>
-    Private Sub sdown_showdata(ByVal devname As String, ByVal shutdownstatus As String, ByVal tasknumber As Integer)
+    Private Sub sdown_showdata(ByVal devname As String, ByVal shutdownstatus As String, ByVal tasknumber As Integer) Handles Sdown.ShowData
         ' create file name
         Dim mysearchparms As GLobals.SearchParameters
         Dim arr As String() = New String(1) {devname, shutdownstatus}

@@ -231,7 +231,7 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub Grinfo_groupinfo(ByVal Groupname As String, ByVal GroupPath As String, ByVal Groupdesc As String, ByVal grtype As String, ByVal Groupmembers As String, ByVal myNumber As Integer)
+    Private Sub Grinfo_groupinfo(ByVal Groupname As String, ByVal GroupPath As String, ByVal Groupdesc As String, ByVal grtype As String, ByVal Groupmembers As String, ByVal myNumber As Integer) Handles grinfo.Groupinfo
         'use file because it crashed if done directly
         Dim tstr As Object
         'check searchassumes much
@@ -326,7 +326,7 @@ Partial Public Class Form1
     End Sub
 
 
-    Private Sub searchapp_ShowData(ByVal Devname As String, ByVal Appinfo As String, ByVal mytasknumber As Integer)
+    Private Sub searchapp_ShowData(ByVal Devname As String, ByVal Appinfo As String, ByVal mytasknumber As Integer) Handles SearchApp.ShowData
         Dim mydata() As String = {Devname, Appinfo}
 
         Dim col As SearchParameters
@@ -365,7 +365,7 @@ Partial Public Class Form1
 
         End Try
     End Sub
-    Private Sub InstApp_ShowData(ByVal Devname As String, ByVal Appinfo As String, ByVal mytasknumber As Integer)
+    Private Sub InstApp_ShowData(ByVal Devname As String, ByVal Appinfo As String, ByVal mytasknumber As Integer) Handles InstApp.ShowData
         Dim mydata() As String = {Devname, Appinfo}
 
         Dim col As SearchParameters
@@ -400,7 +400,7 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub hfix_showdatai(ByVal Devname As String, ByVal Hotfix As String, ByVal Hotfixstatus As String, ByVal Tasknum As Integer)
+    Private Sub hfix_showdatai(ByVal Devname As String, ByVal Hotfix As String, ByVal Hotfixstatus As String, ByVal Tasknum As Integer) Handles hfix.ShowDataI
         Dim mydata() As String = {Devname, Hotfix, Hotfixstatus}
 
         Dim col As SearchParameters
@@ -436,7 +436,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub hfix_showdata(ByVal Devname As String, ByVal Hotfix As String, ByVal HotfixComment As String, ByVal Tasknum As Integer)
+    Private Sub hfix_showdata(ByVal Devname As String, ByVal Hotfix As String, ByVal HotfixComment As String, ByVal Tasknum As Integer) Handles hfix.ShowData
         Dim mydata() As String = {Devname, Hotfix, HotfixComment}
 
         Dim col As SearchParameters
@@ -470,7 +470,7 @@ Partial Public Class Form1
         s.Close()
 
     End Sub
-    Private Sub zserv_ShowData(ByVal Devname As String, ByVal Servname As String, ByVal Status As String, ByVal Startup As String, ByVal Account As String, ByVal Tasknum As Integer)
+    Private Sub zserv_ShowData(ByVal Devname As String, ByVal Servname As String, ByVal Status As String, ByVal Startup As String, ByVal Account As String, ByVal Tasknum As Integer) Handles zserv.ShowData
         Dim mydata() As String = {Devname, Servname, Status, Startup, Account}
 
         Dim col As SearchParameters
@@ -600,7 +600,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Public Sub png_BPingResp(ByVal ip As String, ByVal Hname As String, ByVal REsp As String, ByVal MyTask As Integer)
+    Public Sub png_BPingResp(ByVal ip As String, ByVal Hname As String, ByVal REsp As String, ByVal MyTask As Integer) Handles PNG.BPingResp
 
         Dim mydata() As String = {ip, Hname, REsp}
         Dim col As SearchParameters

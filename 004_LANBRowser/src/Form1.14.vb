@@ -139,11 +139,11 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Shares_FError(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer)
+    Private Sub Shares_FError(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer) Handles shares.FError
         NTFSWriteToFIle(server, share, Errormessage, "-", "-", tasknum)
     End Sub
 
-    Private Sub shares_FoundFile(ByVal server As String, ByVal share As String, ByVal FileName As String, ByVal mytasknumber As Integer)
+    Private Sub shares_FoundFile(ByVal server As String, ByVal share As String, ByVal FileName As String, ByVal mytasknumber As Integer) Handles shares.FoundFile
 
         Dim p As Int32
         Dim w As String
@@ -175,7 +175,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Shares_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As NTFSPermStruct, ByVal mytasknumber As Integer)
+    Private Sub Shares_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As NTFSPermStruct, ByVal mytasknumber As Integer) Handles shares.SearchSubDir
 
         Dim Tdata As SearchParameters
         Dim SA() As String
@@ -370,7 +370,7 @@ Partial Public Class Form1
     Private Sub filecont_fileserv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filecont_fileserv.Click
         DoFileContents()
     End Sub
-    Private Sub W32FoundFile_FoundFile(ByVal server As String, ByVal share As String, ByVal findstring As String, ByVal tasknum As Integer)
+    Private Sub W32FoundFile_FoundFile(ByVal server As String, ByVal share As String, ByVal findstring As String, ByVal tasknum As Integer) Handles W32FileContents.FoundFile
         Dim p As Int32
         Dim v() As String
         Dim w As String
@@ -417,7 +417,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub w32filecontents_SearchSubDir(ByVal server As String, ByVal filename As String, ByRef FPropInfo As FileContentStruct, ByVal tasknum As Integer)
+    Private Sub w32filecontents_SearchSubDir(ByVal server As String, ByVal filename As String, ByRef FPropInfo As FileContentStruct, ByVal tasknum As Integer) Handles W32FileContents.SearchSubDir
         W32FileContents.SearchDrive(server, filename, FPropInfo, tasknum)
     End Sub
 
@@ -529,7 +529,7 @@ Partial Public Class Form1
     Private Sub filecomp_fileserv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filecomp_fileserv.Click
         dofilecompare()
     End Sub
-    Private Sub W32FileComp_Ferror(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer)
+    Private Sub W32FileComp_Ferror(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer) Handles W32FileComp.FError
         Dim p As Int32
         Dim v() As String
         Dim w As String
@@ -568,7 +568,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Compare results skip SearchOk, so every difference reported for the task is logged.
     ''' </summary>
-    Private Sub w32FileCOmp_FoundFile2(ByVal server As String, ByVal dserver As String, ByVal share As String, ByVal comppath As String, ByVal FileName As String, ByVal reason As String, ByVal fsize As String, ByVal fdate As String, ByVal tasknum As Integer)
+    Private Sub w32FileCOmp_FoundFile2(ByVal server As String, ByVal dserver As String, ByVal share As String, ByVal comppath As String, ByVal FileName As String, ByVal reason As String, ByVal fsize As String, ByVal fdate As String, ByVal tasknum As Integer) Handles W32FileComp.FoundFile2
         Dim p As Int32
         Dim v() As String
         Dim w As String

@@ -240,7 +240,7 @@ Partial Public Class Form1
         End If
     End Sub
     Private WithEvents WMIQ As WMIQueryClass
-    Private Sub WMIQ_Showdata1(ByVal Devname As String, ByVal NumberOfProps As Integer, ByVal tasknumber As Integer, ByVal p1 As Object, ByVal IsTitle As Boolean)
+    Private Sub WMIQ_Showdata1(ByVal Devname As String, ByVal NumberOfProps As Integer, ByVal tasknumber As Integer, ByVal p1 As Object, ByVal IsTitle As Boolean) Handles WMIQ.ShowData1
         Dim x As Integer
 
         Dim pp1 As String = CType(p1, String)
@@ -475,7 +475,7 @@ Partial Public Class Form1
         WTS_UserInfo.EnumerateWTSSessionInfo(SourceMachine, State, Machine, Sessid, Mynumber)
 
     End Sub
-    Private Sub wtts_ShowData2(ByVal SourceMachine As String, ByVal Sessid1 As String, ByVal Machine As String, ByVal Processid As String, ByVal userid As String, ByVal MyNumber As Integer)
+    Private Sub wtts_ShowData2(ByVal SourceMachine As String, ByVal Sessid1 As String, ByVal Machine As String, ByVal Processid As String, ByVal userid As String, ByVal MyNumber As Integer) Handles wtts.ShowData2
         Dim Sessid As Integer
         Dim value1() As String = {Sessid1, Machine, Processid, userid}
         Dim srchString As String = Val(Sessid1)

@@ -282,7 +282,7 @@ Partial Public Class Form1
     Private Sub disShares_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles disShares.Click
         OpenShares()
     End Sub
-    Private Sub CPUUTIL_ShowCpuUtil(ByVal Devname As String, ByVal Entryid As Integer, ByVal CpuUtiliz As String)
+    Private Sub CPUUTIL_ShowCpuUtil(ByVal Devname As String, ByVal Entryid As Integer, ByVal CpuUtiliz As String) Handles CPUUtil.ShowCpuUtil
         Dim i As Integer
         Dim strm As StreamWriter
         Dim fs As FileStream
@@ -326,7 +326,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub searchreg_ShowRegData(ByVal Devname As String, ByVal regpath As String, ByVal Regvalue As String, ByVal TaskNum As Integer)
+    Private Sub searchreg_ShowRegData(ByVal Devname As String, ByVal regpath As String, ByVal Regvalue As String, ByVal TaskNum As Integer) Handles SearchReg.ShowRegData
         Dim i As Integer
         Dim tfout As Object
         Dim Tmpregpath As String = regpath

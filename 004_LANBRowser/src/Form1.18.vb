@@ -364,7 +364,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ADQ_Showdata1(ByVal Devname As String, ByVal NumberOfProps As Integer, ByVal tasknumber As Integer, ByVal p1 As Object, ByVal IsTitle As Boolean)
+    Private Sub ADQ_Showdata1(ByVal Devname As String, ByVal NumberOfProps As Integer, ByVal tasknumber As Integer, ByVal p1 As Object, ByVal IsTitle As Boolean) Handles ADQ.ShowData1
 
         Dim adq As String
         Dim Datavalues() As String

@@ -238,7 +238,7 @@ Partial Public Class Form1
         If Debugging Then ZAddtolog("task " & taskid & " started.")
 
     End Sub
-    Private Sub iis1_SHowData(ByVal Device As String, ByVal SiteName As String, ByVal SiteType As String, ByVal SitePath As String, ByVal status As String, ByVal bindings As String, ByVal MyNum As Integer)
+    Private Sub iis1_SHowData(ByVal Device As String, ByVal SiteName As String, ByVal SiteType As String, ByVal SitePath As String, ByVal status As String, ByVal bindings As String, ByVal MyNum As Integer) Handles IIS1.SHowData
         Dim searchparms As SearchParameters
         Dim TAskid As Integer
         ' The column order is device, site name, bindings, type, path, status, with bindings moved
@@ -742,10 +742,10 @@ Partial Public Class Form1
     ''' <summary>
     ''' The status value s is ignored, and any call marks the task finished.
     ''' </summary>
-    Private Sub Comply_threadStatus(ByVal s As Integer, ByVal taskid As Integer)
+    Private Sub Comply_threadStatus(ByVal s As Integer, ByVal taskid As Integer) Handles Comply.ThreadStatus
         SetTaskStatus(taskid, LANBRowser.GLobals.TaskStatuses.finished)
     End Sub
-    Private Sub Comply_Statusmsg(ByVal s As String, ByVal taskid As Integer)
+    Private Sub Comply_Statusmsg(ByVal s As String, ByVal taskid As Integer) Handles Comply.MsgStatus
         ' Failures writing the status line are ignored.
         Try
             Dim fs As FileStream

@@ -27,7 +27,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub zsysup_showdata(ByVal Devname As String, ByVal dvalue As String, ByVal MyTasknumber As Integer)
+    Private Sub zsysup_showdata(ByVal Devname As String, ByVal dvalue As String, ByVal MyTasknumber As Integer) Handles zsysup.ShowData
         Dim sparms As GLobals.SearchParameters
         Dim fields(1) As String
         Dim I As Integer

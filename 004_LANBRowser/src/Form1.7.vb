@@ -424,7 +424,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Shared Sub dsk_DiskData(ByVal Device As String, ByVal DiskName As String, ByVal dLAbel As String, ByVal DiskType As String, ByVal filesystem As String, ByVal TotalSize As String, ByVal freespace As String, ByVal PcntFree As String, ByVal PcntUsed As String, ByVal tasknumber As Integer)
+    Private Shared Sub dsk_DiskData(ByVal Device As String, ByVal DiskName As String, ByVal dLAbel As String, ByVal DiskType As String, ByVal filesystem As String, ByVal TotalSize As String, ByVal freespace As String, ByVal PcntFree As String, ByVal PcntUsed As String, ByVal tasknumber As Integer) Handles dsk.DiskData
         Dim Search As SearchParameters
         Dim sr As IO.StreamWriter
 

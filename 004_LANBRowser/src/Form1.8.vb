@@ -111,7 +111,7 @@ Partial Public Class Form1
     ''' Writes one row per computer to the task's log file. There are 10 columns, or 11 when the
     ''' password age is shown.
     ''' </summary>
-    Private Sub dcomp_ShowCompData(ByVal Devname As String, ByVal Location As String, ByVal Memory As String, ByVal Cpus As String, ByVal CPUCOUnt As String, ByVal OSVer As String, ByVal SPVer As String, ByVal Drivesinfo As String, ByVal Volsinfo As String, ByVal serialnum As String, ByVal pwdage As String, ByVal showpwdage As Boolean, ByVal mytasknumber As Integer)
+    Private Sub dcomp_ShowCompData(ByVal Devname As String, ByVal Location As String, ByVal Memory As String, ByVal Cpus As String, ByVal CPUCOUnt As String, ByVal OSVer As String, ByVal SPVer As String, ByVal Drivesinfo As String, ByVal Volsinfo As String, ByVal serialnum As String, ByVal pwdage As String, ByVal showpwdage As Boolean, ByVal mytasknumber As Integer) Handles DCOMP.ShowCompData
         Dim SearchCriteria As GLobals.SearchParameters
 
         Dim FullInfo() As String
@@ -540,7 +540,7 @@ Partial Public Class Form1
     ''' Writes one 12-column row per network adapter. Filtering and append-or-create work as in
     ''' dcomp_ShowCompData.
     ''' </summary>
-    Private Sub z1_SendNetinfob(ByVal dname As String, ByVal niccard As String, ByVal IPAddress As String, ByVal subnetmask As String, ByVal gateway As String, ByVal DomainName As String, ByVal dhcp As String, ByVal dhcpserver As String, ByVal hostname As String, ByVal domainsearchlist As String, ByVal dnsserves As String, ByVal Winsservers As String, ByVal tasknumber As Integer)
+    Private Sub z1_SendNetinfob(ByVal dname As String, ByVal niccard As String, ByVal IPAddress As String, ByVal subnetmask As String, ByVal gateway As String, ByVal DomainName As String, ByVal dhcp As String, ByVal dhcpserver As String, ByVal hostname As String, ByVal domainsearchlist As String, ByVal dnsserves As String, ByVal Winsservers As String, ByVal tasknumber As Integer) Handles Z1.SendNetinfoB
         Dim SearchCriteria As GLobals.SearchParameters
 
         Dim FullInfo() As String = {dname, niccard, IPAddress, subnetmask, gateway, DomainName, _

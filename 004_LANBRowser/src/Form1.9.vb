@@ -225,7 +225,7 @@ Partial Public Class Form1
         docompinfoTools()
     End Sub
 
-    Private Sub lol_ShowDatab(ByVal Devname As String, ByVal Uname As String, ByVal ldomain As String, ByVal tasknumber As Integer)
+    Private Sub lol_ShowDatab(ByVal Devname As String, ByVal Uname As String, ByVal ldomain As String, ByVal tasknumber As Integer) Handles lol.ShowDataB
         Dim zt As GLobals.SearchParameters
         Dim zfoo() As String = New String() {Devname, Uname, ldomain}
         Dim logg As Object = GLobals.GetTaskLogFile(tasknumber)
