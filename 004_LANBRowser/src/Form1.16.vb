@@ -580,11 +580,11 @@ Partial Public Class Form1
             MsgBox("Error saving file " & ex.Message)
         End Try
     End Sub
-    Private Sub saveselect_File_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub saveselect_File_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles saveselect_File.Click
         SaveSelected()
     End Sub
 
-    Private Sub manedit_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub manedit_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles manedit_tools.Click
         ' Only one entry can be edited, because the result replaces the item at its original
         ' index.
         If ListView1.SelectedItems.Count > 1 Then

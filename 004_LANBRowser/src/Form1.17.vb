@@ -31,7 +31,7 @@ Partial Public Class Form1
     Private Sub installedApps_tools_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles installedApps_tools.Click
         doinstalledprograms()
     End Sub
-    Private Sub Enclusions_Ent_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Enclusions_Ent_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Enclusions_Ent.Click
         Dim fExclude As New frmExclude
 
         fExclude.ShowDialog()
@@ -100,7 +100,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ListView2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs)
+    Private Sub ListView2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView2.MouseUp
 
 
         If e.Button <> Windows.Forms.MouseButtons.Right Then Exit Sub
@@ -692,7 +692,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Verify_file_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Verify_file_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles Verify_file.Click
         VerifyIt()
     End Sub
 
@@ -705,7 +705,7 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs)
+    Private Sub Form1_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
 
         SetFormLocationAndSize()
     End Sub

@@ -53,7 +53,7 @@ Partial Public Class Form1
         End Try
     End Sub
 
-    Private Sub newDomains_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub newDomains_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles newDomains.Click
         Try
             Dim f As frmDomainCfg2
             f = New frmDomainCfg2

@@ -612,7 +612,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub pdoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs)
+    Private Sub pdoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pdoc.PrintPage
         Dim theDocument As TextDocument
         Dim Fontsize As Single = 8
         Try

@@ -15,6 +15,19 @@ Partial Public Class Form1
 
 #Region " Windows Form Designer generated code "
 
+    Public Sub New()
+        MyBase.New()
+
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+
+        'Add any initialization after the InitializeComponent() call
+        tasklist = New frmTaskList
+        LVwColumnsorter = New ListViewSorter
+        ListView1.ListViewItemSorter = LVwColumnsorter
+        Initialized = True
+    End Sub
+
 #End Region
 
 

@@ -188,7 +188,7 @@ Partial Public Class Form1
             Return False
         End Try
     End Function
-    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         ' This runs before anything else at load, so the updater is swapped before any other code
         ' can start it.
         CheckForUpdatetoSWupdate()
@@ -390,7 +390,7 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub Finsert_ReceiveDev(ByVal name As String, ByVal type As String, ByVal domain As String, ByVal version As String, ByVal ip As String, ByVal adpath As String)
+    Private Sub Finsert_ReceiveDev(ByVal name As String, ByVal type As String, ByVal domain As String, ByVal version As String, ByVal ip As String, ByVal adpath As String) Handles FInsert.AddNewDev
         ' The field order puts the IP at subitem 4, which is the column IsInList compares.
         Dim itm() As String = {name, type, domain, version, ip, adpath}
 
@@ -436,7 +436,7 @@ Partial Public Class Form1
         FInsert.Show()
 
     End Sub
-    Private Sub ListView1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs)
+    Private Sub ListView1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListView1.KeyUp
         If e.KeyValue = 45 Then
             'insert key
             InsertDevice()
@@ -723,7 +723,7 @@ Partial Public Class Form1
 
 #End Region
 
-    Private Sub Form1_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub Form1_SizeChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.SizeChanged
         If Initialized Then
             ' The lists keep a 20 px margin in width and 150 px in height. An 800 x 600 form gives
             ' 780 x 450 lists. ListView2 always follows ListView1.

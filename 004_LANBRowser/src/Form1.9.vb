@@ -611,7 +611,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub ListView1_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs)
+    Private Sub ListView1_ColumnClick(ByVal sender As Object, ByVal e As System.Windows.Forms.ColumnClickEventArgs) Handles ListView1.ColumnClick
         ' Determine whether the column is the same as the last column clicked.
         If e.Column = Me.LVwColumnsorter.SortColumn Then
             ' Reverse the current sort direction for this column.
