@@ -522,7 +522,7 @@ Partial Public Class ReportFormB
     Private Sub db_stuff2() Handles db.Stuff2
         Done = True
     End Sub
-    Private Sub db_stuff3() Handles db.Stuff2
+    Private Sub db_stuff3() Handles db.Stuff3
         Done = True
         Cancelled = True
     End Sub
@@ -608,6 +608,9 @@ Partial Public Class ReportFormB
     ''' Service controls of the SERVICES report. Each runs on the service of every selected row
     ''' (device in column 0, display name in column 1), sets the row's status as W32Services
     ''' writes it ("Started", "Paused", "" for stopped) and lists the outcome in a response window.
+    ''' A service with services it depends on (start) or services depending on it (stop) is handled
+    ''' with them through StartDependentservices / StopDependentservices under the wait dialog;
+    ''' restart stops it with its dependents and starts them again.
     ''' </summary>
     Private Sub StartService(ByVal sender As Object, ByVal e As System.EventArgs)
         ServiceAction(0)
@@ -625,6 +628,10 @@ Partial Public Class ReportFormB
         ServiceAction(3)
     End Sub
 
+    Private Sub RestartService(ByVal sender As Object, ByVal e As System.EventArgs)
+        ServiceAction(4)
+    End Sub
+
     Private Sub ServiceAction(ByVal action As Integer)
         If ListView1.SelectedItems.Count = 0 Then Exit Sub
         fr = New frmResponse
@@ -639,14 +646,26 @@ Partial Public Class ReportFormB
                 Else
                     Select Case action
                         Case 0
-                            If StartServ(SVC) Then
+                            Dim started As Boolean
+                            If GetDeps(SVC) Is Nothing Then
+                                started = StartServ(SVC)
+                            Else
+                                started = WithWaitDialog(Function() StartDependentservices(SVC))
+                            End If
+                            If started Then
                                 UpdateStatus(Device, Servname, "Started")
                                 fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " started on " & Device & vbCrLf
                             Else
                                 fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " did not start on " & Device & vbCrLf
                             End If
                         Case 1
-                            If StopServ(SVC) Then
+                            Dim stopped As Boolean
+                            If GetDepsT(SVC) Is Nothing Then
+                                stopped = StopServ(SVC)
+                            Else
+                                stopped = WithWaitDialog(Function() StopDependentservices(SVC))
+                            End If
+                            If stopped Then
                                 UpdateStatus(Device, Servname, "")
                                 fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " stopped on " & Device & vbCrLf
                             Else
@@ -664,6 +683,13 @@ Partial Public Class ReportFormB
                             SVC.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(15))
                             UpdateStatus(Device, Servname, "Started")
                             fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " resumed on " & Device & vbCrLf
+                        Case 4
+                            If WithWaitDialog(Function() StopDependentservices(SVC) AndAlso RestartDependentServices(SVC)) Then
+                                ZAddtoChangelog("Service " & Device & "\" & SVC.DisplayName & " restarted.")
+                                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " restarted on " & Device & vbCrLf
+                            Else
+                                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & Servname & " did not restart on " & Device & vbCrLf
+                            End If
                     End Select
                 End If
             Catch ex As Exception
@@ -676,28 +702,14 @@ Partial Public Class ReportFormB
     End Sub
 
     ''' <summary>
-    ''' Restarts the service of the first selected row: its dependents are stopped first, then it
-    ''' and its dependents are started again, under the wait dialog of db.
+    ''' Runs work under a new wait dialog (db), whose Stuff2/Stuff3 handlers set Done and Cancelled.
     ''' </summary>
-    Private Sub RestartService(ByVal sender As Object, ByVal e As System.EventArgs)
-        If ListView1.SelectedItems.Count = 0 Then Exit Sub
-        Dim Device As String = ListView1.SelectedItems(0).Text
-        Dim SVC As ServiceController = GetSVC(Device, ListView1.SelectedItems(0).SubItems(1).Text)
-        If SVC Is Nothing Then
-            MsgBox("Service " & ListView1.SelectedItems(0).SubItems(1).Text & " not found on " & Device)
-            Exit Sub
-        End If
+    Private Function WithWaitDialog(ByVal work As Func(Of Boolean)) As Boolean
         Done = False
         Cancelled = False
         db = New swClass
-        Dim waitthread As New System.Threading.Thread(AddressOf db.StartWait)
-        waitthread.SetApartmentState(System.Threading.ApartmentState.STA)
-        waitthread.Start()
-        If StopDependentservices(SVC) AndAlso RestartDependentServices(SVC) Then
-            ZAddtoChangelog("Service " & Device & "\" & SVC.DisplayName & " restarted.")
-        End If
-        If waitthread.IsAlive Then db.CancelIT()
-    End Sub
+        Return db.RunWithDialog(work)
+    End Function
 
     ''' <summary>
     ''' IIS controls of the IIS report (device column 0, site column 1, bindings column 2, type

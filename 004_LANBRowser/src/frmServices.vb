@@ -10,7 +10,7 @@ Public Class frmServices
 
     Private servInstallResp As frmResponse
     ''' <summary>
-    ''' Done is set by the db.Stuff2 handlers and ends the status wait loops in
+    ''' Done is set by the db.Stuff2 and db.Stuff3 handlers and ends the status wait loops in
     ''' StartDependentservices and StopDependentservices.
     ''' </summary>
     Private Done As Boolean = False
@@ -327,7 +327,7 @@ Public Class frmServices
     Private Sub db_stuff2() Handles db.Stuff2
         Done = True
     End Sub
-    Private Sub db_stuff3() Handles db.Stuff2
+    Private Sub db_stuff3() Handles db.Stuff3
         Done = True
         Cancelled = True
     End Sub
@@ -595,6 +595,83 @@ Public Class frmServices
 
         Return True
 
+    End Function
+    ''' <summary>
+    ''' Stop, Start and Restart act on the selected row's service, found by DisplayName among the
+    ''' controllers of ServiceDevName. A service that others depend on is stopped with them through
+    ''' StopDependentservices, and one that depends on others is started after them through
+    ''' StartDependentservices, each under the wait dialog; otherwise StopServ / StartServ do it.
+    ''' Restart is a stop followed by a start. The row and buttons then show the service's state.
+    ''' </summary>
+    Private Sub BnStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BnStop.Click
+        ServiceButton(True, False, "stop")
+    End Sub
+
+    Private Sub bnStart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bnStart.Click
+        ServiceButton(False, True, "start")
+    End Sub
+
+    Private Sub bnRestart_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bnRestart.Click
+        ServiceButton(True, True, "restart")
+    End Sub
+
+    Private Sub ServiceButton(ByVal StopIt As Boolean, ByVal StartIt As Boolean, ByVal What As String)
+        Try
+            If ListView1.SelectedItems.Count = 0 Then
+                Exit Sub
+            End If
+            Me.Cursor = System.Windows.Forms.Cursors.WaitCursor
+
+            Dim svName As String, SelIndex As Integer
+            svName = ListView1.SelectedItems(0).Text
+            SelIndex = ListView1.SelectedItems(0).Index
+            'Find the services
+            Dim thecomponent As ServiceProcess.ServiceController()
+            Dim xComp As ServiceProcess.ServiceController
+
+            thecomponent = ServiceProcess.ServiceController.GetServices(ServiceDevName)
+            For Each xComp In thecomponent
+                If xComp.DisplayName = svName Then
+                    Dim ok As Boolean = True
+                    If StopIt Then
+                        If GetDepsT(xComp) Is Nothing Then
+                            ok = StopServ(xComp)
+                        Else
+                            ok = WithWaitDialog(Function() StopDependentservices(xComp))
+                        End If
+                        xComp.Refresh()
+                    End If
+                    If ok AndAlso StartIt Then
+                        If GetDeps(xComp) Is Nothing Then
+                            ok = StartServ(xComp)
+                        Else
+                            ok = WithWaitDialog(Function() StartDependentservices(xComp.DisplayName))
+                        End If
+                        xComp.Refresh()
+                    End If
+                    UpdateServiceStatus(xComp, SelIndex)
+                    SetServiceButtons(xComp.DisplayName, SelIndex)
+                    Me.Cursor = System.Windows.Forms.Cursors.Default
+                    If Not ok Then MsgBox("Unable to " & What & " service " & svName)
+                    Exit For
+                End If
+            Next
+            Me.Cursor = System.Windows.Forms.Cursors.Default
+        Catch ex As Exception
+            Me.Cursor = System.Windows.Forms.Cursors.Default
+            MsgBox("Failed to " & What & " Service " & ex.Message)
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Runs work under a new wait dialog (db); its Stuff2 (done, timed out) and Stuff3 (Cancel)
+    ''' set Done, which ends the status loops of the dependency routines.
+    ''' </summary>
+    Private Function WithWaitDialog(ByVal work As Func(Of Boolean)) As Boolean
+        Done = False
+        Cancelled = False
+        db = New swClass
+        Return db.RunWithDialog(work)
     End Function
     Private Sub bnPause_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles bnPause.Click
 		Try

@@ -3,7 +3,7 @@ Friend Class swClass
     Event Stuff(ByVal s As String)
     Event Stuff3()
     Public Title As String
-    Dim fr As New FrmServicesWaitDlg
+    Dim WithEvents fr As New FrmServicesWaitDlg
     Public CanCancel As Boolean = False
     Public Sub SetdlgText(ByVal s As String)
         fr.DialogText = s
@@ -15,8 +15,31 @@ Friend Class swClass
     Public Sub CancelIT()
         CanCancel = True
         RaiseEvent Stuff2()
-        fr.Close()
+        ' Before StartWait has made the dialog's window, Close would dispose the form under
+        ' ShowDialog; fr_Load closes it then instead.
+        If fr.IsHandleCreated Then fr.Close()
     End Sub
+
+    Private Sub fr_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles fr.Load
+        If CanCancel Then fr.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Shows the dialog on its own STA thread while work runs on the caller's thread, and closes it
+    ''' when work returns unless work has called CancelIT. Returns once the dialog's thread has
+    ''' raised its last event, so no handler sees it after the caller's next run has begun.
+    ''' </summary>
+    Public Function RunWithDialog(ByVal work As Func(Of Boolean)) As Boolean
+        Dim waitthread As New System.Threading.Thread(AddressOf StartWait)
+        waitthread.SetApartmentState(System.Threading.ApartmentState.STA)
+        waitthread.Start()
+        Try
+            Return work()
+        Finally
+            If Not CanCancel Then CancelIT()
+            waitthread.Join()
+        End Try
+    End Function
     <DebuggerStepThrough()> _
     Public Sub StartWait()
         ' Blocks until fr closes; results other than Cancel or Abort raise no events.
