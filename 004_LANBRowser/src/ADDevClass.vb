@@ -177,7 +177,7 @@ Public Class ADDevClass
     ''' Case-insensitive exact match. When DevExcl is Nothing, the loop throws and the name counts
     ''' as not excluded.
     ''' </summary>
-    Private Function IsInList(ByVal Dname As String) As Boolean
+    Friend Function IsInList(ByVal Dname As String) As Boolean
         Dim D As Integer
         Try
             For D = 0 To DevExcl.Length - 1

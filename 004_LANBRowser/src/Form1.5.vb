@@ -489,6 +489,7 @@ Partial Public Class Form1
                 End Try
                 For i As Integer = 0 To count - 1
                     If GLobals.CancelUp = False Then Exit For
+                    If ADDevAdd.IsInList(netenum.GetDevName(i)) Then Continue For
                     Try
                         ADDevAdd_NewDevList(netenum.GetDevName(i), AdDomainController(netenum.GetDeviceType(i), dom), dom, netenum.GetVersion(i))
                     Catch ex As Exception

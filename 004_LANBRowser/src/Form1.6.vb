@@ -422,7 +422,7 @@ Partial Public Class Form1
 
 
     End Sub
-    Private Sub ADDEVADD_DEVError(ByVal s As String)
+    Private Sub ADDEVADD_DEVError(ByVal s As String) Handles ADDevAdd.DEVError
         Try
             ' Closing the dialog and showing the message share one Try, so if closing throws, the
             ' message is not shown.
@@ -433,14 +433,14 @@ Partial Public Class Form1
         End Try
 
     End Sub
-    Private Sub ADDEVADD_Caninfo(ByVal s As String)
+    Private Sub ADDEVADD_Caninfo(ByVal s As String) Handles ADDevAdd.CanInfo
 
         ccl.AddTxtToThread1(s)
 
     End Sub
 
 
-    Private Sub ADDEVADD_RecurseOU(ByVal Sou As String, ByVal s As Boolean, ByVal w As Boolean, ByVal WI As Boolean, ByVal IncludeSubs As Boolean)
+    Private Sub ADDEVADD_RecurseOU(ByVal Sou As String, ByVal s As Boolean, ByVal w As Boolean, ByVal WI As Boolean, ByVal IncludeSubs As Boolean) Handles ADDevAdd.NewDevList2
         Dim c1 As String
         c1 = Sou
         ' This copy is for the status text only; the full LDAP path is still what gets searched.

@@ -14,7 +14,7 @@ Partial Public Class Form1
     Private WithEvents ccl As CancelClass
     Private WithEvents dsk As DiskInfo
 
-    Private Sub ADDevAdd_NewDevList(ByVal D As String, ByVal T As String, ByVal O As String, ByVal v As String)
+    Private Sub ADDevAdd_NewDevList(ByVal D As String, ByVal T As String, ByVal O As String, ByVal v As String) Handles ADDevAdd.NewDevList
 
         If InStr(O, "LDAP://") = 1 Then
             O = Mid(O, 8, O.Length)

@@ -591,10 +591,10 @@ Module GLobals
         zo = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(AppRegParmPath, False)
         Try
             GetRegSettings = zo.GetValue(keyname)
+            zo.Close()
         Catch ex As Exception
             GetRegSettings = ""
         End Try
-        zo.Close()
 
     End Function
 
