@@ -475,7 +475,7 @@ Partial Public Class Form1
         WTS_UserInfo.EnumerateWTSSessionInfo(SourceMachine, State, Machine, Sessid, Mynumber)
 
     End Sub
-    Private Sub wtts_ShowData2(ByVal SourceMachine As String, ByVal Sessid1 As String, ByVal Machine As String, ByVal Processid As String, ByVal userid As String, ByVal MyNumber As Integer) Handles wtts.ShowData2
+    Private Sub wtts_ShowData2(ByVal SourceMachine As String, ByVal Sessid1 As String, ByVal Machine As String, ByVal Processid As String, ByVal userid As String, ByVal MyNumber As Integer)
         Dim Sessid As Integer
         Dim value1() As String = {Sessid1, Machine, Processid, userid}
         Dim srchString As String = Val(Sessid1)

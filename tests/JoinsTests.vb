@@ -1,0 +1,139 @@
+' Tests of LANBRowser's Form1 jobs as the program joins them: a menu item's Click reaching its
+' handler, and a worker's event reaching the Form1 sink that writes the task's report file, which
+' Timer1_Tick hands to ShowBReport. A worker's event is raised as its RaiseEvent would raise it,
+' through the delegate behind the event, so only what the Handles clauses join is reached.
+Imports System.Collections.Generic
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports LANBRowser
+
+<Collection("LANBrowser settings")>
+Public Class JoinsTests
+
+    Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    ''' <summary>
+    ''' DefDir with the folders the jobs write to (tasks, tmp, Favorites), the settings key the
+    ''' task numbers are kept in, and the logs.
+    ''' </summary>
+    Private Shared Function NewForm() As Form1
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests")
+        Directory.CreateDirectory(Path.Combine(dir, "tasks"))
+        Directory.CreateDirectory(Path.Combine(dir, "tmp"))
+        GLobals.DefDir = dir & "/"
+        GLobals.Refreshdir = GLobals.DefDir & "tmp"
+        If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
+        If GLobals.Changelog Is Nothing Then GLobals.Changelog = Path.Combine(dir, "lbchanges.log")
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+        Return New Form1
+    End Function
+
+    ''' <summary>Puts a worker into a WithEvents field of Form1, which joins its Handles subs.</summary>
+    Private Shared Sub Assign(ByVal f As Form1, ByVal field As String, ByVal worker As Object)
+        GetType(Form1).GetProperty(field, Flags).SetValue(f, worker, Nothing)
+    End Sub
+
+    ''' <summary>Raises a worker's event as its RaiseEvent does.</summary>
+    Private Shared Sub Raise(ByVal worker As Object, ByVal eventName As String, ByVal args() As Object)
+        Dim d As [Delegate] = CType(worker.GetType().GetField(eventName & "Event", Flags).GetValue(worker), [Delegate])
+        Assert.True(d IsNot Nothing, eventName & " has no handler")
+        d.DynamicInvoke(args)
+    End Sub
+
+    Private Shared Function CallForm(ByVal f As Form1, ByVal name As String, ByVal ParamArray args() As Object) As Object
+        Return GetType(Form1).GetMethod(name, Flags).Invoke(f, args)
+    End Function
+
+    Private Shared Function Rows(ByVal task As Integer) As String()
+        Dim file As String = GLobals.GetTaskLogFile(task)
+        If Not IO.File.Exists(file) Then Return New String() {}
+        Return IO.File.ReadAllLines(file)
+    End Function
+
+    ''' <summary>Ticks Form1's timer until the task's report window is open (or the time is up).</summary>
+    Private Shared Function ReportOf(ByVal f As Form1, ByVal task As Integer, ByVal seconds As Integer) As Form
+        Dim until As Date = Now.AddSeconds(seconds)
+        Do
+            CallForm(f, "Timer1_Tick", f, EventArgs.Empty)
+            Application.DoEvents()
+            For Each frm As Form In Application.OpenForms
+                Dim rb As ReportFormB = TryCast(frm, ReportFormB)
+                If rb IsNot Nothing AndAlso CInt(GetType(ReportFormB).GetField("MyReportID", Flags).GetValue(rb)) = task Then Return rb
+            Next
+            Threading.Thread.Sleep(50)
+        Loop While Now < until
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' One row a Windows-only job: the Form1 field its thread puts the worker in, the worker, the
+    ''' event and the values it carries (-1 stands for the task number), and the fields the report
+    ''' row must hold in order.
+    ''' </summary>
+    Public Shared Iterator Function WindowsSinks() As IEnumerable(Of Object())
+        Dim n As Integer = -1
+        Yield New Object() {"dsk", New DiskInfo, "DiskData", New Object() {"PC1", "C:", "SYS", "Fixed", "NTFS", "100", "40", "40", "60", n}, "PC1 C: SYS Fixed NTFS 100 40 40 60"}
+        Yield New Object() {"Z1", New W32Netinfo, "SendNetinfoB", New Object() {"PC1", "NIC0", "10.1.1.5", "255.0.0.0", "10.1.1.1", "corp", "Yes", "10.1.1.2", "pc1", "corp", "10.1.1.3", "10.1.1.4", n}, "PC1 NIC0 10.1.1.5 255.0.0.0 10.1.1.1 corp Yes 10.1.1.2 pc1 corp 10.1.1.3 10.1.1.4"}
+        Yield New Object() {"DCOMP", New CompSysInfo, "ShowCompData", New Object() {"PC1", "Hall", "512", "x86", "2", "5.1", "SP2", "C:", "SYS", "S1", "30", False, n}, "PC1 Hall 512 x86 2 5.1 SP2 C: SYS S1"}
+        Yield New Object() {"zserv", New W32Services, "ShowData", New Object() {"PC1", "Spooler", "Running", "Auto", "LocalSystem", n}, "PC1 Spooler Running Auto LocalSystem"}
+        Yield New Object() {"zsysup", New W32Sysup, "ShowData", New Object() {"PC1", "3 days", n}, "PC1 3 days"}
+        Yield New Object() {"Sdown", New zShutdown, "ShowData", New Object() {"PC1", "Restarting", n}, "PC1 Restarting"}
+        Yield New Object() {"grinfo", New W32Groups, "Groupinfo", New Object() {"Admins", "WinNT://PC1/Admins", "Local admins", "bob", "Local", n}, "Admins WinNT://PC1/Admins Local admins bob Local"}
+        Yield New Object() {"InstApp", New W32InstApps, "ShowData", New Object() {"PC1", "Editor 2", n}, "PC1 Editor 2"}
+        Yield New Object() {"SearchApp", New W32InstApps, "ShowData", New Object() {"PC1", "Viewer 3", n}, "PC1 Viewer 3"}
+        Yield New Object() {"hfix", New W32Hotfix, "ShowData", New Object() {"PC1", "KB100", "Security", n}, "PC1 KB100 Security"}
+        Yield New Object() {"hfix", New W32Hotfix, "ShowDataI", New Object() {"PC1", "KB200", "Installed", n}, "PC1 KB200 Installed"}
+        Yield New Object() {"CPUUtil", New W32CpuUtil, "ShowCpuUtil", New Object() {"PC1", n, "12%"}, "PC1 12%"}
+        Yield New Object() {"IIS1", New W32IISInfo, "SHowData", New Object() {"PC1", "Web", "W3SVC", "C:\www", "Started", ":80:", n}, "PC1 Web :80: W3SVC C:\www Started"}
+        Yield New Object() {"lol", New W32Lol, "ShowDataB", New Object() {"PC1", "bob", "CORP", n}, "PC1 bob CORP"}
+        Yield New Object() {"WMIQ", New WMIQueryClass, "ShowData1", New Object() {"PC1", 2, n, "Win32" & vbTab & "5.1", False}, "PC1 Win32 5.1"}
+        Yield New Object() {"ADQ", New ADQueryClass, "ShowData1", New Object() {"CN=PC1", 1, n, "PC1.corp", False}, "CN=PC1 PC1.corp"}
+        Yield New Object() {"PNG", New DBICMP, "BPingResp", New Object() {"10.1.1.5", "pc1", "12 ms", n}, "10.1.1.5 pc1 12 ms"}
+        Yield New Object() {"DUsers", New ADUsers, "UserDetailWinNTbL", New Object() {"bob", "PC1", "Bob's", "Bob B", "No", "No", "today", "H:", "s.cmd", "P", "0", "WinNT://PC1/bob", "Users", n}, "bob PC1 Bob's Bob B No No today H: s.cmd P 0 WinNT://PC1/bob Users"}
+        Yield New Object() {"ADU", New ADUsers, "UserInfoz", New Object() {"bob", "CORP", "Bob's", "Bob B", "No", n}, "bob CORP Bob's Bob B No"}
+        Yield New Object() {"ADU", New ADUsers, "UserDetailWinNTb", Values(45), Expected(45)}
+        Yield New Object() {"DUsers", New ADUsers, "UserDetailWinNTbS", Values(37), Expected(37)}
+        Yield New Object() {"shares", New EnumerateFileS, "FoundFile", New Object() {"PC1", "d$", "\\PC1\d$\data\a.txt", n}, "PC1 d$ \\PC1\d$\data\a.txt N/A N/A"}
+        Yield New Object() {"Comply", New W32Compliance("", 0), "MsgStatus", New Object() {"PC1" & vbTab & "ERROR" & vbTab & "PC1 is unreachable.", n}, "PC1 ERROR PC1 is unreachable."}
+        Yield New Object() {"ADU2", New ADUsers2, "UserPropsData", New Object() {"bob", "CORP", "bob" & vbTab & "CORP" & vbTab & "Bob B", n, False}, "bob CORP Bob B"}
+    End Function
+
+    ''' <summary>Values v0..v(count-1) and the task number, for the long user detail events.</summary>
+    Private Shared Function Values(ByVal count As Integer) As Object()
+        Dim v(count) As Object
+        For i As Integer = 0 To count - 1
+            v(i) = "v" & i
+        Next
+        v(count) = -1
+        Return v
+    End Function
+
+    Private Shared Function Expected(ByVal count As Integer) As String
+        Dim v(count - 1) As String
+        For i As Integer = 0 To count - 1
+            v(i) = "v" & i
+        Next
+        Return String.Join(" ", v)
+    End Function
+
+    <Theory>
+    <MemberData(NameOf(WindowsSinks))>
+    Public Sub WindowsOnlyJob_SinkWritesTheReportRowFromItsWorkersEvent(ByVal field As String, ByVal worker As Object, ByVal eventName As String, ByVal args() As Object, ByVal expected As String)
+        Dim f As Form1 = NewForm()
+        Dim task As Integer = GLobals.AddtoTaskList(field & " " & eventName, "JOINS", "NORMAL")
+        For i As Integer = 0 To args.Length - 1
+            If TypeOf args(i) Is Integer AndAlso CInt(args(i)) = -1 Then args(i) = task
+        Next
+        Assign(f, field, worker)
+        Try
+            Raise(worker, eventName, args)
+        Finally
+            ' A shared event (ADUsers' UserDetailWinNTbS) stays joined to every form holding a worker.
+            Assign(f, field, Nothing)
+        End Try
+        Dim r() As String = Rows(task)
+        Assert.Single(r)
+        Assert.Equal(expected, r(0).Replace(vbTab, " ").Trim())
+    End Sub
+
+End Class
