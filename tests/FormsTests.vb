@@ -15,7 +15,7 @@ Public Class FormsTests
     ''' open a nested dialog (a message box); the next step then answers it from that dialog's loop,
     ''' but only on a form that the running step did not already have before it.
     ''' </summary>
-    Private Class Driver
+    Friend Class Driver
         Private ReadOnly Steps As New Queue(Of KeyValuePair(Of String, Action(Of Form)))
         Private ReadOnly Running As New Stack(Of List(Of Form))
 
@@ -52,12 +52,13 @@ Public Class FormsTests
         End Sub
     End Class
 
+    ''' <summary>
+    ''' The settings key the windows read, and logs for their messages (kept where another test
+    ''' class has set them).
+    ''' </summary>
     Private Shared Sub Settings()
-        Dim d As String = Path.Combine("/tmp", "forms_" & Guid.NewGuid.ToString("N").Substring(0, 8))
-        Directory.CreateDirectory(d)
-        GLobals.DefDir = d & "/"
-        GLobals.Systemlog = Path.Combine(d, "sys.log")
-        GLobals.Changelog = Path.Combine(d, "change.log")
+        If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = "/tmp/formstests_sys.log"
+        If GLobals.Changelog Is Nothing Then GLobals.Changelog = "/tmp/formstests_change.log"
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
     End Sub
 

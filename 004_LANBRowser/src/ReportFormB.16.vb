@@ -80,13 +80,27 @@ Partial Public Class ReportFormB
     Private Sub pprint()
         ' PrintVertically chooses the single-column fixed-width report (pdoc) over the
         ' multi-column one (hdoc).
+        ' Both PrintPage handlers read their lines from a TextDocument: the "Column:Value" lines of
+        ' ConvertToFile for pdoc, the headers and then each row's cells, NumberOfCols to a row, for hdoc.
         If PrintVertically Then
+            pdoc = New TextDocument(System.IO.File.ReadAllLines(ConvertToFile()))
             Dim myprint As New PrintDialog
             myprint.Document = pdoc
             If myprint.ShowDialog = DialogResult.OK Then
                 pdoc.Print()
             End If
         Else
+            NumberOfCols = ListView1.Columns.Count
+            Dim cells As New List(Of String)
+            For x As Integer = 0 To NumberOfCols - 1
+                cells.Add(ListView1.Columns(x).Text)
+            Next
+            For Each row As ListViewItem In ListView1.Items
+                For x As Integer = 0 To NumberOfCols - 1
+                    If x < row.SubItems.Count Then cells.Add(row.SubItems(x).Text) Else cells.Add(String.Empty)
+                Next
+            Next
+            hdoc = New TextDocument(cells.ToArray)
             Dim myprint As New PrintDialog
             myprint.Document = hdoc
             If myprint.ShowDialog = DialogResult.OK Then

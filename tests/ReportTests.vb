@@ -1,0 +1,122 @@
+' Tests of LANBRowser's results viewer, ReportFormB, opened on a task's report file as Form1's
+' ShowBReport opens it: the rows listed, File > Save, File > Print up to the print dialog (Mono here
+' has no printer, so the document stops there), and the event log report's Clear action run through
+' the Actions menu the form builds, against Mono's file-backed event log.
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports LANBRowser
+
+Public Class ReportTests
+
+    Private Shared Function Record(ByVal device As String, ByVal log As String, ByVal text As String) As String
+        Return String.Join(vbTab, {device, log, "Error", "12/1/2026", "10:00:00", "Src", "None", "100", device, "N/A", text})
+    End Function
+
+    ''' <summary>
+    ''' Writes the records as Form1's event log sink does (a blank line after each) into a new task's
+    ''' file, and opens the report on that task as ShowBReport does.
+    ''' </summary>
+    Private Shared Function OpenEventLogReport(ByVal ParamArray records() As String) As ReportFormB
+        If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = "/tmp/reporttests_sys.log"
+        If GLobals.Changelog Is Nothing Then GLobals.Changelog = "/tmp/reporttests_change.log"
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+        ' The task's file and the print's temporary files lie under DefDir (kept where another test
+        ' class has set it); Mono maps the backslashes of absolute paths only.
+        If String.IsNullOrEmpty(GLobals.DefDir) Then GLobals.DefDir = Path.Combine(Path.GetTempPath(), "reporttests") & "/"
+        Directory.CreateDirectory(Path.Combine(GLobals.DefDir, "tmp"))
+        Dim task As Integer = GLobals.AddtoTaskList("Eventlog(PC1 ..", "EVENTLOG", "NORMAL")
+        Dim file As String = Path.GetFullPath(GLobals.GetTaskLogFile(task).Replace("\", "/"))
+        Directory.CreateDirectory(Path.GetDirectoryName(file))
+        Using w As New StreamWriter(file)
+            For Each r As String In records
+                w.WriteLine(r)
+                w.WriteLine()
+            Next
+        End Using
+        GLobals.ReportTaskId = task
+        Dim rb As New ReportFormB
+        rb.Show()
+        Return rb
+    End Function
+
+    Private Shared Sub Click(ByVal f As Form, ByVal text As String)
+        f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = text).PerformClick()
+    End Sub
+
+    <Fact>
+    Public Sub SavedReport_IsListed_SavedWithItsColumns_AndItsLinesGoToThePrintDialog()
+        Dim rb As ReportFormB = OpenEventLogReport(Record("PC1", "Application", "disk full"), Record("PC2", "System", "late"))
+        Assert.Equal({"PC1|Application|disk full", "PC2|System|late"}, rb.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(10).Text).ToArray())
+
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
+        key.SetValue("SaveDelimChar", ";")
+        key.SetValue("SaveCols", "1")
+        key.SetValue("SaveTitle", "0")
+        key.Close()
+        Dim saved As String = Path.Combine(Path.GetTempPath(), "reporttests_saved.txt")
+        File.Delete(saved)
+        Dim printed As TextDocument = Nothing
+        Dim drv As New FormsTests.Driver
+        drv.When("DialogForm", Sub(f As Form)
+                                   f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
+                                   Click(f, "Save")
+                               End Sub)
+        rb.MenuItem2.PerformClick()
+        drv.When("DialogForm", Sub(f As Form)
+                                   Dim owner As FieldInfo = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic).GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                   printed = CType(CType(owner.GetValue(f), PrintDialog).Document, TextDocument)
+                                   Click(f, "Cancel")
+                               End Sub)
+        rb.MenuItem3.PerformClick()
+        drv.Done()
+        rb.Close()
+
+        Assert.Equal(0, drv.Pending)
+        Dim lines() As String = File.ReadAllLines(saved)
+        Assert.Equal("Device;Eventlog;Status", String.Join(";", lines(0).Split(";"c).Take(3)))
+        Assert.Equal({"PC1;Application;Error", "PC2;System;Error"}, lines.Skip(1).Select(Function(l) String.Join(";", l.Split(";"c).Take(3))).ToArray())
+        Assert.Equal(3, lines.Length)
+        ' The event log report prints vertically: one "Column:Value" line per cell, the rows apart.
+        Assert.Equal({"Device:PC1", "Eventlog:Application"}, printed.text.Take(2).ToArray())
+        Assert.Contains("Device:PC2", printed.text)
+        Assert.Contains(rb.ListView1.Columns(10).Text & ":late", printed.text)
+    End Sub
+
+    <Fact>
+    Public Sub EventLogReport_ClearThroughItsMenu_ClearsEachSelectedLogOnce()
+        Dim before As String = Environment.GetEnvironmentVariable("MONO_EVENTLOG_TYPE")
+        Dim store As String = Path.Combine(Path.GetTempPath(), "reporttests_evl")
+        If Directory.Exists(store) Then Directory.Delete(store, True)
+        Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", "local:" & store)
+        Try
+            System.Diagnostics.EventLog.CreateEventSource("ReportTestsApp", "Application")
+            System.Diagnostics.EventLog.CreateEventSource("ReportTestsSys", "System")
+            System.Diagnostics.EventLog.WriteEntry("ReportTestsApp", "one")
+            System.Diagnostics.EventLog.WriteEntry("ReportTestsSys", "two")
+            Dim rb As ReportFormB = OpenEventLogReport(Record("PC1", "Application", "a"), Record("PC1", "Application", "b"), Record("PC2", "System", "c"))
+            Dim item As ListViewItem
+            For Each item In rb.ListView1.Items
+                item.Selected = True
+            Next
+            Dim response As String = Nothing
+            Dim drv As New FormsTests.Driver
+            drv.When("MessageBoxForm", Sub(f As Form) Click(f, "Yes"))
+            drv.When("frmResponse", Sub(f As Form)
+                                        response = CType(f, frmResponse).TextBox1.Text
+                                        f.Close()
+                                    End Sub)
+            rb.Actions_Top.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "&Clear").PerformClick()
+            drv.Done()
+            rb.Close()
+
+            Assert.Equal(0, drv.Pending)
+            Assert.Equal({"Application log on PC1 cleared.", "System log on PC2 cleared."}, response.Split({vbCrLf}, StringSplitOptions.RemoveEmptyEntries))
+            Assert.Equal(0, New System.Diagnostics.EventLog("Application").Entries.Count)
+            Assert.Equal(0, New System.Diagnostics.EventLog("System").Entries.Count)
+        Finally
+            Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", before)
+        End Try
+    End Sub
+
+End Class
