@@ -15,7 +15,7 @@ Public Class SvcTests
     ''' <summary>
     ''' Writes the settings the service reads, starts it on DEFDir and waits for its port.
     ''' </summary>
-    Private Shared Function StartService(ByVal defdir As String, ByVal iniLines As String) As Integer
+    Friend Shared Function StartService(ByVal defdir As String, ByVal iniLines As String) As Integer
         Directory.CreateDirectory(defdir)
         File.WriteAllText(Path.Combine(defdir, "DWMain.ini"), iniLines)
         Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey("Software\MelreNor\Devwatch\Settings")
@@ -29,17 +29,18 @@ Public Class SvcTests
         psi.EnvironmentVariables("MONO_IOMAP") = "all"
         Process.Start(psi).WaitForExit()
         ' Its own listener is up once its log says so (the port may still be held by another).
-        Dim logfile As String = Path.Combine(defdir, "DevWatch20.log")
+        Dim logfile As String = Path.Combine(defdir, "Devwatch20.log")
         For i As Integer = 1 To 200
             Thread.Sleep(100)
             If File.Exists(logfile) AndAlso File.ReadAllText(logfile).Contains("Waiting for a connection") Then
                 Return CInt(File.ReadAllText(lockfile).Trim)
             End If
         Next
+        If File.Exists(lockfile) Then StopService(CInt(File.ReadAllText(lockfile).Trim))
         Throw New Exception("service did not start")
     End Function
 
-    Private Shared Sub StopService(ByVal pid As Integer)
+    Friend Shared Sub StopService(ByVal pid As Integer)
         Process.Start("kill", "-TERM " & pid).WaitForExit()
         ' Not our child, so WaitForExit can't be had: wait until the process is gone.
         For i As Integer = 1 To 100

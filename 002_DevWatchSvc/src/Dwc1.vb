@@ -88,6 +88,7 @@ Public Class dwc1
     End Sub
 
     Private Sub Listener()
+        Dim t As TcpListener
         Try
             Dim Client As TcpClient
             Dim RecievBuffer As Byte()
@@ -101,7 +102,7 @@ Public Class dwc1
             ipAddress = System.Net.IPAddress.Parse("127.0.0.1")
 
 
-            Dim t As New TcpListener(ipAddress, port)
+            t = New TcpListener(ipAddress, port)
             t.Start()
             'Bytes are quicker to send then strings
             RecievBuffer = New [Byte](2048) {}
@@ -156,7 +157,6 @@ Public Class dwc1
                             If j > 99 Then
                                 Zaddtolog("Listener: ct > 99  Raising restart event")
                                 Client.Close()
-                                t.Stop()
                                 If Debugging Then
                                     Throw New Exception("DatatoSend has been waiting too long")
                                 End If
@@ -186,12 +186,13 @@ Public Class dwc1
 
                 End If
             End While
-            t.Stop()
         Catch ex As Exception
             ' Any exception ends this thread; ReStartThread lets the owner start a fresh one.
             Zaddtolog("ListenerThread Exception:" & ex.Message)
             RaiseEvent ReStartThread() 'This is raised so a refresh of all devices is done in main
         Finally
+            ' Lets go of the port on every way out, so a new listener can take it.
+            If Not t Is Nothing Then t.Stop()
         End Try
         Zaddtolog("Listener thread finished...")
     End Sub
