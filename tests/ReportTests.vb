@@ -9,15 +9,18 @@ Imports LANBRowser
 
 Public Class ReportTests
 
+    ''' <summary>
+    ''' An event log record as Form1's event log sink writes it, with its blank line after it.
+    ''' </summary>
     Private Shared Function Record(ByVal device As String, ByVal log As String, ByVal text As String) As String
-        Return String.Join(vbTab, {device, log, "Error", "12/1/2026", "10:00:00", "Src", "None", "100", device, "N/A", text})
+        Return String.Join(vbTab, {device, log, "Error", "12/1/2026", "10:00:00", "Src", "None", "100", device, "N/A", text}) & vbCrLf
     End Function
 
     ''' <summary>
-    ''' Writes the records as Form1's event log sink does (a blank line after each) into a new task's
-    ''' file, and opens the report on that task as ShowBReport does.
+    ''' Writes the lines into the file of a new task of the report type, and opens the report on that
+    ''' task as ShowBReport does.
     ''' </summary>
-    Private Shared Function OpenEventLogReport(ByVal ParamArray records() As String) As ReportFormB
+    Private Shared Function OpenReport(ByVal reportType As String, ByVal ParamArray lines() As String) As ReportFormB
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = "/tmp/reporttests_sys.log"
         If GLobals.Changelog Is Nothing Then GLobals.Changelog = "/tmp/reporttests_change.log"
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
@@ -25,13 +28,12 @@ Public Class ReportTests
         ' class has set it); Mono maps the backslashes of absolute paths only.
         If String.IsNullOrEmpty(GLobals.DefDir) Then GLobals.DefDir = Path.Combine(Path.GetTempPath(), "reporttests") & "/"
         Directory.CreateDirectory(Path.Combine(GLobals.DefDir, "tmp"))
-        Dim task As Integer = GLobals.AddtoTaskList("Eventlog(PC1 ..", "EVENTLOG", "NORMAL")
+        Dim task As Integer = GLobals.AddtoTaskList(reportType & "(PC1 ..", reportType, "NORMAL")
         Dim file As String = Path.GetFullPath(GLobals.GetTaskLogFile(task).Replace("\", "/"))
         Directory.CreateDirectory(Path.GetDirectoryName(file))
         Using w As New StreamWriter(file)
-            For Each r As String In records
-                w.WriteLine(r)
-                w.WriteLine()
+            For Each l As String In lines
+                w.WriteLine(l)
             Next
         End Using
         GLobals.ReportTaskId = task
@@ -44,9 +46,26 @@ Public Class ReportTests
         f.Controls.OfType(Of Button).First(Function(b) b.Text.Replace("&", "") = text).PerformClick()
     End Sub
 
+    ''' <summary>
+    ''' Runs File > Print and returns the lines of the document the print dialog was given; the
+    ''' dialog is cancelled (no printer here).
+    ''' </summary>
+    Private Shared Function PrintedLines(ByVal rb As ReportFormB) As String()
+        Dim printed As TextDocument = Nothing
+        Dim drv As New FormsTests.Driver
+        drv.When("DialogForm", Sub(f As Form)
+                                   Dim owner As FieldInfo = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic).GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
+                                   printed = CType(CType(owner.GetValue(f), PrintDialog).Document, TextDocument)
+                                   Click(f, "Cancel")
+                               End Sub)
+        rb.MenuItem3.PerformClick()
+        drv.Done()
+        Return printed.text
+    End Function
+
     <Fact>
     Public Sub SavedReport_IsListed_SavedWithItsColumns_AndItsLinesGoToThePrintDialog()
-        Dim rb As ReportFormB = OpenEventLogReport(Record("PC1", "Application", "disk full"), Record("PC2", "System", "late"))
+        Dim rb As ReportFormB = OpenReport("EVENTLOG", Record("PC1", "Application", "disk full"), Record("PC2", "System", "late"))
         Assert.Equal({"PC1|Application|disk full", "PC2|System|late"}, rb.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(10).Text).ToArray())
 
         Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
@@ -56,20 +75,14 @@ Public Class ReportTests
         key.Close()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "reporttests_saved.txt")
         File.Delete(saved)
-        Dim printed As TextDocument = Nothing
         Dim drv As New FormsTests.Driver
         drv.When("DialogForm", Sub(f As Form)
                                    f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
                                    Click(f, "Save")
                                End Sub)
         rb.MenuItem2.PerformClick()
-        drv.When("DialogForm", Sub(f As Form)
-                                   Dim owner As FieldInfo = GetType(CommonDialog).GetNestedType("DialogForm", BindingFlags.NonPublic).GetField("owner", BindingFlags.NonPublic Or BindingFlags.Instance)
-                                   printed = CType(CType(owner.GetValue(f), PrintDialog).Document, TextDocument)
-                                   Click(f, "Cancel")
-                               End Sub)
-        rb.MenuItem3.PerformClick()
         drv.Done()
+        Dim printed() As String = PrintedLines(rb)
         rb.Close()
 
         Assert.Equal(0, drv.Pending)
@@ -78,9 +91,17 @@ Public Class ReportTests
         Assert.Equal({"PC1;Application;Error", "PC2;System;Error"}, lines.Skip(1).Select(Function(l) String.Join(";", l.Split(";"c).Take(3))).ToArray())
         Assert.Equal(3, lines.Length)
         ' The event log report prints vertically: one "Column:Value" line per cell, the rows apart.
-        Assert.Equal({"Device:PC1", "Eventlog:Application"}, printed.text.Take(2).ToArray())
-        Assert.Contains("Device:PC2", printed.text)
-        Assert.Contains(rb.ListView1.Columns(10).Text & ":late", printed.text)
+        Assert.Equal({"Device:PC1", "Eventlog:Application"}, printed.Take(2).ToArray())
+        Assert.Contains("Device:PC2", printed)
+        Assert.Contains(rb.ListView1.Columns(10).Text & ":late", printed)
+    End Sub
+
+    <Fact>
+    Public Sub ServicesReport_PrintsItsHeadersThenEachRowsCells()
+        Dim rb As ReportFormB = OpenReport("SERVICES", "PC1" & vbTab & "Spooler" & vbTab & "Started" & vbTab & "Automatic" & vbTab & "LocalSystem", "PC2" & vbTab & "Fax" & vbTab & "" & vbTab & "Manual")
+        Dim printed() As String = PrintedLines(rb)
+        rb.Close()
+        Assert.Equal({"Device", "ServiceName", "Status", "Startup", "Account", "PC1", "Spooler", "Started", "Automatic", "LocalSystem", "PC2", "Fax", "", "Manual", ""}, printed)
     End Sub
 
     <Fact>
@@ -94,7 +115,7 @@ Public Class ReportTests
             System.Diagnostics.EventLog.CreateEventSource("ReportTestsSys", "System")
             System.Diagnostics.EventLog.WriteEntry("ReportTestsApp", "one")
             System.Diagnostics.EventLog.WriteEntry("ReportTestsSys", "two")
-            Dim rb As ReportFormB = OpenEventLogReport(Record("PC1", "Application", "a"), Record("PC1", "Application", "b"), Record("PC2", "System", "c"))
+            Dim rb As ReportFormB = OpenReport("EVENTLOG", Record("PC1", "Application", "a"), Record("PC1", "Application", "b"), Record("PC2", "System", "c"))
             Dim item As ListViewItem
             For Each item In rb.ListView1.Items
                 item.Selected = True
