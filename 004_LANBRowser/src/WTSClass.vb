@@ -92,11 +92,6 @@ Public Class WTSClass
     Dim arrWTSSessions() As WTS_SESSION_INFO
 
     ''' <summary>
-    ''' Returns 0 when the disconnect succeeds, otherwise the Win32 error code, or 2 if an exception
-    ''' is raised after the server is opened. A zero or negative handle skips the disconnect and
-    ''' returns 0.
-    ''' </summary>
-    ''' <summary>
     ''' Logs the session off; returns 0 on success, otherwise the Win32 error code (2 on an
     ''' exception), as DisConnectSession does.
     ''' </summary>
@@ -132,6 +127,11 @@ Public Class WTSClass
         End Try
     End Function
 
+    ''' <summary>
+    ''' Returns 0 when the disconnect succeeds, otherwise the Win32 error code, or 2 if an exception
+    ''' is raised after the server is opened. A zero or negative handle skips the disconnect and
+    ''' returns 0.
+    ''' </summary>
     Public Function DisConnectSession(Server As String, Sessionid As Integer) As Integer
         Dim winServer As Integer, Result As Integer, LastError As Integer
 
