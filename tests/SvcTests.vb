@@ -141,8 +141,9 @@ Public Class SvcTests
         Dim smtpThread As New Thread(Sub() SmtpSession(smtp, mail))
         smtpThread.IsBackground = True
         smtpThread.Start()
-        Dim pid As Integer = StartService(dir, EntryLine("localhost", "PORTSCANTCP", "23457", "ops@localhost", "000001") & vbCrLf)
+        Dim pid As Integer = 0
         Try
+            pid = StartService(dir, EntryLine("localhost", "PORTSCANTCP", "23457", "ops@localhost", "000001") & vbCrLf)
             Thread.Sleep(2500)
             Dim f() As String = Send("GETENTRYSTATUS:" & vbTab & "0")(0).Split(vbTab)
             Assert.Equal("Open", f(3))
@@ -160,7 +161,8 @@ Public Class SvcTests
             Dim alarms As String = Send("SENDALARMS:")(0)
             Assert.Contains("PORTSCANTCP" & vbTab & "localhost" & vbTab & "Port 23457 on localhost is not open", File.ReadAllText(Mid(alarms, 13).Replace("\", "/")))
         Finally
-            StopService(pid)
+            If pid > 0 Then StopService(pid)
+            port.Stop()
             smtp.Stop()
         End Try
     End Sub
