@@ -82,8 +82,10 @@ Partial Public Class ReportFormB
         ' multi-column one (hdoc).
         ' Both PrintPage handlers read their lines from a TextDocument: the "Column:Value" lines of
         ' ConvertToFile for pdoc, the headers and then each row's cells, NumberOfCols to a row, for hdoc.
+        ' The page setup's choice (zDoc) goes with them, as with the preview.
         If PrintVertically Then
             pdoc = New TextDocument(System.IO.File.ReadAllLines(ConvertToFile()))
+            If Not zDoc Is Nothing Then pdoc.DefaultPageSettings = zDoc
             Dim myprint As New PrintDialog
             myprint.Document = pdoc
             If myprint.ShowDialog = DialogResult.OK Then
@@ -101,6 +103,7 @@ Partial Public Class ReportFormB
                 Next
             Next
             hdoc = New TextDocument(cells.ToArray)
+            If Not zDoc Is Nothing Then hdoc.DefaultPageSettings = zDoc
             Dim myprint As New PrintDialog
             myprint.Document = hdoc
             If myprint.ShowDialog = DialogResult.OK Then
@@ -145,7 +148,7 @@ Partial Public Class ReportFormB
                 coloffset(colcount) = colWidth * colcount
             End If
         Next
-        Dim strtitle As String = "LANBrowser Report for test"
+        Dim strtitle As String = "LANBrowser Report for " & Text
         e.Graphics.DrawString(strtitle, printFont, Brushes.Black, (e.PageBounds.Right / 2) - (strtitle.Length / 2 * linesize), 20)
 
         Do
