@@ -47,7 +47,7 @@ Module DWGMod
             ' This always logs to a fixed name under DEFDir, not to mylogfile. If DEFDir is still
             ' Nothing, the path is just the bare file name. Any I/O error is swallowed, so logging
             ' never throws to the caller.
-            logpath = DEFDir & "DevWatch20.log"
+            logpath = DEFDir & "Devwatch20.log"
             If File.Exists(logpath) Then
                 sw = File.AppendText(logpath)
             Else
