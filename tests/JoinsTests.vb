@@ -3,6 +3,7 @@
 ' Timer1_Tick hands to ShowBReport. A worker's event is raised as its RaiseEvent would raise it,
 ' through the delegate behind the event, so only what the Handles clauses join is reached.
 Imports System.Collections.Generic
+Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
 Imports LANBRowser
@@ -50,19 +51,27 @@ Public Class JoinsTests
         Return IO.File.ReadAllLines(file)
     End Function
 
-    ''' <summary>Ticks Form1's timer until the task's report window is open (or the time is up).</summary>
-    Private Shared Function ReportOf(ByVal f As Form1, ByVal task As Integer, ByVal seconds As Integer) As Form
+    ''' <summary>
+    ''' Ticks Form1's timer (as its Timer1 does) until a report window (ReportFormB, or ReportFormC
+    ''' for a comparison) is open for a task of the given type that was not open before.
+    ''' </summary>
+    Private Shared Function ReportOf(ByVal f As Form1, ByVal taskType As String, ByVal seconds As Integer) As Form
+        Dim seen As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
         Dim until As Date = Now.AddSeconds(seconds)
         Do
             CallForm(f, "Timer1_Tick", f, EventArgs.Empty)
             Application.DoEvents()
             For Each frm As Form In Application.OpenForms
-                Dim rb As ReportFormB = TryCast(frm, ReportFormB)
-                If rb IsNot Nothing AndAlso CInt(GetType(ReportFormB).GetField("MyReportID", Flags).GetValue(rb)) = task Then Return rb
+                If (TypeOf frm Is ReportFormB OrElse TypeOf frm Is ReportFormC) AndAlso Not seen.Contains(frm) _
+                    AndAlso CStr(frm.GetType().GetField("ReportType", Flags).GetValue(frm)) = taskType Then Return frm
             Next
             Threading.Thread.Sleep(50)
         Loop While Now < until
         Return Nothing
+    End Function
+
+    Private Shared Function TaskOf(ByVal report As Form) As Integer
+        Return CInt(report.GetType().GetField("MyReportID", Flags).GetValue(report))
     End Function
 
     ''' <summary>
@@ -134,6 +143,146 @@ Public Class JoinsTests
         Dim r() As String = Rows(task)
         Assert.Single(r)
         Assert.Equal(expected, r(0).Replace(vbTab, " ").Trim())
+    End Sub
+
+    <Fact>
+    Public Sub TaskList_ShowsTheSubmittedTasks()
+        Dim f As Form1 = NewForm()
+        Dim task As Integer = GLobals.AddtoTaskList("Joins task list", "JOINS", "NORMAL")
+        f.tasklist_view.PerformClick()
+        Dim tl As frmTaskList = CType(GetType(Form1).GetField("tasklist", Flags).GetValue(f), frmTaskList)
+        Assert.True(tl.Visible)
+        Assert.Contains(tl.ListView1.Items.Cast(Of ListViewItem)(), Function(i) i.Text = "Joins task list")
+        tl.Hide()
+    End Sub
+
+    <Fact>
+    Public Sub SystemAndChangeLogs_ShowTheirFilesNewestFirst()
+        Dim f As Form1 = NewForm()
+        IO.File.WriteAllLines(GLobals.Systemlog, {"sys one", "sys two"})
+        IO.File.WriteAllLines(GLobals.Changelog, {"change one", "change two"})
+        f.log_view.PerformClick()
+        f.MenuItem16.PerformClick()
+        Dim sys As frLog = Application.OpenForms.OfType(Of frLog)().First(Function(x) Not TypeOf x Is frmchLog)
+        Dim chg As frmchLog = Application.OpenForms.OfType(Of frmchLog)().First()
+        Dim sysLines As List(Of String) = sys.ListBox1.Items.Cast(Of String)().ToList()
+        Dim chgLines As List(Of String) = chg.ListBox1.Items.Cast(Of String)().ToList()
+        Assert.InRange(sysLines.IndexOf("sys two"), 0, sysLines.IndexOf("sys one") - 1)
+        Assert.InRange(chgLines.IndexOf("change two"), 0, chgLines.IndexOf("change one") - 1)
+        sys.Close()
+        chg.Close()
+    End Sub
+
+    <Fact>
+    Public Sub MyTools_RunsTheToolForTheSelectedDevice()
+        Dim f As Form1 = NewForm()
+        Dim bin As String = Path.Combine(Path.GetTempPath(), "joinstests", "bin")
+        Directory.CreateDirectory(bin)
+        Dim outFile As String = Path.Combine(bin, "out.txt")
+        IO.File.Delete(outFile)
+        ' The command line reaches Process.Start upper-cased, so the tool has an upper-case name on PATH.
+        IO.File.WriteAllText(Path.Combine(bin, "JOINSTOOL"), "#!/bin/sh" & vbLf & "echo ""$@"" > " & outFile & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(bin, "JOINSTOOL")).WaitForExit()
+        If Not Environment.GetEnvironmentVariable("PATH").Contains(bin) Then
+            Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
+        End If
+        IO.File.WriteAllText(GLobals.DefDir & "MyTools.ini", "NAME=Echo it" & vbTab & "CMD=joinstool $DEVICE $IPADDRESS" & vbTab & "SCOPE=ALL" & vbCrLf)
+        f.ListView1.Items.Add(New ListViewItem(New String() {"pc1", "Workstation", "CORP", "5.1", "10.1.1.5"})).Selected = True
+        f.GetToolsList()
+        Dim tool As MenuItem = f.MyTools_Main.MenuItems.Cast(Of MenuItem)().First(Function(m) m.Text = "Echo it")
+        tool.PerformClick()
+        Dim until As Date = Now.AddSeconds(10)
+        Do While Not IO.File.Exists(outFile) AndAlso Now < until
+            Threading.Thread.Sleep(50)
+        Loop
+        Threading.Thread.Sleep(200)
+        Assert.Equal("PC1 10.1.1.5", IO.File.ReadAllText(outFile).Trim())
+    End Sub
+
+    ''' <summary>
+    ''' A registry search saved as a favourite and run from the favourites window: the task restarts
+    ''' through Form1's timer, W32SearchReg reports each key to searchreg_ShowRegData and the report
+    ''' opens. Mono has no remote registry (OpenRemoteBaseKey), so the row is the worker's ERROR row.
+    ''' </summary>
+    <Fact>
+    Public Sub Favourite_RunsTheRegistrySearchAndOpensItsReport()
+        Dim f As Form1 = NewForm()
+        Dim sp As GLobals.SearchParameters
+        Dim parms() As String = {"10111", "HKEY_LOCAL_MACHINE\Software", "Melrenor"}
+        Dim favs As New LBFavs
+        Dim favFile As String = GLobals.DefDir & "Favorites\joinsreg"
+        If IO.File.Exists(favFile) Then IO.File.Delete(favFile)
+        Assert.True(favs.SaveFavorites("Search Registry", New String() {"localhost"}, sp, "joinsreg", parms, GLobals.DefDir & "Favorites"))
+        f.MenuItem6.PerformClick()
+        Dim fv As frmFavorits = Application.OpenForms.OfType(Of frmFavorits)().First()
+        Dim node As TreeNode = fv.TreeView1.Nodes(0).Nodes.Cast(Of TreeNode)().First(Function(n) CStr(n.Tag).EndsWith("joinsreg"))
+        fv.TreeView1.SelectedNode = node
+        fv.run_favs.PerformClick()
+        Dim report As Form = ReportOf(f, "Search Registry", 30)
+        Assert.NotNull(report)
+        Dim r() As String = Rows(TaskOf(report))
+        Assert.NotEmpty(r)
+        Assert.All(r, Sub(row) Assert.StartsWith("localhost" & vbTab & "ERROR:", row))
+        Assert.Equal(r.Length, CType(report, ReportFormB).ListView1.Items.Count)
+        report.Close()
+        fv.Close()
+    End Sub
+
+    ''' <summary>
+    ''' File contents on a local folder: FileQuery3 leaves the devices and parameters in the globals,
+    ''' and the job's thread reports each matching line. A device "tmp" makes the job's \\dev\path
+    ''' the local /tmp/path.
+    ''' </summary>
+    <Fact>
+    Public Sub FileContents_ReportsTheMatchingLinesOfALocalFolder()
+        Dim f As Form1 = NewForm()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests", "fc")
+        Directory.CreateDirectory(Path.Combine(dir, "sub"))
+        IO.File.WriteAllLines(Path.Combine(dir, "a.txt"), {"nothing here", "the Needle line"})
+        IO.File.WriteAllLines(Path.Combine(dir, "sub", "b.txt"), {"needle again"})
+        IO.File.WriteAllLines(Path.Combine(dir, "c.log"), {"needle in a log"})
+        GLobals.GlobalCollection.Clear()
+        GLobals.GlobalCollection.Enqueue("tmp")
+        Dim sp As GLobals.SearchParameters
+        sp.OtherParameters = New String() {"joinstests\fc" & vbTab & "*.txt" & vbTab & "True" & vbTab & "False" & vbTab & "0", "needle", "0" & vbTab & "0"}
+        GLobals.SearchStuff = sp
+        CallForm(f, "FileContThread1")
+        Dim report As Form = ReportOf(f, "FileContent", 10)
+        Assert.NotNull(report)
+        Dim r() As String = Rows(TaskOf(report)).Select(Function(x) x.Replace("\", "/")).OrderBy(Function(x) x).ToArray()
+        Assert.Equal(2, r.Length)
+        Assert.Matches("^tmp\t.*fc/a\.txt\t.*\tthe Needle line$", r(0))
+        Assert.Matches("^tmp\t.*fc/sub/b\.txt\t.*\tneedle again$", r(1))
+        report.Close()
+    End Sub
+
+    ''' <summary>
+    ''' File comparison of two local folders (devices "tmp" as above): a file missing on the
+    ''' compared device is reported, and the comparison opens in ReportFormC.
+    ''' </summary>
+    <Fact>
+    Public Sub FileCompare_ReportsAFileMissingOnTheComparedDevice()
+        Dim f As Form1 = NewForm()
+        Dim root As String = Path.Combine(Path.GetTempPath(), "joinstests")
+        For Each d As String In {"src", "dst"}
+            If Directory.Exists(Path.Combine(root, d)) Then Directory.Delete(Path.Combine(root, d), True)
+            Directory.CreateDirectory(Path.Combine(root, d))
+            IO.File.WriteAllText(Path.Combine(root, d, "same.txt"), "x")
+        Next
+        IO.File.WriteAllText(Path.Combine(root, "src", "only.txt"), "y")
+        GLobals.GlobalCollection.Clear()
+        GLobals.GlobalCollection.Enqueue("tmp" & vbTab & "joinstests\dst\*.*")
+        Dim sp As GLobals.SearchParameters
+        sp.OtherParameters = New String() {"tmp" & vbTab & "joinstests\src" & vbTab & "*.*" & vbTab & "True" & vbTab & "False" & vbTab & "0" & vbTab & "00"}
+        GLobals.SearchStuff = sp
+        CallForm(f, "FileCompThread1")
+        Dim report As Form = ReportOf(f, "FileCompare", 10)
+        Assert.IsType(Of ReportFormC)(report)
+        Dim r() As String = Rows(TaskOf(report))
+        Assert.Single(r)
+        Assert.Contains("only.txt", r(0))
+        Assert.Contains("REMOTE FILE NOT FOUND", r(0))
+        report.Close()
     End Sub
 
 End Class

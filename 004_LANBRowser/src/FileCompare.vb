@@ -59,7 +59,7 @@ Friend Class FileCompare
             ' represents each single file found
             Dim strDir As String
             ' represents each single directory found
-            arrDirectories = IO.Directory.GetDirectories(directory)
+            arrDirectories = ListedPaths(IO.Directory.GetDirectories(directory))
             Dim tmps As String()
             tmps = share.Split("\"c)
             ' Depth limit. When recall is False, this level is not listed at all if reccount
@@ -98,7 +98,7 @@ Friend Class FileCompare
             win32 = 0
             ' Folders are written and descended into before this level's files, so a folder's FILE
             ' lines come after those of all its subfolders.
-            arrFiles = IO.Directory.GetFiles(directory, mask)
+            arrFiles = ListedPaths(IO.Directory.GetFiles(directory, mask))
             For Each strFile In arrFiles
                 ' process all files found
                 win32 = win32 + 1
@@ -744,7 +744,7 @@ Friend Class FileCompare
             ' represents each single directory found
 
             ' retrieve all directories
-            arrDirectories = IO.Directory.GetDirectories(directory)
+            arrDirectories = ListedPaths(IO.Directory.GetDirectories(directory))
             If (fpropinfo.recall = False) Then
 
                 Dim tmps() As String
@@ -773,7 +773,7 @@ Friend Class FileCompare
             Next
 
             win32 = 0
-            arrFiles = IO.Directory.GetFiles(directory, mask)
+            arrFiles = ListedPaths(IO.Directory.GetFiles(directory, mask))
             For Each strFile In arrFiles
                 ' process all files found
                 win32 = win32 + 1
@@ -1055,6 +1055,18 @@ Friend Class FileCompare
             RaiseEvent Finfo(serv, filename, ex.Message, TaskNum)
         End Try
     End Sub
+    ''' <summary>
+    ''' The listings hold paths as Windows gives them (\\dev\path\name), which the comparison strips by
+    ''' its starting directories. Mono joins a folder given with backslashes to its entries with "/",
+    ''' so a "/" there is put back as the backslash.
+    ''' </summary>
+    Private Shared Function ListedPaths(ByVal paths() As String) As String()
+        For i As Integer = 0 To paths.Length - 1
+            paths(i) = paths(i).Replace("\/", "\").Replace("/", "\")
+        Next
+        Return paths
+    End Function
+
     ''' <summary>
     ''' Returns False when the path, or its last segment, occurs inside any exclusion entry,
     ''' ignoring case. The test is whether the entry contains the path, not the reverse. With the

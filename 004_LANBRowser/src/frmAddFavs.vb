@@ -37,7 +37,7 @@ Public Class frmAddFavs
     End Sub
     Private Sub Doit()
         Try
-            Dim ThePath As String = GLobals.DefDir & "favorites\"
+            Dim ThePath As String = GLobals.DefDir & "Favorites\"
             ' Creating the favorites folder on first use keeps GetDirectories from throwing on a
             ' fresh install.
             If Not Directory.Exists(ThePath) Then
@@ -116,7 +116,7 @@ Public Class frmAddFavs
 
     End Sub
     Private Sub LoadTreeView()
-        Dim FavPath As String = GLobals.DefDir & "favorites\"
+        Dim FavPath As String = GLobals.DefDir & "Favorites\"
         Doit()
 
     End Sub
@@ -519,7 +519,7 @@ Public Class frmAddFavs
             Else
                 ' This is reached only when the tree has no nodes at all. In that case the path is
                 ' built from DefaultContainer.
-                SFname = GLobals.DefDir & "FAVORITES\" & DefaultContainer & "\" & fName.Text
+                SFname = GLobals.DefDir & "Favorites\" & DefaultContainer & "\" & fName.Text
 
             End If
 

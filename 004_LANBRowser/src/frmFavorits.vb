@@ -53,7 +53,7 @@ Public Class frmFavorits
     Private Sub Doit()
         Dim theindex As Integer
         Try
-            Dim MainRoot As String = DefDir & "favorites\"
+            Dim MainRoot As String = DefDir & "Favorites\"
             Dim RootNode As TreeNode
             Dim Strings() As String
             Dim Thedir As String
@@ -116,7 +116,7 @@ Public Class frmFavorits
     End Sub
     Private Sub Doito()
         Dim theindex As Integer
-        Dim MainRoot As String = DefDir & "favorites\"
+        Dim MainRoot As String = DefDir & "Favorites\"
         theindex = 0
 
         Dim OutArr() As String = Directory.GetDirectories(MainRoot)

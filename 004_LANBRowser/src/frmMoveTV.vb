@@ -34,8 +34,8 @@ Public Class frmMoveTV
     Private Sub Doit()
         Try
             Dim sfdir As String
-            ' DefDir must end with a separator, as "favorites\" is appended directly.
-            sfdir = LANBRowser.GLobals.DefDir & "favorites\"
+            ' DefDir must end with a separator, as "Favorites\" is appended directly.
+            sfdir = LANBRowser.GLobals.DefDir & "Favorites\"
             Dim strt As Integer = 0
             ' Created first so GetDirectories does not throw on a first run.
             If Not Directory.Exists(sfdir) Then Directory.CreateDirectory(sfdir)

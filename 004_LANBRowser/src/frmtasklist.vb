@@ -15,7 +15,6 @@ Public Class frmTaskList
     End Sub
     Dim Refreshing As Boolean = False
     Dim Intimer As Boolean = False
-    Private Declare Function LockWindowUpdate Lib "user32" (ByVal Handle As Integer) As Integer
 
     Private Sub UpdateTaskList()
 
