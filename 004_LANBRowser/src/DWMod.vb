@@ -238,13 +238,13 @@ Module DWMod
 
     Private Declare Function LockWindowUpdate32 Lib "user32" Alias "LockWindowUpdate" (ByVal Handle As Int32) As Int32
     ''' <summary>
-    ''' user32's repaint lock for the DevWatch lists. Where there is no user32 (Mono off Windows)
+    ''' user32's repaint lock for the DevWatch lists. Where user32 has no such entry (Mono off Windows)
     ''' the lists are filled without it; their BeginUpdate/EndUpdate still hold the repaint.
     ''' </summary>
     Public Function LockWindowUpdate(ByVal Handle As Int32) As Int32
         Try
             Return LockWindowUpdate32(Handle)
-        Catch ex As DllNotFoundException
+        Catch ex As TypeLoadException
             Return 0
         End Try
     End Function

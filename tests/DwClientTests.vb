@@ -1,0 +1,91 @@
+' Tests of LANBrowser's DevWatch menu windows against 002's service as it runs (mono-service, started
+' by SvcTests.StartService) on 127.0.0.1:13000: an entry sent from the add dialog, then read back in
+' the entries, alarms and events windows as Form1 opens them.
+Imports System.Collections.Generic
+Imports System.Threading
+Imports System.Windows.Forms
+Imports LANBRowser
+
+<Collection("DevWatch settings and port 13000")>
+Public Class DwClientTests
+
+    ''' <summary>
+    ''' Runs act; each response dialog or message box shown meanwhile on this thread is read and
+    ''' closed. Returns their texts.
+    ''' </summary>
+    Private Shared Function Shown(ByVal act As Action) As List(Of String)
+        Dim got As New List(Of String)
+        Dim t As New System.Windows.Forms.Timer()
+        t.Interval = 200
+        AddHandler t.Tick, Sub()
+                               Dim open As New List(Of Form)
+                               For Each f As Form In Application.OpenForms
+                                   open.Add(f)
+                               Next
+                               For Each f As Form In open
+                                   If TypeOf f Is frmResponse AndAlso f.Visible Then
+                                       got.Add(CType(f, frmResponse).TextBox1.Text)
+                                       f.Close()
+                                   ElseIf f.GetType().Name = "MessageBoxForm" Then
+                                       got.Add(CStr(f.GetType().GetField("msgbox_text", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).GetValue(f)))
+                                       f.Close()
+                                   End If
+                               Next
+                           End Sub
+        t.Start()
+        Try
+            act()
+        Finally
+            t.Stop()
+            t.Dispose()
+        End Try
+        Return got
+    End Function
+
+    <Fact>
+    Public Sub EntryAddedThroughTheDialogIsListedAndAlarmed()
+        If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = "/tmp/dwclient_sys.log"
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "dwcl_" & Guid.NewGuid.ToString("N"))
+        Dim pid As Integer = SvcTests.StartService(dir, "")
+        Try
+            ' As Send To DevWatch opens it for one selected device.
+            DWMod.DWDevices = New String() {"localhost"}
+            DWMod.DEVWatch_Default_Parms.service = "PING"
+            DWMod.DEVWatch_Default_Parms.UseDefault = True
+            Dim add As New frmDWAdd
+            add.Show()
+            add.cbServ.SelectedItem = "PORTSCANTCP"
+            add.tbParm1.Text = "23459"
+            add.m3.Text = "00"
+            add.s3.Text = "01"
+            ' CheckIfRunning must find the service's mono process, or nothing is sent.
+            Assert.Equal(New String() {"ADDENTRY:Ok" & vbCrLf}, Shown(Sub() add.bnOK.PerformClick()).ToArray)
+            add.Close()
+
+            ' Nothing listens on that port: the service's first check raises the alarm.
+            Thread.Sleep(3000)
+            Dim en As New frmDWEntries
+            en.Show()
+            Assert.Equal(1, en.ListView1.Items.Count)
+            Assert.Equal("LOCALHOST", en.ListView1.Items(0).Text)
+            Assert.Equal("PORTSCANTCP", en.ListView1.Items(0).SubItems(1).Text)
+            Assert.Equal("closed", en.ListView1.Items(0).SubItems(2).Text)
+            en.Close()
+
+            Dim al As New frmDWAlarms
+            al.Show()
+            Assert.Equal(1, al.lvAlarms.Items.Count)
+            Assert.Equal("PORTSCANTCP", al.lvAlarms.Items(0).SubItems(1).Text)
+            Assert.Equal("Port 23459 on LOCALHOST is not open", al.lvAlarms.Items(0).SubItems(3).Text)
+            al.Close()
+
+            ' The service keeps no events here (no event log): the window gets an empty file.
+            Dim msgs As List(Of String) = Shown(Sub() Call New frmDwEvents().Show())
+            Assert.Single(msgs)
+            Assert.Matches("^Events:.*~tmp\d+\.tmp is empty$", msgs(0))
+        Finally
+            SvcTests.StopService(pid)
+        End Try
+    End Sub
+End Class
