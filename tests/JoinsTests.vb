@@ -104,6 +104,13 @@ Public Class JoinsTests
         Yield New Object() {"DUsers", New ADUsers, "UserDetailWinNTbS", Values(37), Expected(37)}
         Yield New Object() {"shares", New EnumerateFileS, "FoundFile", New Object() {"PC1", "d$", "\\PC1\d$\data\a.txt", n}, "PC1 d$ \\PC1\d$\data\a.txt N/A N/A"}
         Yield New Object() {"Comply", New W32Compliance("", 0), "MsgStatus", New Object() {"PC1" & vbTab & "ERROR" & vbTab & "PC1 is unreachable.", n}, "PC1 ERROR PC1 is unreachable."}
+        Yield New Object() {"Procs", New WProcess, "ProcessString", New Object() {"PC1", "svc.exe", "400", "3", "0:01", "2048", "1%", "8", n}, "PC1 svc.exe 400 3 0:01 2048 1% 8"}
+        Yield New Object() {"Remtime", New W32RemoteTOD, "SHowData", New Object() {"PC1", "10:00", "11:00", n}, "PC1 10:00 11:00"}
+        Yield New Object() {"atjobs", New W32Schedulejobs, "SHowData", New Object() {"PC1", "backup.cmd", "1", "M", "0", 3, "02:00", n}, "PC1 backup.cmd 1 M 0 3 02:00"}
+        Yield New Object() {"atjobs_S", New W32Schedulejobs, "ShowDatab", New Object() {"PC1" & vbTab & "Job 4 added", n}, "PC1 Job 4 added"}
+        Yield New Object() {"OPF", New W32OpenFiles, "ShowOpenFIles", New Object() {"PC1", "77", "D:\a.doc", "bob", n}, "PC1 77 D:\a.doc bob"}
+        Yield New Object() {"WTS_UserInfo", New WTS, "showdata", New Object() {"TS1", "PC1", "2", "Active", "bob", "CORP", "c", "d", n}, "TS1 PC1 2 Active bob CORP c d"}
+        Yield New Object() {"evl", New W32Eventlogs, "SendEventLog", New Object() {"PC1", "System", "Error", "1/2/2026", "10:00", "Disk", "(0)", "7", "PC1", "", "bad block", n}, "PC1 System Error 1/2/2026 10:00 Disk None 7 PC1 N/A bad block"}
         Yield New Object() {"ADU2", New ADUsers2, "UserPropsData", New Object() {"bob", "CORP", "bob" & vbTab & "CORP" & vbTab & "Bob B", n, False}, "bob CORP Bob B"}
     End Function
 
@@ -140,7 +147,8 @@ Public Class JoinsTests
             ' A shared event (ADUsers' UserDetailWinNTbS) stays joined to every form holding a worker.
             Assign(f, field, Nothing)
         End Try
-        Dim r() As String = Rows(task)
+        ' The event log sink leaves a blank line after each record.
+        Dim r() As String = Rows(task).Where(Function(l) l <> "").ToArray()
         Assert.Single(r)
         Assert.Equal(expected, r(0).Replace(vbTab, " ").Trim())
     End Sub
