@@ -446,7 +446,7 @@ Partial Public Class Form1
                                     ByVal LoginScript As String, ByVal Homedir As String, ByVal MaxStorage As String, ByVal hoomepage As String, ByVal ugroups As String, ByVal TheNumber As Integer)
     End Sub
 
-    Private Sub Groups_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Groups_Enterprise.Click
+    Private Sub Groups_Enterprise_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
 
         Dim frm2 As New frmDetailedQuery
         GLobals.DetailedQuery = "Groups"
