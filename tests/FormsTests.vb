@@ -8,6 +8,7 @@ Imports System.Linq
 Imports System.Windows.Forms
 Imports LANBRowser
 
+<Collection("LANBrowser settings")>
 Public Class FormsTests
 
     ''' <summary>
