@@ -328,7 +328,7 @@ Partial Public Class Form1
                                  ByVal telephonemobile As String, _
                                  ByVal telephonenumber As String, ByVal telephonehome As String, _
                                  ByVal telephonePager As String, ByVal Title As String, ByVal uHomedir As String, _
-                                 ByVal groups As String, ByVal myNumber As Integer)
+                                 ByVal groups As String, ByVal myNumber As Integer) Handles ADU.UserDetailWinNTbSD
         Dim MySearchParms As GLobals.SearchParameters
         Dim arr As String() = New String(36) {Username, devname, description, Dept, firstname, fullname, lastname, othername, disabled, IsAcctLocked, LastLogin, lastfailedlogin, _
         badlogincount, expirationdate, PassExpireDate, _
