@@ -76,8 +76,10 @@ Public Class DwClientTests
             Dim al As New frmDWAlarms
             al.Show()
             Assert.Equal(1, al.lvAlarms.Items.Count)
-            Assert.Equal("PORTSCANTCP", al.lvAlarms.Items(0).SubItems(1).Text)
-            Assert.Equal("Port 23459 on LOCALHOST is not open", al.lvAlarms.Items(0).SubItems(3).Text)
+            ' Date, Time, Service, Node, Text.
+            Assert.Equal(Date.Today, CDate(al.lvAlarms.Items(0).Text).Date)
+            Assert.Equal("PORTSCANTCP", al.lvAlarms.Items(0).SubItems(2).Text)
+            Assert.Equal("Port 23459 on LOCALHOST is not open", al.lvAlarms.Items(0).SubItems(4).Text)
             al.Close()
 
             ' The service keeps no events here (no event log): the window gets an empty file.

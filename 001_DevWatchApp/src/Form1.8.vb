@@ -619,13 +619,14 @@ againX:
         Next
     End Function
     ''' <summary>
-    ''' Joins sub-items 1 to 4 with a tab after each, so the result ends in a tab. The item's own
-    ''' text is left out.
+    ''' Joins the item text (the date) and sub-items 1 to 4 with a tab after each, so the result
+    ''' ends in a tab: the Date, Time, Service, Node and Text columns of 004's frmDWAlarms.
     ''' </summary>
     Private Function AlarmToString(ByVal index As Integer) As String
         Dim i As Integer = 0
         Dim s As String = ""
         With lvAlerts.Items(index)
+            s = .Text & Chr(9)
             s = s & .SubItems(1).Text.ToString & Chr(9)
             s = s & .SubItems(2).Text.ToString & Chr(9)
             s = s & .SubItems(3).Text.ToString & Chr(9)

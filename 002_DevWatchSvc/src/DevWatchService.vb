@@ -754,7 +754,7 @@ againX:
 
     Private Function AlarmToString(ByVal index As Integer) As String
         Dim a() As String = CType(Alerts(index), String())
-        Return a(1) & Chr(9) & a(2) & Chr(9) & a(3) & Chr(9) & a(4) & Chr(9)
+        Return a(0) & Chr(9) & a(1) & Chr(9) & a(2) & Chr(9) & a(3) & Chr(9) & a(4) & Chr(9)
     End Function
 
     Private Function EventToString(ByVal index As Integer) As String

@@ -155,7 +155,7 @@ Partial Class frmDwEvents
         DWEventForm = Me
         GetFormLocationAndSize()
         SendTCP("SENDEVENTS:")
-        fname = GetDWRegSettings("defdir")
+        fname = GetDWRegSettings("DEFDir")
         fname = fname + "Events.log"
     End Sub
 

@@ -23,7 +23,7 @@ Partial Public Class frmdwLog
         myreg = Registry.LocalMachine.OpenSubKey("Software\MelreNor\Devwatch\Settings", False)
 
         Try
-            DefDir = CType(myreg.GetValue("DefDir"), String)
+            DefDir = CType(myreg.GetValue("DEFDir"), String)
         Catch ex As Exception
             MsgBox("Unable to find log file " & ex.Message)
             Exit Sub
