@@ -552,18 +552,39 @@ againX:
             csend.SendMessage("", dw.SendMsgTo, msg)
         End If
         If Not dw.mailuser Is Nothing AndAlso dw.mailuser.Length > 1 Then
-            EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
-            EmailSend.emailfrom = MailStuff._mEmailAccount
-            EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " " & msg
-            EmailSend.emailto = dw.mailuser
-            EmailSend.SMTPServer = MailStuff._mMailServer
+            Dim mj As New MailJob
+            mj.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
+            mj.emailsubj = Date.Now.ToString & " " & dw.node & " " & msg
+            mj.emailto = dw.mailuser
             Zaddtolog("Sending email notification to " & dw.mailuser & " for node " & dw.node)
             ' As in Form1: the mail goes out on its own thread, so a slow mail server holds up no
             ' check.
-            Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
+            Dim thr As New Threading.Thread(AddressOf mj.Send)
             thr.Start()
         End If
     End Sub
+
+    ''' <summary>
+    ''' One mail. EmailSend's fields are Shared, so each mail sets them and sends under one lock,
+    ''' and two alerts of one tick can't swap their texts.
+    ''' </summary>
+    Private Class MailJob
+        Private Shared MailLock As New Object
+        Public emailto As String
+        Public emailsubj As String
+        Public emailbody As String
+
+        Public Sub Send()
+            SyncLock MailLock
+                EmailSend.emailbody = emailbody
+                EmailSend.emailfrom = MailStuff._mEmailAccount
+                EmailSend.emailsubj = emailsubj
+                EmailSend.emailto = emailto
+                EmailSend.SMTPServer = MailStuff._mMailServer
+                EmailSend.SendStuff()
+            End SyncLock
+        End Sub
+    End Class
 
     Private Function GetALertIndex(ByVal Alertstring As String) As Integer
         Dim i As Integer
