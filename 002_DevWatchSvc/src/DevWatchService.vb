@@ -288,6 +288,8 @@ againX:
                     Evnt = New W32Eventlogs
                     Evnt.ReadLogsSource(dw.node, dw.param1, dw.param2, dw.param4, i, dw.param3)
                     Entries(i).param4 = Date.Now.ToString
+                Case "SAVED LIST"
+                    CheckSavedList(i, dw)
                 Case Else
                     Zaddtolog("CheckItem: no check for " & dw.service)
             End Select
@@ -296,6 +298,40 @@ againX:
             Zaddtolog("CheckItem: " & dw.node & " " & dw.service & " Error " & ex.Message)
         End Try
         If Impersonated Then UnImpersonate()
+    End Sub
+
+    ''' <summary>
+    ''' A SAVED LIST entry names a saved entry list (param1, a full path): each active entry of it
+    ''' is checked as if it were in Entries, which holds the saved list meanwhile. Its alerts and
+    ''' mails go out as for any entry; the SAVED LIST entry shows how many of them failed.
+    ''' </summary>
+    Private Sub CheckSavedList(ByVal i As Integer, ByVal dw As DWGMod.DWEntries)
+        Dim SavedList() As DWGMod.DWEntries
+        Dim r As String = DWE.LoadEntryList(dw.param1, SavedList)
+        If r <> "Ok" Then
+            Entries(i).CurrentStatus = r
+            Zaddtolog(r)
+            Exit Sub
+        End If
+        Dim MainList() As DWGMod.DWEntries = Entries
+        Dim j, failed As Integer
+        Try
+            Entries = SavedList
+            For j = 0 To SavedList.Length - 1
+                If SavedList(j).Isactive AndAlso SavedList(j).service.ToUpper <> "SAVED LIST" Then
+                    CheckItem(j)
+                    If SavedList(j).CurrentlyAlerted Then failed += 1
+                End If
+            Next
+        Finally
+            Entries = MainList
+        End Try
+        Entries(i).CurrentStatus = failed & " of " & SavedList.Length & " failed"
+        If failed > 0 Then
+            Entries(i).CurrentlyAlerted = True
+        Else
+            Entries(i).CurrentlyAlerted = False
+        End If
     End Sub
 
     Private Function ImpersonAte() As Boolean
