@@ -34,6 +34,10 @@ Public Class DevWatchService
     ''' </summary>
     Private EntryLock As New Object
     Private Intimer As Boolean = False
+    ''' <summary>
+    ''' Set by OnStop, so no listener is started again after it.
+    ''' </summary>
+    Private Stopping As Boolean = False
     Private running As Boolean = False
     ''' <summary>
     ''' Alert rows as in Form1's lvAlerts: date, time, service, node, message, and the tag as 6th.
@@ -62,6 +66,7 @@ Public Class DevWatchService
     End Sub
 
     Protected Overrides Sub OnStop()
+        Stopping = True
         Timer1.Enabled = False
         Listener.KillThread()
         SyncLock EntryLock
@@ -86,7 +91,7 @@ Public Class DevWatchService
     End Sub
 
     Private Sub RestartTimer_Tick(ByVal sender As Object, ByVal e As System.Timers.ElapsedEventArgs) Handles RestartTimer.Elapsed
-        StartListener()
+        If Not Stopping Then StartListener()
     End Sub
 
     Private Sub DWE_ShowDevices(ByRef Device As DWGMod.DWEntries) Handles DWE.ShowDevices
