@@ -725,7 +725,7 @@ Partial Public Class Form1
         Next
         strm.Close()
 
-        Dim tstart As New System.Diagnostics.ProcessStartInfo(DefDir & "DEVWatchapp.exe")
+        Dim tstart As New System.Diagnostics.ProcessStartInfo(DefDir & "DevWatchApp.exe")
         tstart.WindowStyle = ProcessWindowStyle.Normal
         tstart.Arguments = tfile
         Process.Start(tstart)

@@ -203,7 +203,7 @@ Partial Public Class Form1
             End If
         Next
         If File_Exists = False Then
-            System.Diagnostics.Process.Start(GLobals.DefDir & "DEVWatchapp.exe")
+            System.Diagnostics.Process.Start(GLobals.DefDir & "DevWatchApp.exe")
         End If
 
     End Sub
