@@ -42,14 +42,11 @@ Public Class SvcTests
 
     Friend Shared Sub StopService(ByVal pid As Integer)
         Process.Start("kill", "-TERM " & pid).WaitForExit()
-        ' Not our child, so WaitForExit can't be had: wait until the process is gone.
+        ' Not our child, so WaitForExit can't be had (and Mono's GetProcessById still finds it for
+        ' 10 s): wait until /proc has no such process.
         For i As Integer = 1 To 100
-            Try
-                Process.GetProcessById(pid)
-                Thread.Sleep(100)
-            Catch ex As ArgumentException
-                Exit For
-            End Try
+            If Not Directory.Exists("/proc/" & pid) Then Exit For
+            Thread.Sleep(100)
         Next
     End Sub
 
@@ -161,44 +158,49 @@ Public Class SvcTests
             Dim alarms As String = Send("SENDALARMS:")(0)
             Assert.Contains("PORTSCANTCP" & vbTab & "localhost" & vbTab & "Port 23457 on localhost is not open", File.ReadAllText(Mid(alarms, 13).Replace("\", "/")))
         Finally
-            If pid > 0 Then StopService(pid)
+            ' The SMTP port goes first: mails still waiting on it would hold the service up.
             port.Stop()
             smtp.Stop()
+            If pid > 0 Then StopService(pid)
         End Try
     End Sub
 
     ''' <summary>
-    ''' A one-message SMTP server: answers each command and keeps what the client sent.
+    ''' A one-message SMTP server: answers each command and keeps what the client sent. A listener
+    ''' stopped before any mail ends it quietly.
     ''' </summary>
-    Private Shared Sub SmtpSession(ByVal l As TcpListener, ByVal mail As StringBuilder)
-        Using c As TcpClient = l.AcceptTcpClient()
-            Dim r As New StreamReader(c.GetStream())
-            Dim w As New StreamWriter(c.GetStream())
-            w.NewLine = vbCrLf
-            w.AutoFlush = True
-            w.WriteLine("220 localhost")
-            Dim indata As Boolean = False
-            Dim line As String = r.ReadLine()
-            While line IsNot Nothing
-                SyncLock mail
-                    mail.AppendLine(line)
-                End SyncLock
-                If indata Then
-                    If line = "." Then
-                        indata = False
-                        w.WriteLine("250 queued")
+    Friend Shared Sub SmtpSession(ByVal l As TcpListener, ByVal mail As StringBuilder)
+        Try
+            Using c As TcpClient = l.AcceptTcpClient()
+                Dim r As New StreamReader(c.GetStream())
+                Dim w As New StreamWriter(c.GetStream())
+                w.NewLine = vbCrLf
+                w.AutoFlush = True
+                w.WriteLine("220 localhost")
+                Dim indata As Boolean = False
+                Dim line As String = r.ReadLine()
+                While line IsNot Nothing
+                    SyncLock mail
+                        mail.AppendLine(line)
+                    End SyncLock
+                    If indata Then
+                        If line = "." Then
+                            indata = False
+                            w.WriteLine("250 queued")
+                        End If
+                    ElseIf line.ToUpper.StartsWith("DATA") Then
+                        indata = True
+                        w.WriteLine("354 go ahead")
+                    ElseIf line.ToUpper.StartsWith("QUIT") Then
+                        w.WriteLine("221 bye")
+                        Exit While
+                    Else
+                        w.WriteLine("250 ok")
                     End If
-                ElseIf line.ToUpper.StartsWith("DATA") Then
-                    indata = True
-                    w.WriteLine("354 go ahead")
-                ElseIf line.ToUpper.StartsWith("QUIT") Then
-                    w.WriteLine("221 bye")
-                    Exit While
-                Else
-                    w.WriteLine("250 ok")
-                End If
-                line = r.ReadLine()
-            End While
-        End Using
+                    line = r.ReadLine()
+                End While
+            End Using
+        Catch ex As SocketException
+        End Try
     End Sub
 End Class
