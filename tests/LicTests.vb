@@ -1,22 +1,17 @@
 ' Tests of LANBRowser's licence and trial (LicModule, frmLicense): activation against the licence-server
-' stand-in (stubs/LicenceServer, started as a process on loopback port 18731), the trial's days, and expiry.
+' stand-in (stubs/LicenceServer, started as a process on a free loopback port), the trial's days, and expiry.
 ' They write the registry values they need and remove the trial values afterwards.
 Public Class LicTests
 
-    Private Const Port As Integer = 18731
     Private Const Expired As String = "This program has expired.  Thank you for trying LANBrowser."
 
     <Fact>
     Public Sub Activation_IsRefusedByTheLicenceServer()
-        Dim dir As String = Path.Combine(Path.GetTempPath(), "lictests")
-        Directory.CreateDirectory(dir)
-        File.WriteAllText(Path.Combine(dir, "upgrade.dat"), "")
-        LANBRowser.GLobals.DefDir = dir & "/"
         Dim settings As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LANBRowser.GLobals.AppRegParmPath)
         settings.DeleteValue("LICKEY", False)
-        settings.SetValue("LicServer", "127.0.0.1:" & Port)
-        Dim server As New StandIn(Port)
+        Dim server As New StandIn()
         Try
+            settings.SetValue("LicServer", "127.0.0.1:" & server.Port)
             Dim frm As New LANBRowser.frmLicense
             frm.Show()
             ' An upgrade: the version 1 code goes to the server before anything is stored.
@@ -41,13 +36,16 @@ Public Class LicTests
     Public Sub Trial_DaysAreCountedFromTheStoredFirstStart()
         ClearTrial()
         Try
+            Dim ok As Boolean
             ' The first start stores today's date: no day of the trial is used.
-            Assert.True(LANBRowser.LicModule.SetupAndCheckExpiration())
+            Assert.Empty(Messages(Sub() ok = LANBRowser.LicModule.SetupAndCheckExpiration()))
+            Assert.True(ok)
             Assert.Equal(0, LANBRowser.LicModule.TimeLeft)
 
             ' A first start 29 days ago is the trial's last day.
             StoreFirstStart(Today.AddDays(-29))
-            Assert.True(LANBRowser.LicModule.SetupAndCheckExpiration())
+            Assert.Empty(Messages(Sub() ok = LANBRowser.LicModule.SetupAndCheckExpiration()))
+            Assert.True(ok)
             Assert.Equal(29, LANBRowser.LicModule.TimeLeft)
             Dim frm As New LANBRowser.frmLicense
             frm.Show()
@@ -83,8 +81,10 @@ Public Class LicTests
         m.Invoke(Nothing, New Object() {d.ToString("ddMMyyyy"), ""})
     End Sub
 
-    ' Removes the trial's first-start values, its expiry mark and the expiry file.
+    ' Removes the trial's first-start values, its expiry mark and the expiry file. The start sets the
+    ' system log before the trial check, which logs; a log is given here if no test has set one.
     Private Shared Sub ClearTrial()
+        If LANBRowser.GLobals.Systemlog Is Nothing Then LANBRowser.GLobals.Systemlog = Path.Combine(Path.GetTempPath(), "lictests.log")
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(LANBRowser.GLobals.AppRegParmPath).Close()
         Microsoft.Win32.Registry.CurrentUser.CreateSubKey("Software").Close()
         For Each hive As Microsoft.Win32.RegistryKey In {Microsoft.Win32.Registry.LocalMachine, Microsoft.Win32.Registry.CurrentUser}
@@ -126,11 +126,17 @@ Public Class LicTests
     Private Class StandIn
         Private ReadOnly proc As System.Diagnostics.Process
         Private ReadOnly lines As New System.Collections.Generic.List(Of String)
+        Public ReadOnly Port As Integer
 
-        Public Sub New(ByVal port As Integer)
+        Public Sub New()
+            ' A port that is free now, so that test runs side by side don't meet.
+            Dim probe As New System.Net.Sockets.TcpListener(System.Net.IPAddress.Loopback, 0)
+            probe.Start()
+            Port = CType(probe.LocalEndpoint, System.Net.IPEndPoint).Port
+            probe.Stop()
             Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LicenceServer.exe")
-            Dim psi As New System.Diagnostics.ProcessStartInfo(exe, port.ToString())
-            If Not Type.GetType("Mono.Runtime") Is Nothing Then psi = New System.Diagnostics.ProcessStartInfo("mono", """" & exe & """ " & port)
+            Dim psi As New System.Diagnostics.ProcessStartInfo(exe, Port.ToString())
+            If Not Type.GetType("Mono.Runtime") Is Nothing Then psi = New System.Diagnostics.ProcessStartInfo("mono", """" & exe & """ " & Port)
             psi.UseShellExecute = False
             psi.RedirectStandardOutput = True
             proc = System.Diagnostics.Process.Start(psi)
@@ -140,9 +146,9 @@ Public Class LicTests
                                                     End SyncLock
                                                 End Sub
             proc.BeginOutputReadLine()
-            If Not Received("Listening on http://127.0.0.1:" & port & "/") Then
+            If Not Received("Listening on http://127.0.0.1:" & Port & "/") Then
                 [Stop]()
-                Assert.Fail("The licence-server stand-in did not start on port " & port)
+                Assert.Fail("The licence-server stand-in did not start on port " & Port)
             End If
         End Sub
 
