@@ -7,6 +7,7 @@ Imports System.Reflection
 Imports System.Windows.Forms
 Imports LANBRowser
 
+<Collection("LANBrowser settings")>
 Public Class ReportTests
 
     ''' <summary>
