@@ -7,6 +7,13 @@ Imports LANBRowser
 
 Public Class ClassesTests
 
+    ' The task list stores its seed under the settings key and logs to the system log, which the start
+    ' sets (LANBmain.GetLogValues): a fresh registry has neither.
+    Public Sub New()
+        GLobals.Systemlog = "/tmp/classestests_sys.log"
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+    End Sub
+
     Private Shared Function NewDir(ByVal name As String) As String
         Dim d As String = Path.Combine("/tmp", name & "_" & Guid.NewGuid.ToString("N").Substring(0, 8))
         Directory.CreateDirectory(d)
