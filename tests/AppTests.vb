@@ -231,7 +231,7 @@ Public Class AppTests
         Dim smtp As New TcpListener(IPAddress.Loopback, 25)
         smtp.Start()
         Dim mail As New StringBuilder
-        Dim smtpThread As New Thread(Sub() SmtpSession(smtp, mail))
+        Dim smtpThread As New Thread(Sub() SvcTests.SmtpSession(smtp, mail))
         smtpThread.IsBackground = True
         smtpThread.Start()
         Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", port.ToString, "ops@example.org"))
@@ -373,44 +373,6 @@ Public Class AppTests
             t.Dispose()
             tools.Close()
             CloseConsole(f)
-        End Try
-    End Sub
-
-    ''' <summary>
-    ''' A one-message SMTP server: answers each command and keeps what the client sent.
-    ''' </summary>
-    Private Shared Sub SmtpSession(ByVal l As TcpListener, ByVal mail As StringBuilder)
-        Try
-            Using c As TcpClient = l.AcceptTcpClient()
-                Dim r As New StreamReader(c.GetStream())
-                Dim w As New StreamWriter(c.GetStream())
-                w.NewLine = vbCrLf
-                w.AutoFlush = True
-                w.WriteLine("220 localhost")
-                Dim indata As Boolean = False
-                Dim line As String = r.ReadLine()
-                While line IsNot Nothing
-                    SyncLock mail
-                        mail.AppendLine(line)
-                    End SyncLock
-                    If indata Then
-                        If line = "." Then
-                            indata = False
-                            w.WriteLine("250 queued")
-                        End If
-                    ElseIf line.ToUpper.StartsWith("DATA") Then
-                        indata = True
-                        w.WriteLine("354 go ahead")
-                    ElseIf line.ToUpper.StartsWith("QUIT") Then
-                        w.WriteLine("221 bye")
-                        Exit While
-                    Else
-                        w.WriteLine("250 ok")
-                    End If
-                    line = r.ReadLine()
-                End While
-            End Using
-        Catch ex As Exception
         End Try
     End Sub
 End Class

@@ -167,7 +167,7 @@ Public Class SvcTests
 
     ''' <summary>
     ''' A one-message SMTP server: answers each command and keeps what the client sent. A listener
-    ''' stopped before any mail ends it quietly.
+    ''' stopped before any mail, or a client gone mid-session, ends it quietly (it runs on a thread of its own).
     ''' </summary>
     Friend Shared Sub SmtpSession(ByVal l As TcpListener, ByVal mail As StringBuilder)
         Try
@@ -200,7 +200,7 @@ Public Class SvcTests
                     line = r.ReadLine()
                 End While
             End Using
-        Catch ex As SocketException
+        Catch ex As Exception
         End Try
     End Sub
 End Class
