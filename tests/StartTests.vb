@@ -1,0 +1,220 @@
+' Tests of LANBRowser's start and its device list, through the main window's own menus: File > Save
+' and Load, Save selected, Remove, Insert a Device (fInsertDev's AddNewDev event), View > By Subnets,
+' Exclusions, and LANBmain.main refusing to start without Defdir. Dialogs are answered from
+' Application.Idle, which their own message loops raise; Mono's file dialogs through their fields.
+Imports System.Collections.Generic
+Imports System.Linq
+Imports System.Reflection
+Imports System.Windows.Forms
+Imports LANBRowser
+
+<Collection("LANBrowser settings")>
+Public Class StartTests
+
+    ''' <summary>
+    ''' Each step is tried on every open, visible form; the first that takes one (returns True) uses it
+    ''' up. A step acts through BeginInvoke, so a dialog it opens runs its loop outside Idle.
+    ''' </summary>
+    Private Class Answers
+        Private ReadOnly Steps As New Queue(Of Func(Of Form, Boolean))
+
+        Public Sub New(ByVal ParamArray s() As Func(Of Form, Boolean))
+            For Each f As Func(Of Form, Boolean) In s
+                Steps.Enqueue(f)
+            Next
+            AddHandler Application.Idle, AddressOf OnIdle
+        End Sub
+
+        Public Sub Done()
+            RemoveHandler Application.Idle, AddressOf OnIdle
+            Assert.Equal(0, Steps.Count)
+        End Sub
+
+        Private Sub OnIdle(ByVal sender As Object, ByVal e As EventArgs)
+            If Steps.Count = 0 Then Exit Sub
+            For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
+                If f.Visible AndAlso f.IsHandleCreated AndAlso Steps.Peek()(f) Then
+                    Steps.Dequeue()
+                    Exit Sub
+                End If
+            Next
+        End Sub
+    End Class
+
+    Private Shared Function Later(ByVal f As Form, ByVal act As Action) As Boolean
+        f.BeginInvoke(act)
+        Return True
+    End Function
+
+    Private Shared Function Field(ByVal o As Object, ByVal t As Type, ByVal name As String) As Object
+        Return t.GetField(name, BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(o)
+    End Function
+
+    ''' <summary>Answers an Open or Save file dialog with a full path.</summary>
+    Private Shared Function FileAnswer(ByVal fileName As String) As Func(Of Form, Boolean)
+        Return Function(f As Form)
+                   If f.GetType().Name <> "DialogForm" Then Return False
+                   Dim dlg As FileDialog = CType(Field(f, f.GetType(), "owner"), FileDialog)
+                   Return Later(f, Sub()
+                                       CType(Field(dlg, GetType(FileDialog), "fileNameComboBox"), ComboBox).Text = fileName
+                                       CType(Field(dlg, GetType(FileDialog), "openSaveButton"), Button).PerformClick()
+                                   End Sub)
+               End Function
+    End Function
+
+    ''' <summary>
+    ''' The main window as main opens it, on a folder of its own as DefDir, with no list to load at start.
+    ''' </summary>
+    Private Shared Function MainWindow() As Form1
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "tasks"))
+        Directory.CreateDirectory(Path.Combine(dir, "tmp"))
+        GLobals.DefDir = dir & "/"
+        If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
+        Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
+        k.SetValue("AutoLoad", "0")
+        k.Close()
+        Dim f As New Form1
+        f.Show()
+        Return f
+    End Function
+
+    Private Shared Sub AddDevices(ByVal f As Form1, ByVal ParamArray rows()() As String)
+        For Each r As String() In rows
+            f.ListView1.Items.Add(New ListViewItem(r))
+        Next
+    End Sub
+
+    Private Shared Function Rows(ByVal lv As ListView) As String()
+        Return lv.Items.Cast(Of ListViewItem)().Select(Function(i) String.Join("|", i.SubItems.Cast(Of ListViewItem.ListViewSubItem)().Select(Function(s) s.Text))).ToArray()
+    End Function
+
+    Private Shared ReadOnly PC1 As String() = {"PC1", "Server", "WG", "5.2", "10.1.2.3", "-"}
+    Private Shared ReadOnly PC2 As String() = {"PC2", "Workstation", "WG", "5.1", "10.1.2.4", "-"}
+    Private Shared ReadOnly PC3 As String() = {"PC3", "Workstation", "LAB", "6.1", "10.1.3.5", "-"}
+
+    <Fact>
+    Public Sub DeviceList_SavedAndLoadedBack()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, PC1, PC2)
+        Dim list As String = GLobals.DefDir & "devices.txt"
+        Dim a As New Answers(FileAnswer(list))
+        f.save_file.PerformClick()
+        a.Done()
+        f.Close()
+        Assert.Equal({String.Join(vbTab, PC1), String.Join(vbTab, PC2)}, File.ReadAllLines(list))
+
+        Dim g As Form1 = MainWindow()
+        AddDevices(g, PC3)
+        a = New Answers(FileAnswer(list))
+        g.load_file.PerformClick()
+        a.Done()
+        ' Load replaces the list, and each type gets its icon.
+        Assert.Equal({String.Join("|", PC1), String.Join("|", PC2)}, Rows(g.ListView1))
+        Assert.Equal({2, 3}, {g.ListView1.Items(0).ImageIndex, g.ListView1.Items(1).ImageIndex})
+        g.Close()
+    End Sub
+
+    <Fact>
+    Public Sub SaveSelected_WritesOnlyTheSelectedDevices()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, PC1, PC2, PC3)
+        f.ListView1.Items(1).Selected = True
+        Dim list As String = GLobals.DefDir & "selected.txt"
+        Dim a As New Answers(FileAnswer(list))
+        f.saveselect_File.PerformClick()
+        a.Done()
+        f.Close()
+        Assert.Equal({String.Join(vbTab, PC2)}, File.ReadAllLines(list))
+    End Sub
+
+    <Fact>
+    Public Sub Remove_DropsTheSelectedDevices()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, PC1, PC2, PC3)
+        f.ListView1.Items(0).Selected = True
+        f.ListView1.Items(2).Selected = True
+        f.Tools_Remove.PerformClick()
+        Assert.Equal({String.Join("|", PC2)}, Rows(f.ListView1))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub InsertDevice_AddsTheIncludedDeviceOnce()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, PC1)
+        f.InsertDevice_tools.PerformClick()
+        Dim ins As fInsertDev = Application.OpenForms.OfType(Of fInsertDev)().Single()
+        ' Rows of the include list: name, type, domain, version, IP, group, autoload, enabled.
+        ins.ListView1.Items.Add(New ListViewItem({"NAS1", "Non Windows", "WG", "-", "10.1.2.9", "-", "No", "YES"}))
+        ins.ListView1.Items.Add(New ListViewItem({"pc1", "Server", "WG", "5.2", "10.1.2.3", "-", "No", "YES"}))
+        ins.ListView1.Items.Add(New ListViewItem({"OLD1", "Workstation", "WG", "5.0", "10.1.2.7", "-", "No", "NO"}))
+        For Each i As ListViewItem In ins.ListView1.Items
+            i.Checked = True
+        Next
+        ins.include_checked.PerformClick()
+        ins.include_checked.PerformClick()
+        ins.Close()
+        ' PC1 is in the list already (any case), OLD1 is disabled.
+        Assert.Equal({String.Join("|", PC1), "NAS1|Non Windows|WG|-|10.1.2.9|-"}, Rows(f.ListView1))
+        Assert.True(File.Exists(GLobals.DefDir & "Incdev.ini"))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub BySubnets_CountsTheDevicesOfEachSubnet()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, PC1, PC3, PC2)
+        f.MenuItem2.PerformClick()
+        Assert.Equal({"10.1.2(2)", "10.1.3(1)"}, f.ListView2.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        Assert.True(f.ListView2.Visible)
+        Assert.False(f.ListView1.Visible)
+        f.MenuItem2.PerformClick()
+        Assert.True(f.ListView1.Visible)
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub Exclusions_DropAnExcludedMachine()
+        Dim f As Form1 = MainWindow()
+        Dim a As New Answers(
+            Function(d As Form) TypeOf d Is frmExclude AndAlso Later(d, Sub() CType(d, frmExclude).Button4.PerformClick()),
+            Function(d As Form) d.Text = "Enter device" AndAlso Later(d, Sub()
+                                                                           d.Controls.OfType(Of TextBox)().Single().Text = "Pc7"
+                                                                           d.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                                                       End Sub),
+            Function(d As Form) TypeOf d Is frmExclude AndAlso CType(d, frmExclude).ListBox2.Items.Count = 1 AndAlso Later(d, Sub() CType(d, frmExclude).Button5.PerformClick()))
+        f.Enclusions_Ent.PerformClick()
+        a.Done()
+        f.Close()
+        Assert.Equal({"Pc7"}, File.ReadAllLines(GLobals.DefDir & "mexclude.cfg"))
+        ' The list as discovery loads it.
+        Dim dev As New ADDevClass
+        dev.LoadExclusions()
+        Assert.True(dev.IsInList("PC7"))
+        Assert.False(dev.IsInList("PC8"))
+    End Sub
+
+    <Fact>
+    Public Sub Start_RefusesWithoutDefdir()
+        ' The program as its user starts it, on a registry of its own that holds no settings.
+        Dim reg As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(reg)
+        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LANBRowser.exe")
+        Dim psi As New System.Diagnostics.ProcessStartInfo("mono", """" & exe & """")
+        psi.UseShellExecute = False
+        psi.RedirectStandardError = True
+        psi.EnvironmentVariables("MONO_REGISTRY_PATH") = reg
+        Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
+        Try
+            ' It waits on its "not installed correctly" message; nothing after the Defdir check ran
+            ' (GetLogValues would have written the log paths).
+            If p.WaitForExit(8000) Then Assert.Fail(p.StandardError.ReadToEnd())
+            Assert.False(Directory.Exists(Path.Combine(reg, "LocalMachine", "software", "melrenor", "lanbrowser")))
+        Finally
+            If Not p.HasExited Then p.Kill()
+            p.WaitForExit()
+        End Try
+    End Sub
+
+End Class
