@@ -571,8 +571,21 @@ Partial Public Class Form1
     End Sub
 
     Private Sub ppreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppreview.Click
+        If Not MakePrintDoc() Then Exit Sub
+
+        PrintPreviewDialog1.Document = pdoc
+
+        PrintPreviewDialog1.ShowDialog()
+
+    End Sub
+
+    ''' <summary>
+    ''' pdoc becomes a TextDocument of the device list as ConvertToFileh lays it out, with the page
+    ''' settings of Page Setup. False when the list could not be written out.
+    ''' </summary>
+    Private Function MakePrintDoc() As Boolean
         Dim temp As String = ConvertToFileh()
-        If temp.Length = 0 Then Exit Sub
+        If temp.Length = 0 Then Return False
         Dim Inline As String
 
         ' Read the file
@@ -605,12 +618,9 @@ Partial Public Class Form1
         End Try
 
         pdoc.DefaultPageSettings = zDoc
+        Return True
 
-        PrintPreviewDialog1.Document = pdoc
-
-        PrintPreviewDialog1.ShowDialog()
-
-    End Sub
+    End Function
 
     Private Sub pdoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pdoc.PrintPage
         Dim theDocument As TextDocument

@@ -25,6 +25,8 @@ Partial Public Class Form1
         tasklist = New frmTaskList
         LVwColumnsorter = New ListViewSorter
         ListView1.ListViewItemSorter = LVwColumnsorter
+        pdoc = New System.Drawing.Printing.PrintDocument
+        zDoc = pdoc.DefaultPageSettings
         Initialized = True
     End Sub
 

@@ -388,6 +388,7 @@ Partial Public Class Form1
     'PRINTING and such
 
     Private Sub Doprint()
+        If Not MakePrintDoc() Then Exit Sub
         Dim printme As New PrintDialog
         printme.Document = pdoc
         If printme.ShowDialog() = DialogResult.OK Then
