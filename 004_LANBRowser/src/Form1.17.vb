@@ -177,7 +177,7 @@ Partial Public Class Form1
             Exit Sub
         End Try
         Try
-            procInfo = New System.Diagnostics.ProcessStartInfo("LANBrowser.exe")
+            procInfo = New System.Diagnostics.ProcessStartInfo(Application.ExecutablePath)
             procInfo.WindowStyle = ProcessWindowStyle.Normal
             procInfo.Arguments = "LOAD: " & tfname
             System.Diagnostics.Process.Start(procInfo)
