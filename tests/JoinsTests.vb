@@ -10,14 +10,31 @@ Imports LANBRowser
 
 <Collection("LANBrowser settings")>
 Public Class JoinsTests
+    Implements IDisposable
 
     Private Const Flags As BindingFlags = BindingFlags.Instance Or BindingFlags.Static Or BindingFlags.Public Or BindingFlags.NonPublic
+
+    Private ReadOnly Opened As New List(Of Form)(Application.OpenForms.Cast(Of Form)())
+    Private ReadOnly Made As New List(Of Form1)
+
+    ''' <summary>
+    ''' Disposes the main windows and the LANBRowser windows a test left open: their timers would
+    ''' otherwise tick from another test's message loop, on that test's thread.
+    ''' </summary>
+    Public Sub Dispose() Implements IDisposable.Dispose
+        For Each frm As Form In Application.OpenForms.Cast(Of Form)().ToList()
+            If frm.GetType().Assembly Is GetType(Form1).Assembly AndAlso Not Opened.Contains(frm) Then frm.Dispose()
+        Next
+        For Each f As Form1 In Made
+            f.Dispose()
+        Next
+    End Sub
 
     ''' <summary>
     ''' DefDir with the folders the jobs write to (tasks, tmp, Favorites), the settings key the
     ''' task numbers are kept in, and the logs.
     ''' </summary>
-    Private Shared Function NewForm() As Form1
+    Private Function NewForm() As Form1
         Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests")
         Directory.CreateDirectory(Path.Combine(dir, "tasks"))
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
@@ -26,7 +43,8 @@ Public Class JoinsTests
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
         If GLobals.Changelog Is Nothing Then GLobals.Changelog = Path.Combine(dir, "lbchanges.log")
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
-        Return New Form1
+        Made.Add(New Form1)
+        Return Made(Made.Count - 1)
     End Function
 
     ''' <summary>Puts a worker into a WithEvents field of Form1, which joins its Handles subs.</summary>
@@ -162,7 +180,7 @@ Public Class JoinsTests
         Dim tl As frmTaskList = CType(GetType(Form1).GetField("tasklist", Flags).GetValue(f), frmTaskList)
         Assert.True(tl.Visible)
         Assert.Contains(tl.ListView1.Items.Cast(Of ListViewItem)(), Function(i) i.Text = "Joins task list")
-        tl.Hide()
+        tl.Dispose()
     End Sub
 
     <Fact>
