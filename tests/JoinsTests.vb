@@ -312,4 +312,37 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    ''' <summary>Acts once on the first visible form of type T, from the idle of the modal loop that shows it.</summary>
+    Private Shared Sub Answer(Of T As Form)(ByVal act As Action(Of T))
+        Dim onIdle As EventHandler = Nothing
+        onIdle = Sub(sender As Object, e As EventArgs)
+                     Dim frm As T = Application.OpenForms.OfType(Of T)().FirstOrDefault(Function(x) x.Visible)
+                     If frm Is Nothing Then Exit Sub
+                     RemoveHandler Application.Idle, onIdle
+                     act(frm)
+                 End Sub
+        AddHandler Application.Idle, onIdle
+    End Sub
+
+    <Fact>
+    Public Sub Settings_SavesANewSystemLog()
+        Dim f As Form1 = NewForm()
+        Dim oldLog As String = GLobals.Systemlog
+        Dim newLog As String = Path.Combine(Path.GetTempPath(), "joinstests", "settings.log")
+        IO.File.Delete(newLog)
+        Answer(Of FrmSettings)(Sub(s As FrmSettings)
+                                   s.tbsyslog.Text = newLog
+                                   s.bnOk.PerformClick()
+                               End Sub)
+        Try
+            f.settings_file.PerformClick()
+            Assert.Equal(newLog, GLobals.Systemlog)
+            Assert.True(IO.File.Exists(newLog))
+            Assert.Equal(newLog, Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("SystemLog"))
+        Finally
+            GLobals.Systemlog = oldLog
+            GLobals.SaveRegistrySettings()
+        End Try
+    End Sub
+
 End Class
