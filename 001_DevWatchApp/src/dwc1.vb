@@ -98,7 +98,6 @@ Public Class dwc1
 
             Zaddtolog("Waiting for a connection")
             While m_Done = False
-                Application.DoEvents()
                 Thread.Sleep(100)
                 ' Polling Pending instead of blocking in AcceptTcpClient lets the loop see m_Done
                 ' within about 100 ms while idle.
@@ -113,7 +112,6 @@ Public Class dwc1
                     ' Gives the client up to 31 polls of 40 ms, roughly 1.2 seconds, to send
                     ' something. With still no data, the connection is closed unanswered.
                     While stream.DataAvailable = False
-                        Application.DoEvents()
                         Thread.Sleep(40)
                         i += 1
                         If i > 30 Then Exit While
@@ -132,7 +130,6 @@ Public Class dwc1
                                 ' queued through SendData. With none, the listener raises
                                 ' ReStartThread and ends.
                                 While (DataToSend2 Is Nothing OrElse DataToSend2.Length = 0) And k < 100
-                                    Application.DoEvents()
                                     Thread.Sleep(100)
                                     k += 1
                                 End While
