@@ -24,7 +24,6 @@ Partial Public Class Form1
         'Add any initialization after the InitializeComponent() call
         tasklist = New frmTaskList
         LVwColumnsorter = New ListViewSorter
-        ListView1.ListViewItemSorter = LVwColumnsorter
         pdoc = New System.Drawing.Printing.PrintDocument
         zDoc = pdoc.DefaultPageSettings
         Initialized = True

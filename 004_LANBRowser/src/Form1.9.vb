@@ -628,6 +628,7 @@ Partial Public Class Form1
         End If
 
         ' Perform the sort with these new sort options.
+        Me.ListView1.ListViewItemSorter = Me.LVwColumnsorter
         Me.ListView1.Sort()
     End Sub
 
