@@ -226,8 +226,8 @@ Module DWMod
     ''' the program on its command line in /proc.
     ''' </summary>
     Public Function IsDWProcess(ByVal p As Process, ByVal ProgName As String) As Boolean
-        If p.ProcessName.ToUpper = ProgName.ToUpper Then Return True
         Try
+            If p.ProcessName.ToUpper = ProgName.ToUpper Then Return True
             Dim cmdline As String = "/proc/" & p.Id.ToString & "/cmdline"
             Return p.ProcessName.ToUpper.StartsWith("MONO") AndAlso IO.File.Exists(cmdline) _
                 AndAlso IO.File.ReadAllText(cmdline).ToUpper.Contains(ProgName.ToUpper & ".EXE")

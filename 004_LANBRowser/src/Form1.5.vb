@@ -143,7 +143,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub LoadDefault()
         'read in the default domain list
-        If Not File.Exists(GLobals.DefDir + "search.def") Then Exit Sub
+        If Not File.Exists(GLobals.DefDir + "Search.def") Then Exit Sub
 
         Try
             Dim coll As New Collection
