@@ -1,5 +1,4 @@
-' Tests of LANBRowser's worker classes whose work runs here: the copy job (W32FileCopy, as Form1's
-' SubmitCopyJob and frmNewCopy hand it a job file), the file properties search (FilePropsEnum, with
+' Tests of LANBRowser's worker classes whose work runs here: the file properties search (FilePropsEnum, with
 ' Form1's way of searching each subfolder it reports) and the local process start (WProcessLocal,
 ' through clsRunCmd as "Run a command" uses it). They work in a folder of their own under /tmp and
 ' leave DefDir alone (other test classes set it).
@@ -19,36 +18,6 @@ Public Class ClassesTests
         Directory.CreateDirectory(d)
         Return d
     End Function
-
-    <Fact>
-    Public Sub CopyJob_CopiesFilesAndKeepsExistingOnesUnlessReplace()
-        Dim d As String = NewDir("classes_copy")
-        File.WriteAllText(Path.Combine(d, "a.txt"), "new a")
-        File.WriteAllText(Path.Combine(d, "b.txt"), "new b")
-        Directory.CreateDirectory(Path.Combine(d, "to"))
-        File.WriteAllText(Path.Combine(d, "to", "b.txt"), "old b")
-        Dim job As String = Path.Combine(d, "job.txt")
-        ' Lines as frmNewCopy.SaveIt writes them: source, device, remote name, replace, create dir, execute.
-        Dim dev As String = Environment.MachineName
-        File.WriteAllLines(job, {
-            "FILE=" & d & "/a.txt" & vbTab & dev & vbTab & d & "/to/a.txt" & vbTab & "Yes" & vbTab & "-" & vbTab & vbTab,
-            "FILE=" & d & "/b.txt" & vbTab & dev & vbTab & d & "/to/b.txt" & vbTab & "-" & vbTab & "-" & vbTab & vbTab})
-        Dim task As Integer = LANBRowser.GLobals.AddtoTaskList("Copy Files", "COPY FILES", "NORMAL")
-        Dim msgs As New System.Collections.Generic.List(Of String)
-        Dim states As New System.Collections.Generic.List(Of Integer)
-        Dim mcopy As New W32FileCopy
-        AddHandler mcopy.Statusmsg, Sub(s As String, t As Integer) msgs.Add(s)
-        AddHandler mcopy.threadStatus, Sub(s As Integer, t As Integer) states.Add(s)
-
-        Dim errors As Integer = mcopy.CopyFiles(job, task)
-
-        Assert.Equal(0, errors)
-        Assert.Equal("new a", File.ReadAllText(Path.Combine(d, "to", "a.txt")))
-        Assert.Equal("old b", File.ReadAllText(Path.Combine(d, "to", "b.txt")))
-        Assert.Contains(msgs, Function(m) m.Contains("not replaced"))
-        Assert.Equal({CInt(LANBRowser.GLobals.TaskStatuses.running), CInt(LANBRowser.GLobals.TaskStatuses.finished)}, states.ToArray())
-        Directory.Delete(d, True)
-    End Sub
 
     <Fact>
     Public Sub FileProps_ReportsFilesOfTheMaskInSubfolders()

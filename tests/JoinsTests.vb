@@ -312,6 +312,37 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    ''' <summary>
+    ''' A copy job as frmNewCopy's Start hands it over (its StartCopy event with the saved job file,
+    ''' lines of source, device, remote name, replace, create dir, execute): the files are copied,
+    ''' an existing one kept unless Replace, and the task's FILECOPY report opens with no message.
+    ''' </summary>
+    <Fact>
+    Public Sub CopyJob_CopiesTheFilesAndOpensItsReport()
+        Dim f As Form1 = NewForm()
+        Dim d As String = Path.Combine(Path.GetTempPath(), "joinstests", "copy")
+        If Directory.Exists(d) Then Directory.Delete(d, True)
+        Directory.CreateDirectory(Path.Combine(d, "to"))
+        IO.File.WriteAllText(Path.Combine(d, "a.txt"), "new a")
+        IO.File.WriteAllText(Path.Combine(d, "b.txt"), "new b")
+        IO.File.WriteAllText(Path.Combine(d, "to", "b.txt"), "old b")
+        Dim job As String = Path.Combine(d, "job.txt")
+        Dim dev As String = Environment.MachineName
+        IO.File.WriteAllLines(job, {
+            "FILE=" & d & "/a.txt" & vbTab & dev & vbTab & d & "/to/a.txt" & vbTab & "Yes" & vbTab & "-" & vbTab & vbTab,
+            "FILE=" & d & "/b.txt" & vbTab & dev & vbTab & d & "/to/b.txt" & vbTab & "-" & vbTab & "-" & vbTab & vbTab})
+        Dim copy As New frmNewCopy
+        Assign(f, "Fcopy", copy)
+        Raise(copy, "StartCopy", New Object() {job})
+        Dim report As Form = Nothing
+        Assert.Empty(LicTests.Messages(Sub() report = ReportOf(f, "FILECOPY", 10)))
+        Assert.NotNull(report)
+        Assert.Equal("new a", IO.File.ReadAllText(Path.Combine(d, "to", "a.txt")))
+        Assert.Equal("old b", IO.File.ReadAllText(Path.Combine(d, "to", "b.txt")))
+        Assert.Contains(Rows(TaskOf(report)), Function(m) m.Contains("not replaced"))
+        report.Close()
+    End Sub
+
     ''' <summary>Acts once on the first visible form of type T, from the idle of the modal loop that shows it.</summary>
     Private Shared Sub Answer(Of T As Form)(ByVal act As Action(Of T))
         Dim onIdle As EventHandler = Nothing

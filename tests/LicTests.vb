@@ -96,7 +96,7 @@ Public Class LicTests
     End Sub
 
     ' Runs act and closes each message box it shows on this thread (Mono's MessageBoxForm), returning their texts.
-    Private Shared Function Messages(ByVal act As Action) As System.Collections.Generic.List(Of String)
+    Friend Shared Function Messages(ByVal act As Action) As System.Collections.Generic.List(Of String)
         Dim got As New System.Collections.Generic.List(Of String)
         Dim t As New System.Windows.Forms.Timer()
         t.Interval = 200

@@ -210,7 +210,7 @@ Partial Public Class Form1
             Case "FILEPROPERTIES", "FILEPROPS"
                 Dim tthread As New System.Threading.Thread(AddressOf FilePropThread1)
                 tthread.Start()
-            Case "COPY FILES", "FILE COPY"
+            Case "FILECOPY", "COPY FILES", "FILE COPY"
                 ' Copy jobs are not given a thread here. SubmitCopyJob runs on the calling thread.
                 SubmitCopyJob()
             Case "FILECONTENTS", "FILE CONTENTS", "FILECONTENT"

@@ -427,7 +427,7 @@ Partial Public Class Form1
             End If
         Loop
         sw.Close()
-        Dim taskid As Integer = AddtoTaskListLocal("Copy Files", "COPY FILES")
+        Dim taskid As Integer = AddtoTaskListLocal("Copy Files", "FILECOPY")
         MCOPY = New W32FileCopy
         Dim copythread As New System.Threading.Thread(Sub() MCOPY.CopyFiles(jobfile, taskid))
         copythread.Start()
@@ -437,7 +437,7 @@ Partial Public Class Form1
     ''' frmNewCopy's Start: the job file it saved goes to MCOPY on its own thread, as a new task.
     ''' </summary>
     Private Sub Fcopy_StartCopy(ByVal Fname As String) Handles Fcopy.StartCopy
-        Dim taskid As Integer = AddtoTaskListLocal("Copy Files", "COPY FILES")
+        Dim taskid As Integer = AddtoTaskListLocal("Copy Files", "FILECOPY")
         MCOPY = New W32FileCopy
         Dim copythread As New System.Threading.Thread(Sub() MCOPY.CopyFiles(Fname, taskid))
         copythread.Start()
