@@ -1,5 +1,4 @@
-' Tests of LANBRowser's worker classes whose work runs here: the file properties search (FilePropsEnum, with
-' Form1's way of searching each subfolder it reports) and the local process start (WProcessLocal,
+' Tests of LANBRowser's worker classes whose work runs here: the local process start (WProcessLocal,
 ' through clsRunCmd as "Run a command" uses it). They work in a folder of their own under /tmp and
 ' leave DefDir alone (other test classes set it).
 Imports LANBRowser
@@ -18,30 +17,6 @@ Public Class ClassesTests
         Directory.CreateDirectory(d)
         Return d
     End Function
-
-    <Fact>
-    Public Sub FileProps_ReportsFilesOfTheMaskInSubfolders()
-        Dim d As String = NewDir("classes_fp")
-        Directory.CreateDirectory(Path.Combine(d, "sub"))
-        File.WriteAllText(Path.Combine(d, "sub", "x.dll"), "12345")
-        File.WriteAllText(Path.Combine(d, "sub", "y.txt"), "no")
-        ' "\\tmp\<folder>" is the folder under / once Mono maps the backslashes (MONO_IOMAP=all).
-        Dim share As String = Path.GetFileName(d)
-        Dim info As LANBRowser.GLobals.FilePropertyStruct
-        info.DevicePaths = share
-        info.DeviceMask = "*.dll"
-        info.recall = True
-        Dim found As New System.Collections.Generic.List(Of String)
-        Dim fp As New FilePropsEnum
-        AddHandler fp.Finfo, Sub(server, filename, name, pn, pv, cn, fv, fd, ofn, lc, inn, dbg, fsize, created, modified, tasknum) found.Add(name & " " & fsize & " " & pn)
-        AddHandler fp.SearchSubDir, Sub(server As String, filename As String, ByRef ntinfo As LANBRowser.GLobals.FilePropertyStruct, tasknum As Integer) fp.SearchDrive(server, filename, ntinfo, tasknum)
-        fp.GetExclusions("FILEQUERY2")
-
-        fp.SearchDrive("tmp", share, info, LANBRowser.GLobals.AddtoTaskList("FileProperty Information", "FileProperties", "NORMAL"))
-
-        Assert.Equal({"x.dll 5 "}, found.ToArray())
-        Directory.Delete(d, True)
-    End Sub
 
     <Fact>
     Public Sub RunCommand_StartsTheProcessOnThisMachine()

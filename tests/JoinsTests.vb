@@ -256,30 +256,55 @@ Public Class JoinsTests
     End Sub
 
     ''' <summary>
-    ''' File contents on a local folder: FileQuery3 leaves the devices and parameters in the globals,
-    ''' and the job's thread reports each matching line. A device "tmp" makes the job's \\dev\path
-    ''' the local /tmp/path.
+    ''' File contents on a local folder, two levels deep: FileQuery3 leaves the devices and parameters
+    ''' in the globals, and the job's thread reports each matching line with its file's name. A device
+    ''' "tmp" makes the job's \\dev\path the local /tmp/path.
     ''' </summary>
     <Fact>
     Public Sub FileContents_ReportsTheMatchingLinesOfALocalFolder()
         Dim f As Form1 = NewForm()
         Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests", "fc")
-        Directory.CreateDirectory(Path.Combine(dir, "sub"))
+        Directory.CreateDirectory(Path.Combine(dir, "sub", "deeper"))
+        IO.File.WriteAllLines(Path.Combine(dir, "sub", "deeper", "d.txt"), {"needle too deep"})
         IO.File.WriteAllLines(Path.Combine(dir, "a.txt"), {"nothing here", "the Needle line"})
         IO.File.WriteAllLines(Path.Combine(dir, "sub", "b.txt"), {"needle again"})
         IO.File.WriteAllLines(Path.Combine(dir, "c.log"), {"needle in a log"})
         GLobals.GlobalCollection.Clear()
         GLobals.GlobalCollection.Enqueue("tmp")
         Dim sp As GLobals.SearchParameters
-        sp.OtherParameters = New String() {"joinstests\fc" & vbTab & "*.txt" & vbTab & "True" & vbTab & "False" & vbTab & "0", "needle", "0" & vbTab & "0"}
+        sp.OtherParameters = New String() {"joinstests\fc" & vbTab & "*.txt" & vbTab & "False" & vbTab & "True" & vbTab & "2", "needle", "0" & vbTab & "0"}
         GLobals.SearchStuff = sp
         CallForm(f, "FileContThread1")
         Dim report As Form = ReportOf(f, "FileContent", 10)
         Assert.NotNull(report)
         Dim r() As String = Rows(TaskOf(report)).Select(Function(x) x.Replace("\", "/")).OrderBy(Function(x) x).ToArray()
         Assert.Equal(2, r.Length)
-        Assert.Matches("^tmp\t.*fc/a\.txt\t.*\tthe Needle line$", r(0))
-        Assert.Matches("^tmp\t.*fc/sub/b\.txt\t.*\tneedle again$", r(1))
+        Assert.Matches("^tmp\t.*fc/a\.txt\ta\.txt\tthe Needle line$", r(0))
+        Assert.Matches("^tmp\t.*fc/sub/b\.txt\tb\.txt\tneedle again$", r(1))
+        report.Close()
+    End Sub
+
+    ''' <summary>
+    ''' File properties of a local folder (device "tmp" as above), recursing one level: the file of
+    ''' the mask in the subfolder is reported by name, the one a level further down is not.
+    ''' </summary>
+    <Fact>
+    Public Sub FileProps_ReportsTheMaskDownToItsDepth()
+        Dim f As Form1 = NewForm()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests", "fp")
+        Directory.CreateDirectory(Path.Combine(dir, "sub", "deeper"))
+        IO.File.WriteAllText(Path.Combine(dir, "sub", "x.dll"), "12345")
+        IO.File.WriteAllText(Path.Combine(dir, "sub", "y.txt"), "no")
+        IO.File.WriteAllText(Path.Combine(dir, "sub", "deeper", "deep.dll"), "1")
+        GLobals.GlobalCollection.Clear()
+        GLobals.GlobalCollection.Enqueue("tmp")
+        Dim sp As GLobals.SearchParameters
+        sp.OtherParameters = New String() {"joinstests\fp" & vbTab & "*.dll" & vbTab & "False" & vbTab & "True" & vbTab & "1"}
+        GLobals.SearchStuff = sp
+        CallForm(f, "FilePropThread1")
+        Dim report As Form = ReportOf(f, "FileProperties", 10)
+        Assert.NotNull(report)
+        Assert.Equal({"x.dll 5"}, Rows(TaskOf(report)).Select(Function(r) r.Split(vbTab)(2) & " " & r.Split(vbTab)(12)))
         report.Close()
     End Sub
 

@@ -59,7 +59,7 @@ Friend Class FilePropsEnum
             ' Folders below the depth limit are not searched further.
             Dim belowlimit As Boolean = False
             If FPropInfo.reccount > 0 And share.Length > FPropInfo.DevicePaths.Length Then
-                Dim x() As String = Mid(share, Len(FPropInfo.DevicePaths), Len(share)).Split("\"c)
+                Dim x() As String = Mid(share, Len(FPropInfo.DevicePaths), Len(share)).Split("\"c, "/"c)
                 belowlimit = (x.GetUpperBound(0) >= FPropInfo.reccount)
             End If
 
@@ -111,7 +111,7 @@ Friend Class FilePropsEnum
     ''' </summary>
     Private Function NotInExclusions(ByVal TheString As String) As Boolean
         If Exclusions Is Nothing Then Return True
-        Dim x() As String = TheString.Split("\"c)
+        Dim x() As String = TheString.Split("\"c, "/"c)
         Dim lastname As String = x(x.GetUpperBound(0)).ToUpper
         Dim ex As String
         For Each ex In Exclusions

@@ -318,7 +318,7 @@ Partial Public Class Form1
         ' "\\SRV1\c$\x\a.dll" start at character 8, giving "c$\x\a.dll". This assumes the server
         ' argument has no leading backslashes.
         Dim rfilename As String = Mid(Filename, Len(server) + 4, Len(Filename))
-        Dim textline() As String = rfilename.Split("\")
+        Dim textline() As String = rfilename.Split("\"c, "/"c)
         ' The last path segment is the bare file name, "a.dll" in the example above.
         Dim tfilename As String = textline(textline.GetUpperBound(0))
         ' The order of these fields sets both the log's column order and what SearchOk compares
@@ -375,7 +375,7 @@ Partial Public Class Form1
         Dim v() As String
         Dim w As String
         Dim SA() As String
-        v = share.Split("\")
+        v = share.Split("\"c, "/"c)
         Dim j As Int32 = v.GetUpperBound(0)
         p = InStr(3, share, "\")
 

@@ -118,7 +118,7 @@ Friend Class FileContents
 
                 If share.Length > FPropInfo.DevicePaths.Length Then
                     potentialstart = Mid(share, Len(FPropInfo.DevicePaths), Len(share))
-                    Dim x() As String = potentialstart.Split("\"c)
+                    Dim x() As String = potentialstart.Split("\"c, "/"c)
                     Dim i As Integer = x.GetUpperBound(0)
 
 
@@ -146,7 +146,7 @@ Friend Class FileContents
                 If FPropInfo.reccount > 0 Then
                     If share.Length > FPropInfo.DevicePaths.Length Then
                         potentialstart = Mid(share, Len(FPropInfo.DevicePaths), Len(share))
-                        Dim x() As String = potentialstart.Split("\"c)
+                        Dim x() As String = potentialstart.Split("\"c, "/"c)
                         Dim i As Integer = x.GetUpperBound(0)
 
                         If i >= FPropInfo.reccount Then
@@ -282,7 +282,7 @@ Friend Class FileContents
             If InStr(Exclusions(i).ToUpper, TheString.ToUpper) > 0 Then Return False
         Next
 
-        x = TheString.Split("\"c)
+        x = TheString.Split("\"c, "/"c)
         val = x(x.GetUpperBound(0))
 
         For i = 0 To Exclusions.GetUpperBound(0)
