@@ -309,6 +309,26 @@ Public Class JoinsTests
     End Sub
 
     ''' <summary>
+    ''' Processes of this machine: this process is a row of the report, with its base priority and
+    ''' its handle under the columns of those names.
+    ''' </summary>
+    <Fact>
+    Public Sub Processes_ReportsBasePriorityAndHandleUnderTheirColumns()
+        Dim f As Form1 = NewForm()
+        GLobals.GlobalCollection.Clear()
+        GLobals.GlobalCollection.Enqueue(Environment.MachineName)
+        GLobals.SearchStuff = New GLobals.SearchParameters
+        CallForm(f, "ProcessThread1")
+        Dim report As ReportFormB = CType(ReportOf(f, "Processes", 20), ReportFormB)
+        Dim cols As List(Of String) = report.ListView1.Columns.Cast(Of ColumnHeader)().Select(Function(c) c.Text).ToList()
+        Dim self As Process = Process.GetCurrentProcess()
+        Dim row As ListViewItem = report.ListView1.Items.Cast(Of ListViewItem)().First(Function(i) i.SubItems(2).Text = self.Id.ToString)
+        Assert.Equal(self.BasePriority.ToString, row.SubItems(cols.IndexOf("Base Priority")).Text)
+        Assert.True(CLng(row.SubItems(cols.IndexOf("Handle")).Text) > 0)
+        report.Close()
+    End Sub
+
+    ''' <summary>
     ''' File comparison of two local folders (devices "tmp" as above): a file missing on the
     ''' compared device is reported, and the comparison opens in ReportFormC.
     ''' </summary>

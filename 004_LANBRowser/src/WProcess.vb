@@ -11,23 +11,25 @@ Public Class WProcess
     Public Event ProcessString(ByVal Devn As String, ByVal procname As String, ByVal pid As String, ByVal Cpupcnt As Object, ByVal CpuTime As String, ByVal MemUsg As String, ByVal pMemusg As String, ByVal baseprio As String, ByVal mytask As Integer)
 
     ''' <summary>
-    ''' Row fields: total processor time, user processor time, private memory, peak working set,
-    ''' base priority.
+    ''' Row fields: total processor time, user processor time, private memory, base priority,
+    ''' handle.
     ''' </summary>
     Public Sub Startit(ByVal DevName As String, ByVal mytask As Integer)
         Try
             If WProcessLocal.IsThisMachine(DevName) Then
                 Dim pro As Process
                 For Each pro In Process.GetProcesses()
-                    Dim tot, usr As String
+                    Dim tot, usr, hnd As String
                     Try
                         tot = pro.TotalProcessorTime.ToString
                         usr = pro.UserProcessorTime.ToString
+                        hnd = pro.Handle.ToString
                     Catch ex As Exception
                         tot = "N/A"
                         usr = "N/A"
+                        hnd = "N/A"
                     End Try
-                    RaiseEvent ProcessString(DevName, pro.ProcessName, pro.Id.ToString, tot, usr, pro.PrivateMemorySize64.ToString, pro.PeakWorkingSet64.ToString, pro.BasePriority.ToString, mytask)
+                    RaiseEvent ProcessString(DevName, pro.ProcessName, pro.Id.ToString, tot, usr, pro.PrivateMemorySize64.ToString, pro.BasePriority.ToString, hnd, mytask)
                 Next
                 Exit Sub
             End If
@@ -40,7 +42,7 @@ Public Class WProcess
                 ' Kernel and user times come in 100-nanosecond units.
                 Dim kern As Long = CLng(Val(CStr(mo("KernelModeTime"))))
                 Dim usr As Long = CLng(Val(CStr(mo("UserModeTime"))))
-                RaiseEvent ProcessString(DevName, CStr(mo("Name")), CStr(mo("ProcessId")), New TimeSpan(kern + usr).ToString, New TimeSpan(usr).ToString, CStr(mo("PrivatePageCount")), CStr(mo("PeakWorkingSetSize")), CStr(mo("Priority")), mytask)
+                RaiseEvent ProcessString(DevName, CStr(mo("Name")), CStr(mo("ProcessId")), New TimeSpan(kern + usr).ToString, New TimeSpan(usr).ToString, CStr(mo("PrivatePageCount")), CStr(mo("Priority")), CStr(mo("Handle")), mytask)
             Next
         Catch ex As Exception
             RaiseEvent ProcessString(DevName, "ERROR", ex.Message, "", "", "", "", "", mytask)
