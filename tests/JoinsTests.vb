@@ -329,11 +329,12 @@ Public Class JoinsTests
     End Sub
 
     ''' <summary>
-    ''' File comparison of two local folders (devices "tmp" as above): a file missing on the
-    ''' compared device is reported, and the comparison opens in ReportFormC.
+    ''' File comparison of two local folders (devices "tmp" as above) from its menu: after an OK
+    ''' refused for a recursive count of 0, the OK with count 1 reports the file missing on the
+    ''' compared device once, and the comparison opens in ReportFormC.
     ''' </summary>
     <Fact>
-    Public Sub FileCompare_ReportsAFileMissingOnTheComparedDevice()
+    Public Sub FileCompare_ReportsAFileMissingOnTheComparedDeviceOnceAfterARefusedOk()
         Dim f As Form1 = NewForm()
         Dim root As String = Path.Combine(Path.GetTempPath(), "joinstests")
         For Each d As String In {"src", "dst"}
@@ -343,11 +344,22 @@ Public Class JoinsTests
         Next
         IO.File.WriteAllText(Path.Combine(root, "src", "only.txt"), "y")
         GLobals.GlobalCollection.Clear()
-        GLobals.GlobalCollection.Enqueue("tmp" & vbTab & "joinstests\dst\*.*")
-        Dim sp As GLobals.SearchParameters
-        sp.OtherParameters = New String() {"tmp" & vbTab & "joinstests\src" & vbTab & "*.*" & vbTab & "True" & vbTab & "False" & vbTab & "0" & vbTab & "00"}
-        GLobals.SearchStuff = sp
-        CallForm(f, "FileCompThread1")
+        Dim refused As List(Of String) = Nothing
+        Answer(Of frmFileCompare)(Sub(fc As frmFileCompare)
+                                      fc.tbsource.Text = "tmp"
+                                      fc.tbsourcedir.Text = "joinstests\src\*.*"
+                                      fc.ListView1.Items.Clear()
+                                      fc.ListView1.Items.Add(New ListViewItem(New String() {"tmp", "joinstests\dst\*.*"}))
+                                      fc.ifd.Checked = False
+                                      fc.ifs.Checked = False
+                                      fc.rbreconly.Checked = True
+                                      fc.tbRecurseCount.Text = "0"
+                                      refused = LicTests.Messages(Sub() fc.Button8.PerformClick())
+                                      fc.tbRecurseCount.Text = "1"
+                                      fc.Button8.PerformClick()
+                                  End Sub)
+        f.filecomp_fileserv.PerformClick()
+        Assert.Equal({"The recursive count must be at least 1"}, refused)
         Dim report As Form = ReportOf(f, "FileCompare", 10)
         Assert.IsType(Of ReportFormC)(report)
         Dim r() As String = Rows(TaskOf(report))

@@ -77,16 +77,10 @@ Public Class frmFileCompare
     Private Function GetGlobalSelectionsDev(ByVal TheRoutine As String) As Boolean
         Dim i As Integer
         Dim tb As Object
-        ' Set before any check. Only the end of the successful path sets it back to False.
-        GlobalInUse = True          'Semaphore
         If ListView1.Items.Count = 0 Then
             MsgBox("Please add at least one device to compare files with")
             Return False
         End If
-        For i = 0 To ListView1.Items.Count - 1
-            tb = ListView1.Items.Item(i).Text + vbTab + ListView1.Items.Item(i).SubItems(1).Text
-            GlobalCollection.Enqueue(tb)
-        Next
         Dim s As String
         Dim sl() As String
         Dim nindex As Integer
@@ -123,6 +117,12 @@ Public Class frmFileCompare
             MsgBox("You must enter at least one remote device to compare with")
             Return False
         End If
+        ' Claimed and filled only once every check has passed, so a refused OK queues nothing.
+        GlobalInUse = True          'Semaphore
+        For i = 0 To ListView1.Items.Count - 1
+            tb = ListView1.Items.Item(i).Text + vbTab + ListView1.Items.Item(i).SubItems(1).Text
+            GlobalCollection.Enqueue(tb)
+        Next
         TempFileComp.PrimarySearchDev = tbsource.Text
         SearchStuff = GetSearchparms()                  'Get the current search paramteres
 
