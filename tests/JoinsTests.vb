@@ -400,6 +400,26 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    ''' <summary>
+    ''' Tools > Ping over a range of addresses: the ping task's report lists each address with the
+    ''' answer (here an ERROR row, as Mono has no icmp.dll).
+    ''' </summary>
+    <Fact>
+    Public Sub Ping_ReportsEachAddressOfTheRange()
+        Dim f As Form1 = NewForm()
+        f.ping_tools.PerformClick()
+        Dim png As frmPing = Application.OpenForms.OfType(Of frmPing)().First()
+        png.TextBox1.Text = "127.0.0.1"
+        png.TextBox2.Text = "127.0.0.2"
+        png.Button2.PerformClick()
+        Dim report As Form = ReportOf(f, "PING UTILITIES", 10)
+        Assert.NotNull(report)
+        Dim r() As String = Rows(TaskOf(report))
+        Assert.Equal({"127.0.0.1", "127.0.0.2"}, r.Select(Function(x) x.Split(vbTab)(0)))
+        Assert.All(r, Sub(x) Assert.StartsWith("ERROR", x.Split(vbTab)(2)))
+        report.Close()
+    End Sub
+
     ''' <summary>Acts once on the first visible form of type T, from the idle of the modal loop that shows it.</summary>
     Private Shared Sub Answer(Of T As Form)(ByVal act As Action(Of T))
         Dim onIdle As EventHandler = Nothing

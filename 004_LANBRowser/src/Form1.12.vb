@@ -636,6 +636,14 @@ Partial Public Class Form1
 
     End Sub
 
+    ''' <summary>
+    ''' A ping window's Start: SearchStuff holds the ping, which runs as a task on its own thread.
+    ''' </summary>
+    Private Sub frmp_StartPing()
+        Dim tthread As New System.Threading.Thread(AddressOf PingUtilThread1)
+        tthread.Start()
+    End Sub
+
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub PingUtilThread1()
         Dim myque As New Queue

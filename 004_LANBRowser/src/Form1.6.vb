@@ -180,6 +180,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub ping_tools_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ping_tools.Click
         Dim frmp As New frmPing
+        AddHandler frmp.StartPing, AddressOf frmp_StartPing
         frmp.Show()
         StartTimerIfNeeded()
     End Sub

@@ -188,7 +188,14 @@ Friend Class DBICMP
         End Try
     End Function
     Sub BPing(ByVal Addr As String, ByVal xttl As Short, ByVal tout As Short, ByVal MyTasknUmber As Integer)
-        Dim resp As String = vbicmpsendecho2(Addr, xttl, tout, 8)
+        Dim resp As String
+        ' As in BPing2, a failed echo (no icmp.dll, a timeout too large for a Short) is the row's
+        ' answer, not the end of the ping task's thread.
+        Try
+            resp = vbicmpsendecho2(Addr, xttl, tout, 8)
+        Catch ex As Exception
+            resp = "ERROR " & ex.Message
+        End Try
         Dim name As String = IPToName(Addr)
         If resp.Length = 0 Then
             RaiseEvent BPingResp(Addr, name, "not found", MyTasknUmber)

@@ -10,10 +10,13 @@ Public Class frmPing
 
     End Sub
 
-    Private icmp As DBICMP
-    Private Stopping As Boolean = False
+    ''' <summary>
+    ''' Raised by Start once SearchStuff holds the ping; Form1 runs it as a task (PingUtilThread1).
+    ''' </summary>
+    Public Event StartPing()
 
     Private Sub frmPing_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        cbType.SelectedIndex = 0
         Try
             nTTL.Value = GLobals.DefaultTTL
             nTout.Value = GLobals.DefaultTout
@@ -22,17 +25,18 @@ Public Class frmPing
     End Sub
 
     ''' <summary>
-    ''' Pings the device, or every address from the first IP address to the second when both are
-    ''' given, through DBICMP; one line per address.
+    ''' Hands the ping to Form1 in SearchStuff.OtherParameters as PingUtilThread1 reads them: the
+    ''' task's number (1 range, 2 device file, 3 view file, 4 resolve the devices of a file), then
+    ''' for a range the first and last IP address (the first alone pings one), TTL and timeout, for
+    ''' the others the file, TTL and timeout. GlobalInUse stays set until the thread has read them.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         Dim first As String = TextBox1.Text.Trim
         Dim last As String = TextBox2.Text.Trim
         If first.Length = 0 Then Exit Sub
-        Dim targets As New ArrayList
-        If last.Length = 0 Then
-            targets.Add(first)
-        Else
+        Dim sp As GLobals.SearchParameters
+        If cbType.SelectedIndex = 0 Then
+            If last.Length = 0 Then last = first
             Dim a, b As Long
             a = IPToLong(first)
             b = IPToLong(last)
@@ -40,36 +44,17 @@ Public Class frmPing
                 MsgBox("Please enter a range of IP addresses, lowest first")
                 Exit Sub
             End If
-            Dim n As Long
-            For n = a To b
-                targets.Add(LongToIP(n))
-            Next
+            sp.OtherParameters = New String() {"1", first, last, nTTL.Value.ToString, nTout.Value.ToString}
+        Else
+            sp.OtherParameters = New String() {(cbType.SelectedIndex + 1).ToString, first, nTTL.Value.ToString, nTout.Value.ToString}
         End If
-        Button2.Enabled = False
-        Button3.Enabled = True
-        Stopping = False
-        icmp = New DBICMP
-        Dim t As String
-        For Each t In targets
-            If Stopping Then Exit For
-            Dim resp As String
-            Try
-                resp = icmp.PingByName(t, CShort(nTTL.Value), CShort(nTout.Value))
-            Catch ex As Exception
-                resp = "ERROR " & ex.Message
-            End Try
-            Dim ip As String = icmp.GetIPFromName(t)
-            If ip.Length > 0 And ip <> t Then
-                ListBox1.Items.Add(t & " [" & ip & "]  " & resp)
-            Else
-                ListBox1.Items.Add(t & "  " & resp)
-            End If
-            ListBox1.TopIndex = ListBox1.Items.Count - 1
+        Do While GLobals.GlobalInUse
             Application.DoEvents()
-        Next
-        icmp = Nothing
-        Button2.Enabled = True
-        Button3.Enabled = False
+        Loop
+        GLobals.GlobalInUse = True
+        GLobals.SearchStuff = sp
+        RaiseEvent StartPing()
+        Me.Close()
     End Sub
 
     Private Function IPToLong(ByVal s As String) As Long
@@ -85,16 +70,7 @@ Public Class frmPing
         Return v
     End Function
 
-    Private Function LongToIP(ByVal v As Long) As String
-        Return ((v >> 24) And 255).ToString & "." & ((v >> 16) And 255).ToString & "." & ((v >> 8) And 255).ToString & "." & (v And 255).ToString
-    End Function
-
-    Private Sub Button3_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button3.Click
-        Stopping = True
-    End Sub
-
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Stopping = True
         Me.Close()
     End Sub
 
