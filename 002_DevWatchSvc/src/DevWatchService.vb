@@ -29,7 +29,7 @@ Public Class DevWatchService
     Dim WithEvents RestartTimer As System.Timers.Timer
 
     ''' <summary>
-    ''' The listener thread and the timer thread both work on Entries, Alerts and Events; each
+    ''' The listener thread and the timer thread both work on Entries, Alerts and EventRows; each
     ''' takes this lock for the whole of its work.
     ''' </summary>
     Private EntryLock As New Object
@@ -47,7 +47,7 @@ Public Class DevWatchService
     ''' Event rows as in Form1's lvEvents: device, type, date, time, source, category, id,
     ''' computer, user, text.
     ''' </summary>
-    Private Events As New ArrayList
+    Private EventRows As New ArrayList
 
     Public Sub New()
         MyBase.New()
@@ -70,7 +70,7 @@ Public Class DevWatchService
         Timer1.Enabled = False
         Listener.KillThread()
         SyncLock EntryLock
-            If Not Entries Is Nothing Then DWE.SaveEntries()
+            DWE.SaveEntries()
         End SyncLock
         Zaddtolog("DEVWatch service stopped")
     End Sub
@@ -208,8 +208,9 @@ againX:
     Private Sub CheckItem(ByVal i As Integer)
         Dim dw As DWGMod.DWEntries = Entries(i)
         Entries(i).LastRun = Date.Now.ToString
-        Dim Impersonated As Boolean = ImpersonAte()
+        Dim Impersonated As Boolean = False
         Try
+            Impersonated = ImpersonAte()
             Select Case dw.service.ToUpper
                 Case "PING"
                     PingF = New DBIcmpS
@@ -301,8 +302,9 @@ againX:
         Catch ex As Exception
             Entries(i).CurrentStatus = "Error:" & ex.Message
             Zaddtolog("CheckItem: " & dw.node & " " & dw.service & " Error " & ex.Message)
+        Finally
+            If Impersonated Then UnImpersonate()
         End Try
-        If Impersonated Then UnImpersonate()
     End Sub
 
     ''' <summary>
@@ -508,7 +510,7 @@ againX:
         If InStr(Status.ToUpper, "*ERROR") <> 1 Then
             Entries(tasknumber).CurrentStatus = "*NEW*"
             Dim wrkitem() As String = New String() {Device, Status, zdate, ztime, zsource, Cat, EventID, comp, User, ztext}
-            Events.Add(wrkitem)
+            EventRows.Add(wrkitem)
             AddToFile(eventfile, String.Join(vbTab, wrkitem))
             Dim sm() As String = New String(0) {"Event ID " & EventID & " " & ztext}
             ProcessEntryFail(tasknumber, dw, sm, dw.service & dw.node & dw.param1 & EventID)
@@ -820,7 +822,7 @@ againX:
     End Function
 
     Private Function EventToString(ByVal index As Integer) As String
-        Return String.Join(Chr(9), CType(Events(index), String())) & Chr(9)
+        Return String.Join(Chr(9), CType(EventRows(index), String())) & Chr(9)
     End Function
 
     Private Function MakeRandomFileName() As String
@@ -904,7 +906,7 @@ againX:
             Dim c As StreamWriter
             Try
                 c = New StreamWriter(fname)
-                For i As Integer = 0 To Events.Count - 1
+                For i As Integer = 0 To EventRows.Count - 1
                     c.WriteLine(EventToString(i))
                 Next
                 c.Close()
@@ -913,7 +915,7 @@ againX:
                 Exit Sub
             End Try
             Listener.SendData("SENDEVENTS: " + fname + Chr(27))
-            Listener.SendData("SENDEVENTS Ok " + Events.Count.ToString + " sent." + Chr(27))
+            Listener.SendData("SENDEVENTS Ok " + EventRows.Count.ToString + " sent." + Chr(27))
         ElseIf cmd = "SENDALARMS:" Then
             Dim fname As String = MakeRandomFileName()
             Dim c As StreamWriter

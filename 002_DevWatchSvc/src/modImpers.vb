@@ -37,7 +37,7 @@ Module modImpers
 
     ''' <summary>
     ''' Logs on interactively, duplicates the token at level 2 and starts impersonating. Returns
-    ''' True only when a context was obtained, and keeps that context in moImpersonationContext.
+    ''' True only when a context was obtained, and keeps that context in impersonationContext.
     ''' Errors are rethrown wrapped with the full exception text.
     ''' </summary>
     Function ImpersonateUser(ByVal userName As String, ByVal domain As String, ByVal password As String) As Boolean
@@ -55,9 +55,9 @@ Module modImpers
 
                 If 0 <> returnValue Then
                     Dim newId As New System.Security.Principal.WindowsIdentity(dupeTokenHandle)
-                    moImpersonationContext = newId.Impersonate()
+                    impersonationContext = newId.Impersonate()
 
-                    If moImpersonationContext Is Nothing Then
+                    If impersonationContext Is Nothing Then
                         Return (False)
                     Else
                         Return (True)
@@ -118,12 +118,11 @@ Module modImpers
     End Function
 
     ''' <summary>
-    ''' Only valid after impersonateValidUser returned True. Before that, impersonationContext is
-    ''' Nothing.
+    ''' Only valid after ImpersonateUser or impersonateValidUser returned True. Before that,
+    ''' impersonationContext is Nothing.
     ''' </summary>
     Public Sub undoImpersonation()
         impersonationContext.Undo()
     End Sub
 
-    Private moImpersonationContext As WindowsImpersonationContext
 End Module
