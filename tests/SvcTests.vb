@@ -165,6 +165,37 @@ Public Class SvcTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub RemovingEveryEntryIsSavedAtStop()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "svct4_" & Guid.NewGuid.ToString("N"))
+        Dim pid As Integer = StartService(dir, EntryLine("localhost", "PORTSCANTCP", "1", "-", "000100") & vbCrLf & EntryLine("localhost", "PORTSCANTCP", "2", "-", "000100") & vbCrLf)
+        Try
+            Assert.Equal("REMOVEENTRY: 1 removed.", Send("REMOVEENTRY:" & vbTab & "1")(0))
+            Assert.Equal("REMOVEENTRY: 0 removed.", Send("REMOVEENTRY:" & vbTab & "0")(0))
+        Finally
+            StopService(pid)
+        End Try
+        Assert.Equal("", File.ReadAllText(Path.Combine(dir, "DWMain.ini")))
+    End Sub
+
+    <Fact>
+    Public Sub FailingLogonLeavesTheLaterEntriesChecked()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "svct5_" & Guid.NewGuid.ToString("N"))
+        Const Key As String = "HKEY_LOCAL_MACHINE\Software\MelreNor\Devwatch\Settings"
+        Microsoft.Win32.Registry.SetValue(Key, "DWSecurity", 1)
+        Microsoft.Win32.Registry.SetValue(Key, "SecurityContext", "ops")
+        Dim pid As Integer = 0
+        Try
+            pid = StartService(dir, EntryLine("localhost", "PORTSCANTCP", "1", "-", "000001") & vbCrLf & EntryLine("localhost", "PORTSCANTCP", "2", "-", "000001") & vbCrLf)
+            Thread.Sleep(2500)
+            ' advapi32's LogonUser can't be had here: each entry's check fails at its logon.
+            Assert.StartsWith("Error:Error Occured in ImpersonateUser()", Send("GETENTRYSTATUS:" & vbTab & "1")(0).Split(vbTab)(3))
+        Finally
+            If pid > 0 Then StopService(pid)
+            Microsoft.Win32.Registry.SetValue(Key, "DWSecurity", 0)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A one-message SMTP server: answers each command and keeps what the client sent. A listener
     ''' stopped before any mail, or a client gone mid-session, ends it quietly (it runs on a thread of its own).

@@ -127,7 +127,7 @@ Friend Class DWDeviceList
 
             Dim cntr As Integer
             Dim S As String
-            For cntr = 0 To Entries.Length - 1
+            For cntr = 0 To If(Entries Is Nothing, 0, Entries.Length) - 1
                 Dim idx As Integer
                 S = ""
                 idx = cntr
