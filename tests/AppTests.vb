@@ -344,9 +344,12 @@ Public Class AppTests
     End Sub
 
     <Fact>
-    Public Sub MyTools_AddedToolIsSavedAndOnTheMenu()
+    Public Sub MyTools_AddedToolIsSavedAndRunsForTheSelectedEntry()
         Dim d As String = NewDir()
-        Dim f As Form1 = OpenConsole(d)
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"))
+        Dim tool As String = d & "lister"
+        File.WriteAllText(tool, "#!/bin/sh" & vbLf & "echo ""$@"" > " & d & "out.txt" & vbLf)
+        Process.Start("chmod", "+x " & tool).WaitForExit()
         Dim tools As New frmMyTools
         Dim t As New System.Windows.Forms.Timer()
         t.Interval = 150
@@ -354,7 +357,7 @@ Public Class AppTests
                                For Each o As Form In Application.OpenForms
                                    If TypeOf o Is frmToolEdit Then
                                        CType(o, frmToolEdit).tbname.Text = "Lister"
-                                       CType(o, frmToolEdit).tbcmd.Text = "ls $DEVICE"
+                                       CType(o, frmToolEdit).tbcmd.Text = tool & " $device"
                                        CType(o, frmToolEdit).bnok.PerformClick()
                                        Exit Sub
                                    End If
@@ -365,10 +368,15 @@ Public Class AppTests
             t.Start()
             tools.bnAdd.PerformClick()
             t.Stop()
-            Assert.Equal({"NAME=Lister" & vbTab & "CMD=ls $DEVICE"}, File.ReadAllLines(d & "DWTools.ini"))
+            Assert.Equal({"NAME=Lister" & vbTab & "CMD=" & tool & " $device"}, File.ReadAllLines(d & "DWTools.ini"))
             f.GetToolsList()
             Dim menu As MenuItem = CType(GetType(Form1).GetProperty("MyTools", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MenuItem)
             Assert.Equal({"&Manage my tools", "Lister"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToArray())
+            SelectRows(f, 0)
+            t = Answer(Nothing)
+            menu.MenuItems(1).PerformClick()
+            Pump(1000)
+            Assert.Equal("host1", File.ReadAllText(d & "out.txt").Trim())
         Finally
             t.Dispose()
             tools.Close()

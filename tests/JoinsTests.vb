@@ -207,13 +207,12 @@ Public Class JoinsTests
         Directory.CreateDirectory(bin)
         Dim outFile As String = Path.Combine(bin, "out.txt")
         IO.File.Delete(outFile)
-        ' The command line reaches Process.Start upper-cased, so the tool has an upper-case name on PATH.
-        IO.File.WriteAllText(Path.Combine(bin, "JOINSTOOL"), "#!/bin/sh" & vbLf & "echo ""$@"" > " & outFile & vbLf)
-        Process.Start("chmod", "+x " & Path.Combine(bin, "JOINSTOOL")).WaitForExit()
+        IO.File.WriteAllText(Path.Combine(bin, "joinstool"), "#!/bin/sh" & vbLf & "echo ""$@"" > " & outFile & vbLf)
+        Process.Start("chmod", "+x " & Path.Combine(bin, "joinstool")).WaitForExit()
         If Not Environment.GetEnvironmentVariable("PATH").Contains(bin) Then
             Environment.SetEnvironmentVariable("PATH", bin & ":" & Environment.GetEnvironmentVariable("PATH"))
         End If
-        IO.File.WriteAllText(GLobals.DefDir & "MyTools.ini", "NAME=Echo it" & vbTab & "CMD=joinstool $DEVICE $IPADDRESS" & vbTab & "SCOPE=ALL" & vbCrLf)
+        IO.File.WriteAllText(GLobals.DefDir & "MyTools.ini", "NAME=Echo it" & vbTab & "CMD=joinstool $device $IPADDRESS" & vbTab & "SCOPE=ALL" & vbCrLf)
         f.ListView1.Items.Add(New ListViewItem(New String() {"pc1", "Workstation", "CORP", "5.1", "10.1.1.5"})).Selected = True
         f.GetToolsList()
         Dim tool As MenuItem = f.MyTools_Main.MenuItems.Cast(Of MenuItem)().First(Function(m) m.Text = "Echo it")
@@ -223,7 +222,7 @@ Public Class JoinsTests
             Threading.Thread.Sleep(50)
         Loop
         Threading.Thread.Sleep(200)
-        Assert.Equal("PC1 10.1.1.5", IO.File.ReadAllText(outFile).Trim())
+        Assert.Equal("pc1 10.1.1.5", IO.File.ReadAllText(outFile).Trim())
     End Sub
 
     ''' <summary>

@@ -353,9 +353,9 @@ Partial Public Class Form1
             'tool found (tTool) string
             For Each idx In ListView1.SelectedIndices
                 'replace $DEVICE with devicename
-                tHold1 = tTool.ToUpper.Replace("$DEVICE", ListView1.Items(idx).Text)
+                tHold1 = Replace(tTool, "$DEVICE", ListView1.Items(idx).Text, Compare:=CompareMethod.Text)
                 'replace $ipaddress with selected.ipaddress 
-                tHold4 = tHold1.ToUpper.Replace("$IPADDRESS", ListView1.Items(idx).SubItems(4).Text)
+                tHold4 = Replace(tHold1, "$IPADDRESS", ListView1.Items(idx).SubItems(4).Text, Compare:=CompareMethod.Text)
                 'find executable and argument 
                 tCmdExe = String.Empty
                 tHold3 = String.Empty

@@ -528,12 +528,10 @@ Partial Public Class Form1
 
             If CmdToRun.Length = 0 Then Exit Sub
             For Each indx In Me.ListView1.SelectedIndices
-                ' The whole command is upper-cased before each placeholder is replaced. So $DEVICE
-                ' and $IPADDRESS match in any case, and the final command line, device name
-                ' included, reaches Process.Start in upper case. Column 4 is read as the IP
-                ' address.
-                dev = CmdToRun.ToUpper.Replace("$DEVICE", Me.ListView1.Items(indx).Text)
-                temp = dev.ToUpper.Replace("$IPADDRESS", Me.ListView1.Items(indx).SubItems(4).Text)
+                ' $DEVICE and $IPADDRESS match in any case; the rest of the command line reaches
+                ' Process.Start as typed. Column 4 is read as the IP address.
+                dev = Replace(CmdToRun, "$DEVICE", Me.ListView1.Items(indx).Text, Compare:=CompareMethod.Text)
+                temp = Replace(dev, "$IPADDRESS", Me.ListView1.Items(indx).SubItems(4).Text, Compare:=CompareMethod.Text)
 
                 cmd = String.Empty
                 args = String.Empty
@@ -541,7 +539,7 @@ Partial Public Class Form1
 
                 ' A command that starts with a quote keeps both quotes in cmd, and everything
                 ' after the closing quote becomes the arguments. For example, "C:\Tools\x.exe" -n
-                ' $DEVICE run on pc1 gives cmd "C:\TOOLS\X.EXE" with its quotes and args -N PC1.
+                ' $DEVICE run on pc1 gives cmd "C:\Tools\x.exe" with its quotes and args -n pc1.
                 ' With no closing quote the sub exits, so devices later in the selection are not
                 ' run either.
                 If InStr(temp, """") = 1 Then
