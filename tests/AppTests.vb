@@ -383,4 +383,40 @@ Public Class AppTests
             CloseConsole(f)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Options_WindowPositionAndCustomEntries_AreReadUnderTheNamesTheyAreSavedUnder()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d)
+        Dim o As New frmSettings
+        o.Show()
+        o.tbTout.Text = "45"
+        o.bnOK.PerformClick()
+        o.Close()
+        f.Location = New Drawing.Point(123, 77)
+        CloseConsole(f)
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\" & DWMain.RegPath, "DEFDir", d)
+        GetType(Form1).Assembly.GetType("DevWatchApp.DWMain").GetMethod("GetRegistrySettings", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        Assert.Equal("45", DWMain.Default_tout)
+        f = OpenConsole(d)
+        Dim ce As New frmCustomEntry
+        Dim cl As New frmCustom
+        Try
+            ' Mono centres a CenterScreen window after its Load: the position Load read is set again.
+            GetType(Form1).GetMethod("GetFormLocationAndSize", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+            Assert.Equal(123, f.Location.X)
+            ce.Show()
+            ce.tbname.Text = "chk"
+            ce.tbapp.Text = "chk.sh"
+            ce.tboutput.Text = "chk.out"
+            ce.tbclausetext.Text = "ok"
+            ce.Button1.PerformClick()
+            cl.Show()
+            Assert.Equal({"chk"}, cl.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        Finally
+            ce.Close()
+            cl.Close()
+            CloseConsole(f)
+        End Try
+    End Sub
 End Class

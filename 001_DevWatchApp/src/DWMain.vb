@@ -205,7 +205,7 @@ Module DWMain
         Try
             regkey.SetValue("DefaultLoadFile", CurrentDefault)
             regkey.SetValue("DefaultTTL", Default_ttl)
-            regkey.SetValue("Defaulttout", Default_tout)
+            regkey.SetValue("DefaultTout", Default_tout)
             regkey.SetValue("DefSendFrm", DefSendFrom)
             regkey.SetValue("ServiceOption", ServiceOption)
             If NotifyEnable Then

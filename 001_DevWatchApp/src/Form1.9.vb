@@ -444,7 +444,7 @@ Partial Public Class Form1
         SetRegVal("DWColumns", colFlags)
     End Sub
     Private Sub GetFormLocationAndSize()
-        Dim l As String = GetRegVal("mfrmX")
+        Dim l As String = GetRegVal("mfrmx")
         Dim t As String = GetRegVal("mfrmy")
         Dim w As String = GetRegVal("mfrmW")
         Dim h As String = GetRegVal("mfrmH")

@@ -1,5 +1,5 @@
 ''' <summary>
-''' Lists every *.CUS file in DEFDir as one row and raises CusSelected with the chosen row's name.
+''' Lists every *.cus file in DEFDir as one row and raises CusSelected with the chosen row's name.
 ''' </summary>
 Public Class frmCustom
     Inherits System.Windows.Forms.Form
@@ -18,7 +18,7 @@ Public Class frmCustom
         Try
             ListView1.Items.Clear()
 
-            fls = System.IO.Directory.GetFiles(DEFDir, "*.CUS")
+            fls = System.IO.Directory.GetFiles(DEFDir, "*.cus")
             For Each fl In fls
 
                 VC = New System.IO.StreamReader(fl)
@@ -107,7 +107,7 @@ Public Class frmCustom
         End If
         name = ListView1.SelectedItems.Item(0).Text
         ' The entry form is given the file name, not the bare Name column.
-        name &= ".CUS"
+        name &= ".cus"
         Dim ff As New frmCustomEntry
         ff.EditName = name
         If ff.ShowDialog(Me) = System.Windows.Forms.DialogResult.OK Then
@@ -176,7 +176,7 @@ Public Class frmCustom
         'do delete
         For i = 0 To lca.Length - 1
             ' DEFDir is joined directly, so it must end with a path separator.
-            s = DEFDir & ListView1.Items.Item(lca(i)).Text.ToUpper & ".CUS"
+            s = DEFDir & ListView1.Items.Item(lca(i)).Text & ".cus"
             If System.IO.File.Exists(s) = True Then
                 Try
                     System.IO.File.Delete(s)
