@@ -398,7 +398,7 @@ Public Class AppTests
         Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\" & DWMain.RegPath, "DEFDir", d)
         GetType(Form1).Assembly.GetType("DevWatchApp.DWMain").GetMethod("GetRegistrySettings", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
         Assert.Equal("45", DWMain.Default_tout)
-        f = OpenConsole(d)
+        f = OpenConsole(NewDir())
         Dim ce As New frmCustomEntry
         Dim cl As New frmCustom
         Try
