@@ -344,9 +344,12 @@ Public Class AppTests
     End Sub
 
     <Fact>
-    Public Sub MyTools_AddedToolIsSavedAndOnTheMenu()
+    Public Sub MyTools_AddedToolIsSavedAndRunsForTheSelectedEntry()
         Dim d As String = NewDir()
-        Dim f As Form1 = OpenConsole(d)
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"))
+        Dim tool As String = d & "lister"
+        File.WriteAllText(tool, "#!/bin/sh" & vbLf & "echo ""$@"" > " & d & "out.txt" & vbLf)
+        Process.Start("chmod", "+x " & tool).WaitForExit()
         Dim tools As New frmMyTools
         Dim t As New System.Windows.Forms.Timer()
         t.Interval = 150
@@ -354,7 +357,7 @@ Public Class AppTests
                                For Each o As Form In Application.OpenForms
                                    If TypeOf o Is frmToolEdit Then
                                        CType(o, frmToolEdit).tbname.Text = "Lister"
-                                       CType(o, frmToolEdit).tbcmd.Text = "ls $DEVICE"
+                                       CType(o, frmToolEdit).tbcmd.Text = tool & " $device"
                                        CType(o, frmToolEdit).bnok.PerformClick()
                                        Exit Sub
                                    End If
@@ -365,13 +368,54 @@ Public Class AppTests
             t.Start()
             tools.bnAdd.PerformClick()
             t.Stop()
-            Assert.Equal({"NAME=Lister" & vbTab & "CMD=ls $DEVICE"}, File.ReadAllLines(d & "DWTools.ini"))
+            Assert.Equal({"NAME=Lister" & vbTab & "CMD=" & tool & " $device"}, File.ReadAllLines(d & "DWTools.ini"))
             f.GetToolsList()
             Dim menu As MenuItem = CType(GetType(Form1).GetProperty("MyTools", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), MenuItem)
             Assert.Equal({"&Manage my tools", "Lister"}, menu.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToArray())
+            SelectRows(f, 0)
+            t = Answer(Nothing)
+            menu.MenuItems(1).PerformClick()
+            Pump(1000)
+            Assert.Equal("host1", File.ReadAllText(d & "out.txt").Trim())
         Finally
             t.Dispose()
             tools.Close()
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Options_WindowPositionAndCustomEntries_AreReadUnderTheNamesTheyAreSavedUnder()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d)
+        Dim o As New frmSettings
+        o.Show()
+        o.tbTout.Text = "45"
+        o.bnOK.PerformClick()
+        o.Close()
+        f.Location = New Drawing.Point(123, 77)
+        CloseConsole(f)
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\" & DWMain.RegPath, "DEFDir", d)
+        GetType(Form1).Assembly.GetType("DevWatchApp.DWMain").GetMethod("GetRegistrySettings", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        Assert.Equal("45", DWMain.Default_tout)
+        f = OpenConsole(NewDir())
+        Dim ce As New frmCustomEntry
+        Dim cl As New frmCustom
+        Try
+            ' Mono centres a CenterScreen window after its Load: the position Load read is set again.
+            GetType(Form1).GetMethod("GetFormLocationAndSize", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, Nothing)
+            Assert.Equal(123, f.Location.X)
+            ce.Show()
+            ce.tbname.Text = "chk"
+            ce.tbapp.Text = "chk.sh"
+            ce.tboutput.Text = "chk.out"
+            ce.tbclausetext.Text = "ok"
+            ce.Button1.PerformClick()
+            cl.Show()
+            Assert.Equal({"chk"}, cl.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text).ToArray())
+        Finally
+            ce.Close()
+            cl.Close()
             CloseConsole(f)
         End Try
     End Sub
