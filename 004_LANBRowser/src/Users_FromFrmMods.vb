@@ -461,7 +461,7 @@ Public Class Users_FromFrmMods
             End If
             ' The current RAS record is read first, so fields other than the two privilege fields
             ' are written back unchanged.
-            Dim userdomstr As DomUserMod.RAS_USER_1 = DomUserMod.GetDialInPerms2(pth, usr)
+            Dim userdomstr As DomUserMod.RAS_USER_1 = LoUserMod.loGetDialInPerms2(pth, usr)
             ' Grant and revoke differ only in bfPrivilege, 9 against 1. bfPrivilege2 is zeroed in
             ' both cases.
             If GrantPerm Then
@@ -471,8 +471,8 @@ Public Class Users_FromFrmMods
                 userdomstr.bfPrivilege = 1
                 userdomstr.bfPrivilege2 = 0
             End If
-            ret = DomUserMod.SetDialInPerms(pth, usr, userdomstr)
-            ' Zero from SetDialInPerms counts as success; any other value is reported with code
+            ret = LoUserMod.loSetDialInPerms(pth, usr, userdomstr)
+            ' Zero from loSetDialInPerms counts as success; any other value is reported with code
             ' -1.
             If ret = 0 Then
                 If GrantPerm Then
@@ -1021,7 +1021,7 @@ Public Class Users_FromFrmMods
         Try
             ' The local variant passes the machine name with a "\\" prefix as the server. The
             ' domain variant passes the dotted domain name without one.
-            Dim userdomstr As DomUserMod.RAS_USER_1 = DomUserMod.GetDialInPerms2("\\" & pth, usr)
+            Dim userdomstr As DomUserMod.RAS_USER_1 = LoUserMod.loGetDialInPerms2("\\" & pth, usr)
             If GrantPerm Then
                 userdomstr.bfPrivilege = 9
                 userdomstr.bfPrivilege2 = 0
@@ -1029,7 +1029,7 @@ Public Class Users_FromFrmMods
                 userdomstr.bfPrivilege = 1
                 userdomstr.bfPrivilege2 = 0
             End If
-            ret = DomUserMod.SetDialInPerms("\\" & pth, usr, userdomstr)
+            ret = LoUserMod.loSetDialInPerms("\\" & pth, usr, userdomstr)
             If ret = 0 Then
                 If GrantPerm Then
                     RaiseEvent UserChanged(0, "Dial out privilege granted for " & pth & "\" & usr & ".")

@@ -777,7 +777,7 @@ Partial Public Class frmDomUser
             End If
 
 
-            RasInfo = DomUserMod.GetDialInPerms2(TheDomName, ulnprew2kstring)
+            RasInfo = LoUserMod.loGetDialInPerms2(TheDomName, ulnprew2kstring)
             DialOutAccess1 = RasInfo.bfPrivilege
             dialoutaccess2 = RasInfo.bfPrivilege2
             DialoutNumber = RasInfo.szphonenumber

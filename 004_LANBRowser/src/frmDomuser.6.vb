@@ -812,7 +812,7 @@ Partial Public Class frmDomUser
                 tmpras.bfPrivilege2 = CByte(tempdia)
                 tmpras.szphonenumber = tempphone
                 Dim result As Integer
-                result = DomUserMod.SetDialInPerms(tsdata(0), tsdata(1), tmpras)
+                result = LoUserMod.loSetDialInPerms(tsdata(0), tsdata(1), tmpras)
             End If
             'end set dial in permissions
             '/////////////////////////////////////////////////////////////////////////////////////////////
