@@ -9,7 +9,7 @@ Partial Public Class ADUsers
     ''' again. Example: "a*b(1)" becomes "a\2ab\281\29". A Nothing value is returned as Nothing, so
     ''' the filter then holds an empty cn value.
     ''' </summary>
-    Private Shared Function EscapeLdapFilter(ByVal value As String) As String
+    Friend Shared Function EscapeLdapFilter(ByVal value As String) As String
         If value Is Nothing Then Return value
         Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
     End Function

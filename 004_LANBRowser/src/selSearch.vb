@@ -65,7 +65,7 @@ Public Class selSearch
         If InStr(path.ToUpper, "LDAP://") <> 1 Then path = "LDAP://" & path
         Dim ds As New DirectorySearcher(New DirectoryEntry(path))
         ds.PageSize = 1000
-        ds.Filter = "(&(|(objectCategory=user)(objectCategory=group))(|(name=" & EscapeLdap(SearchFor) & "*)(samAccountName=" & EscapeLdap(SearchFor) & "*)))"
+        ds.Filter = "(&(|(objectCategory=user)(objectCategory=group))(|(name=" & ADUsers.EscapeLdapFilter(SearchFor) & "*)(samAccountName=" & ADUsers.EscapeLdapFilter(SearchFor) & "*)))"
         ds.PropertiesToLoad.Add("name")
         ds.PropertiesToLoad.Add("samAccountName")
         ds.PropertiesToLoad.Add("objectClass")
@@ -119,23 +119,6 @@ Public Class selSearch
         Dim li As New ListViewItem(New String() {name, loc, otype, rdata})
         ListView1.Items.Add(li)
     End Sub
-
-    Private Function EscapeLdap(ByVal s As String) As String
-        Dim sb As New System.Text.StringBuilder
-        Dim c As Char
-        If s Is Nothing Then Return String.Empty
-        For Each c In s
-            Select Case c
-                Case "\"c : sb.Append("\5c")
-                Case "*"c : sb.Append("\2a")
-                Case "("c : sb.Append("\28")
-                Case ")"c : sb.Append("\29")
-                Case Chr(0) : sb.Append("\00")
-                Case Else : sb.Append(c)
-            End Select
-        Next
-        Return sb.ToString
-    End Function
 
     Private Sub ListView1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles ListView1.SelectedIndexChanged
         Button1.Enabled = ListView1.SelectedItems.Count > 0
