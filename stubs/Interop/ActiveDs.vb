@@ -189,8 +189,6 @@ Namespace ActiveDs
 
     Public Interface IADsAccessControlList
         Inherits IEnumerable
-        Sub AddAce(ByVal pAccessControlEntry As Object)
-        Sub RemoveAce(ByVal pAccessControlEntry As Object)
     End Interface
 
     ''' <summary>An access control list: the entries in their order.</summary>
@@ -198,14 +196,6 @@ Namespace ActiveDs
         Implements IADsAccessControlList
 
         Private ReadOnly mAces As New ArrayList
-
-        Public Sub AddAce(ByVal pAccessControlEntry As Object) Implements IADsAccessControlList.AddAce
-            mAces.Add(pAccessControlEntry)
-        End Sub
-
-        Public Sub RemoveAce(ByVal pAccessControlEntry As Object) Implements IADsAccessControlList.RemoveAce
-            mAces.Remove(pAccessControlEntry)
-        End Sub
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
             Return mAces.GetEnumerator()
