@@ -4,14 +4,6 @@ Imports ADODB
 Partial Public Class ADUsers2
 
     ''' <summary>
-    ''' Used here only as an array index. Changing it moves the field in slot 10 and leaves slot 10
-    ''' unfilled, while the event still reads the new slot in that position.
-    ''' </summary>
-    ''' <summary>
-    ''' Used here only as an array index for slot 32. The same rule as LOCKOUT applies.
-    ''' </summary>
-
-    ''' <summary>
     ''' The short scan fills slots 0 to 4 only. Slots 5 to 44 stay Nothing, and the handler receives
     ''' them that way.
     ''' </summary>

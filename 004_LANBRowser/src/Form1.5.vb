@@ -138,7 +138,7 @@ Partial Public Class Form1
         End If
     End Sub
     ''' <summary>
-    ''' Each line of search.def becomes one domain after Trim, blank lines included. Discovery runs
+    ''' Each line of Search.def becomes one domain after Trim, blank lines included. Discovery runs
     ''' only when the file has at least one line. Errors are swallowed.
     ''' </summary>
     Private Sub LoadDefault()
@@ -248,7 +248,7 @@ Partial Public Class Form1
             AutoLoadFileName = GLobals.ReadRegValue(GLobals.AppRegParmPath, "AutoLoadFileName")
             Res = CInt(GLobals.ReadRegValue(GLobals.AppRegParmPath, "AutoLoad"))
             ' AutoLoad = 1 loads the saved list, and an optional timer starts verification a
-            ' second later. Any other value falls back to the default domains in search.def.
+            ' second later. Any other value falls back to the default domains in Search.def.
             If Res = 1 Then
                 AutoLoadDevList(AutoLoadFileName)
                 If GLobals.VerifyAfterLoad Then
