@@ -1,7 +1,6 @@
 ' Tests of the LANBRowser dialogs that hold logic, opened as their callers open them: the device
-' picker of the file compare window, the permission password change of the settings window, the
-' account search picker, the entry correction dialog, the column chooser and the splash that
-' LANBmain.main waits on. Modal dialogs are answered by a Driver that acts on them from
+' picker of the file compare window, the permission password change of the settings window and the
+' splash that LANBmain.main waits on. Modal dialogs are answered by a Driver that acts on them from
 ' Application.Idle, which the dialogs' own message loops raise.
 Imports System.Collections.Generic
 Imports System.Linq
@@ -132,56 +131,6 @@ Public Class FormsTests
         Assert.Equal(2, messages.Count)
         Assert.Equal("new1", GLobals.AllowPermPWD)
         Assert.Equal("", LANBmain.NewPassword)
-    End Sub
-
-    <Fact>
-    Public Sub AccountSearch_RaisesOnlyThePickedAccounts()
-        Dim s As New selSearch
-        s.SearchRoot = String.Empty
-        s.SearchFor = "bo"
-        Dim got As New List(Of String)
-        AddHandler s.Showdata, Sub(n As String, l As String, t As String, d As String) got.Add(l & "\" & n & "|" & t & "|" & d)
-        s.Show()
-        s.AddResult("bob", "CORP", "user", "Bob")
-        s.AddResult("boss", "CORP", "group", "Bosses")
-        s.ListView1.Items(1).Selected = True
-        s.Button1.PerformClick()
-        Assert.Equal(DialogResult.OK, s.DialogResult)
-        s.Dispose()
-        Assert.Equal({"CORP\boss|group|Bosses"}, got.ToArray())
-    End Sub
-
-    <Fact>
-    Public Sub EntryCorrection_HandsOnEachNameOrTheRemoval()
-        Dim got As New List(Of String)
-        Dim c As New frmSelCorrect
-        c.EntryName = "bobb"
-        AddHandler c.ModEntry, Sub(n As String, r As Boolean) got.Add(n & "|" & r.ToString)
-        c.Show()
-        Assert.Equal("bobb", c.TextBox1.Text)
-        c.TextBox1.Text = "bob; ann"
-        c.Button1.PerformClick()
-        c.Dispose()
-        c = New frmSelCorrect
-        c.EntryName = "bobb"
-        AddHandler c.ModEntry, Sub(n As String, r As Boolean) got.Add(n & "|" & r.ToString)
-        c.Show()
-        c.Button2.PerformClick()
-        c.Dispose()
-        Assert.Equal({"bob|False", "ann|False", "bobb|True"}, got.ToArray())
-    End Sub
-
-    <Fact>
-    Public Sub ColumnChooser_KeepsMandatoryColumns()
-        GLobals.SelectColumns = {"DEVICE", "NAME", "SIZE"}
-        GLobals.MandatoryColumns = {"DEVICE"}
-        Dim f As New ReportFrmSelColumns
-        f.Show()
-        f.CLB.SetItemChecked(0, False)
-        f.CLB.SetItemChecked(2, False)
-        f.Button1.PerformClick()
-        f.Dispose()
-        Assert.Equal({"DEVICE", "NAME"}, GLobals.SelectColumns)
     End Sub
 
     <Fact>

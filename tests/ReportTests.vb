@@ -1,7 +1,7 @@
 ' Tests of LANBRowser's results viewer, ReportFormB, opened on a task's report file as Form1's
 ' ShowBReport opens it: the rows listed, File > Save, File > Print up to the print dialog (Mono here
-' has no printer, so the document stops there), and the event log report's Clear action run through
-' the Actions menu the form builds, against Mono's file-backed event log.
+' has no printer, so the document stops there), View > Select Columns, and the event log report's
+' Clear action run through the Actions menu the form builds, against Mono's file-backed event log.
 Imports System.Linq
 Imports System.Reflection
 Imports System.Windows.Forms
@@ -103,6 +103,25 @@ Public Class ReportTests
         Dim printed() As String = PrintedLines(rb)
         rb.Close()
         Assert.Equal({"Device", "ServiceName", "Status", "Startup", "Account", "PC1", "Spooler", "Started", "Automatic", "LocalSystem", "PC2", "Fax", "", "Manual", ""}, printed)
+    End Sub
+
+    <Fact>
+    Public Sub SelectColumns_HidesTheUncheckedColumnsButNotTheMandatoryOnes()
+        Dim rb As ReportFormB = OpenReport("SERVICES", "PC1" & vbTab & "Spooler" & vbTab & "Started" & vbTab & "Automatic" & vbTab & "LocalSystem")
+        Dim drv As New FormsTests.Driver
+        drv.When("ReportFrmSelColumns", Sub(f As Form)
+                                            Dim c As ReportFrmSelColumns = CType(f, ReportFrmSelColumns)
+                                            c.CLB.SetItemChecked(0, False)
+                                            c.CLB.SetItemChecked(2, False)
+                                            c.Button1.PerformClick()
+                                        End Sub)
+        rb.mnSelectColumns_View.PerformClick()
+        drv.Done()
+        Dim cols() As String = rb.ListView1.Columns.Cast(Of ColumnHeader).Select(Function(h) h.Text).ToArray()
+        rb.Close()
+        Assert.Equal(0, drv.Pending)
+        ' Device and ServiceName, the report's first two columns, can't be hidden.
+        Assert.Equal({"Device", "ServiceName", "Startup", "Account"}, cols)
     End Sub
 
     <Fact>

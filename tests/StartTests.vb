@@ -1,6 +1,7 @@
 ' Tests of LANBRowser's start and its device list, through the main window's own menus: File > Save
 ' and Load, Save selected, Remove, Insert a Device (fInsertDev's AddNewDev event), View > By Subnets,
-' Exclusions, and LANBmain.main refusing to start without Defdir. Dialogs are answered from
+' Exclusions, Start Here's discovery from the include list, Run a Command on this machine, and
+' LANBmain.main refusing to start without Defdir. Dialogs are answered from
 ' Application.Idle, which their own message loops raise; Mono's file dialogs through their fields.
 Imports System.Collections.Generic
 Imports System.Linq
@@ -193,6 +194,44 @@ Public Class StartTests
         dev.LoadExclusions()
         Assert.True(dev.IsInList("PC7"))
         Assert.False(dev.IsInList("PC8"))
+    End Sub
+
+    <Fact>
+    Public Sub StartHere_ListsTheEnabledDevicesOfTheIncludeList()
+        Dim f As Form1 = MainWindow()
+        File.WriteAllLines(GLobals.DefDir & "Incdev.ini", {String.Join(vbTab, PC1) & vbTab & "No" & vbTab & "YES", String.Join(vbTab, PC2) & vbTab & "No" & vbTab & "NO"})
+        Dim a As New Answers(Function(d As Form) TypeOf d Is frSearchCri AndAlso Later(d, Sub()
+                                                                                           CType(d, frSearchCri).cbinclude.Checked = True
+                                                                                           CType(d, frSearchCri).cbo.Checked = False
+                                                                                           CType(d, frSearchCri).Button1.PerformClick()
+                                                                                       End Sub))
+        f.Start_Here.PerformClick()
+        a.Done()
+        Assert.Equal({String.Join("|", PC1) & "|No|YES"}, Rows(f.ListView1))
+        f.Close()
+    End Sub
+
+    <Fact>
+    Public Sub RunACommand_StartsItOnTheSelectedDevice()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, {"localhost", "Workstation", "WG", "-", "127.0.0.1", "-"})
+        f.ListView1.Items(0).Selected = True
+        Dim made As String = GLobals.DefDir & "ran"
+        Dim a As New Answers(Function(d As Form) d.Text = "Run a Command" AndAlso Later(d, Sub()
+                                                                                             d.Controls.OfType(Of TextBox)().Single().Text = "touch " & made
+                                                                                             d.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                                                                                         End Sub))
+        f.runCommand.PerformClick()
+        a.Done()
+        Dim resp As FrmRunCmdResp = Application.OpenForms.OfType(Of FrmRunCmdResp)().Single()
+        Dim until As Date = Date.Now.AddSeconds(10)
+        Do Until (resp.Button1.Enabled AndAlso File.Exists(made)) Or Date.Now > until
+            Application.DoEvents()
+        Loop
+        Assert.StartsWith("Process touch " & made & " started on localhost. Process id ", resp.TextBox1.Text)
+        Assert.True(File.Exists(made))
+        resp.Close()
+        f.Close()
     End Sub
 
     <Fact>
