@@ -601,7 +601,8 @@ Public Class frmServices
     ''' controllers of ServiceDevName. A service that others depend on is stopped with them through
     ''' StopDependentservices, and one that depends on others is started after them through
     ''' StartDependentservices, each under the wait dialog; otherwise StopServ / StartServ do it.
-    ''' Restart is a stop followed by a start. The row and buttons then show the service's state.
+    ''' Restart is a stop followed by a start, then, as ReportFormB's RestartDependentServices, a
+    ''' start of the dependents the stop took down. The row and buttons then show the service's state.
     ''' </summary>
     Private Sub BnStop_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles BnStop.Click
         ServiceButton(True, False, "stop")
@@ -648,6 +649,15 @@ Public Class frmServices
                             ok = WithWaitDialog(Function() StartDependentservices(xComp.DisplayName))
                         End If
                         xComp.Refresh()
+                    End If
+                    ' The dependents are listed in the reverse of their start order, so from the end.
+                    If ok AndAlso StopIt AndAlso StartIt AndAlso Not GetDepsT(xComp) Is Nothing Then
+                        Dim dps As ServiceProcess.ServiceController() = GetDepsT(xComp)
+                        For inx As Integer = dps.Length - 1 To 0 Step -1
+                            ok = StartServ(dps(inx))
+                            If Not ok Then Exit For
+                            UpdateStatus(dps(inx).DisplayName, "Started")
+                        Next
                     End If
                     UpdateServiceStatus(xComp, SelIndex)
                     SetServiceButtons(xComp.DisplayName, SelIndex)
