@@ -83,9 +83,11 @@ Public Class ReportTests
                                End Sub)
         rb.MenuItem2.PerformClick()
         drv.Done()
+        Dim tmpFiles() As String = Directory.GetFiles(Path.Combine(GLobals.DefDir, "tmp"))
         Dim printed() As String = PrintedLines(rb)
         rb.Close()
 
+        Assert.Equal(tmpFiles, Directory.GetFiles(Path.Combine(GLobals.DefDir, "tmp")))
         Assert.Equal(0, drv.Pending)
         Dim lines() As String = File.ReadAllLines(saved)
         Assert.Equal("Device;Eventlog;Status", String.Join(";", lines(0).Split(";"c).Take(3)))
@@ -95,6 +97,21 @@ Public Class ReportTests
         Assert.Equal({"Device:PC1", "Eventlog:Application"}, printed.Take(2).ToArray())
         Assert.Contains("Device:PC2", printed)
         Assert.Contains(rb.ListView1.Columns(10).Text & ":late", printed)
+    End Sub
+
+    <Fact>
+    Public Sub EventLogReport_PrintWithAShortRow_GivesTheTemporaryFileMessage()
+        Dim rb As ReportFormB = OpenReport("EVENTLOG", String.Join(vbTab, {"PC1", "Application", "Error", "12/1/2026", "10:00:00", "Src"}))
+        Dim shown As String = Nothing
+        Dim drv As New FormsTests.Driver
+        drv.When("MessageBoxForm", Sub(f As Form)
+                                       shown = CStr(f.GetType().GetField("msgbox_text", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f))
+                                       f.Close()
+                                   End Sub)
+        rb.MenuItem3.PerformClick()
+        drv.Done()
+        rb.Close()
+        Assert.StartsWith("Unable to create temporary file. ", shown)
     End Sub
 
     <Fact>

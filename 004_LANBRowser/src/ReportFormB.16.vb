@@ -84,7 +84,15 @@ Partial Public Class ReportFormB
         ' ConvertToFile for pdoc, the headers and then each row's cells, NumberOfCols to a row, for hdoc.
         ' The page setup's choice (zDoc) goes with them, as with the preview.
         If PrintVertically Then
-            pdoc = New TextDocument(System.IO.File.ReadAllLines(ConvertToFile()))
+            Dim tmpfilename As String
+            Try
+                tmpfilename = ConvertToFile()
+            Catch ex As Exception
+                MsgBox("Unable to create temporary file. " + ex.Message)
+                Return
+            End Try
+            pdoc = New TextDocument(System.IO.File.ReadAllLines(tmpfilename))
+            System.IO.File.Delete(tmpfilename)
             If Not zDoc Is Nothing Then pdoc.DefaultPageSettings = zDoc
             Dim myprint As New PrintDialog
             myprint.Document = pdoc
