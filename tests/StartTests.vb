@@ -175,6 +175,22 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub RightClickMenus_OpenWithTheSelectedRowsItems()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, PC1, PC2)
+        ' A ContextMenu raises Popup through OnPopup as it opens (Show), before Mono's MouseUp.
+        Dim opens As MethodInfo = GetType(ContextMenu).GetMethod("OnPopup", BindingFlags.NonPublic Or BindingFlags.Instance)
+        f.ListView1.Items(1).Selected = True
+        opens.Invoke(f.tpopup_Srv, {EventArgs.Empty})
+        Assert.Equal(f.connections_tools.Text, f.tpopup_Srv.MenuItems(0).Text)
+        f.MenuItem2.PerformClick()
+        f.ListView2.Items(0).Selected = True
+        opens.Invoke(f.subnetmenu, {EventArgs.Empty})
+        Assert.Equal({"View Devices"}, f.subnetmenu.MenuItems.Cast(Of MenuItem)().Select(Function(m) m.Text).ToArray())
+        f.Close()
+    End Sub
+
+    <Fact>
     Public Sub Exclusions_DropAnExcludedMachine()
         Dim f As Form1 = MainWindow()
         Dim a As New Answers(

@@ -100,10 +100,9 @@ Partial Public Class Form1
         End If
     End Sub
 
-    Private Sub ListView2_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView2.MouseUp
+    Private Sub subnetmenu_Build(ByVal sender As Object, ByVal e As System.EventArgs) Handles subnetmenu.Popup
 
 
-        If e.Button <> Windows.Forms.MouseButtons.Right Then Exit Sub
         Dim NumItems As Integer = Me.ListView2.SelectedIndices.Count
         If NumItems = 0 Then Exit Sub
         ' The menu is cleared before the entry is added, so repeated right-clicks do not stack

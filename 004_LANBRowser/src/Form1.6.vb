@@ -14,17 +14,14 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     ''' <summary>
-    ''' Builds the right-click menu from the device type in column 1 of the first selected row.
-    ''' Other selected rows do not affect which entries appear.
+    ''' Builds the right-click menu, as it opens, from the device type in column 1 of the first
+    ''' selected row. Other selected rows do not affect which entries appear.
     ''' </summary>
-    Private Sub ListView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseUp
+    Private Sub tpopup_Srv_Build(ByVal sender As Object, ByVal e As System.EventArgs) Handles tpopup_Srv.Popup
 
-        If e.Button <> MouseButtons.Right Then
-            Exit Sub
-        End If
         Dim nselected As Integer
         nselected = ListView1.SelectedIndices.Count
-        ' A right-click with no row selected leaves the menu as it was.
+        ' With no row selected, tpopup_Srv_Popup gives the menu its entries.
         If nselected = 0 Then Exit Sub
         Dim nsel As Integer
         nsel = ListView1.SelectedIndices(0)
