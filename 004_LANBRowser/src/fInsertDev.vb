@@ -695,7 +695,7 @@ Public Class fInsertDev
         Help.ShowHelp(Me, GLobals.Helpfile, "Includelist.htm")
     End Sub
 
-    Private Sub ListView1_MouseUp(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles ListView1.MouseUp
+    Private Sub cm_Popup(ByVal sender As Object, ByVal e As System.EventArgs) Handles cm.Popup
         cm.MenuItems.Clear()
         cm.MenuItems.Add(add_devices.Text, AddressOf adddevice_Click)
         cm.MenuItems.Add(modify_devices.Text, AddressOf modifydevices_Click)
@@ -705,7 +705,7 @@ Public Class fInsertDev
         cm.MenuItems.Add(resolveIP.Text, AddressOf resolveIP_Click)
         cm.MenuItems.Add(include_checked.Text, AddressOf include_checked_Click)
         ' A copy is added because a menu item can sit in one menu only, and the original must
-        ' stay in the Devices menu. The context menu is rebuilt on each mouse up, so its
+        ' stay in the Devices menu. The context menu is rebuilt each time it opens, so its
         ' entries follow the main menu's texts.
         cm.MenuItems.Add(autoload_devices.CloneMenu())
         cm.MenuItems.Add(Groupchange.Text, AddressOf Groupchange_Click)
