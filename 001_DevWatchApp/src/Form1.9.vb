@@ -271,6 +271,12 @@ Partial Public Class Form1
         Return 3
     End Function
     Private Sub listener_receivedData(ByVal S As String) Handles Listener.ReceivedData
+        ' Raised on the server's thread: the command runs on the window's thread, which owns the
+        ' list, the timer and the popup, and the server waits for it.
+        If Me.InvokeRequired Then
+            Me.Invoke(New Action(Of String)(AddressOf listener_receivedData), S)
+            Exit Sub
+        End If
         Dim X() As String
         Dim cmd As String
         X = S.Split(vbTab)
@@ -300,9 +306,9 @@ Partial Public Class Form1
             CheckItemThread()
             Listener.SendData("RUNALLENTRIES Ok" + Chr(27))
         ElseIf cmd = "RUNENTRY:" Then
-            Dim i As Integer = Val(X(1))
-            CheckItem(i)
-            Dim s2 As String = EntryToString(i)
+            Dim entry As Integer = Val(X(1))
+            CheckItem(GetLVIndexFromTag(entry))
+            Dim s2 As String = EntryToString(entry)
             Listener.SendData("GETENTRYSTATUS:" + vbTab + s2 + Chr(27))
 
             Listener.SendData("RUNENTRY Ok" + Chr(27))
