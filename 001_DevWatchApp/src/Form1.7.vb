@@ -451,9 +451,7 @@ Partial Public Class Form1
                     subitems = New String() {Date.Now.ToString, Date.Now.TimeOfDay.ToString, dw.service, dw.node, dw.node & " " & msg}
                     newlvi = New ListViewItem(subitems)
                     newlvi.Tag = tag
-                    ' The row index passed here is lvindex, taken from the entry index at the top,
-                    ' not the alertindex found by tag.
-                    LVALERTMOD(lvindex, newlvi)
+                    LVALERTMOD(alertindex, newlvi)
                 End If
 
                 ' In this branch the flag is set after the row is written; the other branches set

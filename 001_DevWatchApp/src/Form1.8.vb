@@ -16,7 +16,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Clears the alert-list row for an entry whose check succeeded. The key built for each service
     ''' must match the tag given to the alert row, or GetALertIndex returns -1 and the alert stays.
-    ''' Only PING sends a recovery notice.
+    ''' PING and the services of Case Else send a recovery notice.
     ''' </summary>
     Private Sub ProcessEntrySuccess(ByVal index As Integer, ByVal DWE As DWGMod.DWEntries, ByVal isvisible As Boolean)
         Dim LVIND As Integer
@@ -26,8 +26,8 @@ Partial Public Class Form1
 
         Select Case DWE.service
             Case "PING"
-                ' PING and unlisted services key on node, param1, a colon and param2. The named
-                ' monitors below key on node and param1 only.
+                ' PING keys on node, param1, a colon and param2. The other services key on node
+                ' and param1 only.
                 Dim itms As String = "PING" & DWE.node & DWE.param1 & ":" & DWE.param2
                 Dim ndx As Integer = GetALertIndex(itms)
                 Dim cur As Boolean = DWE.CurrentlyAlerted
@@ -72,27 +72,27 @@ Partial Public Class Form1
             Case "DISKMONITOR"
                 Dim s As String = "DISKMONITOR" & DWE.node & DWE.param1
                 Dim l As Integer = GetALertIndex(s)
-                DWE.CurrentlyAlerted = False
+                DWMain.Entries(index).CurrentlyAlerted = False
                 If l >= 0 Then LVALERTRemove(l)
             Case "CPU UTILIZATION"
                 Dim s As String = "CPU UTILIZATION" & DWE.node & DWE.param1
                 Dim l As Integer = GetALertIndex(s)
-                DWE.CurrentlyAlerted = False
+                DWMain.Entries(index).CurrentlyAlerted = False
                 If l >= 0 Then LVALERTRemove(l)
             Case "PROCESSMONITOR"
                 Dim s As String = "PROCESSMONITOR" & DWE.node & DWE.param1
                 Dim l As Integer = GetALertIndex(s)
-                DWE.CurrentlyAlerted = False
+                DWMain.Entries(index).CurrentlyAlerted = False
                 If l >= 0 Then LVALERTRemove(l)
             Case "SERVICEMONITOR"
                 Dim s As String = "SERVICEMONITOR" & DWE.node & DWE.param1
                 Dim l As Integer = GetALertIndex(s)
-                DWE.CurrentlyAlerted = False
+                DWMain.Entries(index).CurrentlyAlerted = False
                 If l >= 0 Then LVALERTRemove(l)
             Case "PORTSCANTCP"
                 Dim s As String = "PORTSCANTCP" & DWE.node & DWE.param1
                 Dim l As Integer = GetALertIndex(s)
-                DWE.CurrentlyAlerted = False
+                DWMain.Entries(index).CurrentlyAlerted = False
                 If l >= 0 Then LVALERTRemove(l)
             ' Removes every alert row whose tag starts with the node name followed by "OPEN
             ' FILES", ignoring case. One node can hold several such rows.
@@ -120,19 +120,32 @@ Partial Public Class Form1
                 End If
 
             Case Else
-                DWE.CurrentlyAlerted = False
-                Dim Dmx As String = DWE.service & DWE.node & DWE.param1 & ":" & DWE.param2
+                Dim cur As Boolean = DWMain.Entries(index).CurrentlyAlerted
+                Dim Dmx As String = DWE.service & DWE.node & DWE.param1
                 Dim ln As Integer = GetALertIndex(Dmx)
-                DWE.CurrentlyAlerted = False
+                DWMain.Entries(index).CurrentlyAlerted = False
                 If ln >= 0 Then LVALERTRemove(ln)
-                If DWE.popup Then
-
-                End If
-                If DWE.SendMsgTo.Length > 1 Then
-
-                End If
-                If DWE.mailuser.Length > 1 Then
-
+                Dim msg As String = DWE.service & " " & DWE.param1 & " on " & DWE.node & " is Ok again"
+                If DWMain.NotifyEnable And cur Then
+                    If DWE.popup Then
+                        fPopup.ListBox1.Items.Add(Date.Now.ToString & " " & msg)
+                        ShowPopups = True
+                    End If
+                    If DWE.SendMsgTo.Length > 1 Then
+                        Dim okl As New ClsNetSend
+                        okl.SendMessage("", DWE.SendMsgTo, msg)
+                    End If
+                    If DWE.mailuser.Length > 1 Then
+                        emSend = New EmailSend
+                        EmailSend.emailbody = Date.Now.ToString & " " & DWE.node & " " & msg
+                        EmailSend.emailfrom = MailStuff._mEmailAccount
+                        EmailSend.emailsubj = Date.Now.ToString & " " & DWE.node & " " & msg
+                        EmailSend.emailto = DWE.mailuser
+                        EmailSend.SMTPServer = MailStuff._mMailServer
+                        Dim se As New Threading.Thread(AddressOf EmailSend.SendStuff)
+                        se.Start()
+                        Zaddtolog("Sending email notification to " & DWE.mailuser & " for node " & DWE.node)
+                    End If
                 End If
         End Select
     End Sub
