@@ -14,9 +14,9 @@ Partial Public Class Form1
     Private Sub CheckItem(ByVal row As Integer)
         Dim idx As Integer = Val(ListView1.Items(row).Tag)
         Dim dw As DWGMod.DWEntries = DWMain.Entries(idx)
-        ' Remote checks run in the security context of the settings when one is set.
-        ImpersonAte()
         Try
+            ' Remote checks run in the security context of the settings when one is set.
+            ImpersonAte()
             Select Case dw.service.ToUpper
                 Case "PING"
                     PingF = New DBIcmpS
@@ -101,13 +101,130 @@ Partial Public Class Form1
                             Evnt.ReadLogsSource(dw.node, dw.param1, dw.param2, dw.param4, idx, dw.param3)
                     End Select
                     DWMain.Entries(idx).param4 = Date.Now.ToString
+                Case "SAVED LIST"
+                    CheckSavedList(row, idx, dw)
             End Select
         Catch ex As Exception
             UpdateStatus(idx, "Error: " & ex.Message)
             ListView1.Items(row).ImageIndex = AlertIcon()
             Zaddtolog("Error checking " & dw.node & " " & dw.service & ": " & ex.Message)
+        Finally
+            UnImpersonate()
         End Try
-        UnImpersonate()
+    End Sub
+
+    ''' <summary>
+    ''' A SAVED LIST entry names a saved entry list (param1, a full path): each active entry of it
+    ''' is checked through the second checker set (PingF2, httpg2, ...; PORTSCANTCP and FILE
+    ''' MODIFIED have only ps and fm), with the SAVED LIST entry's number, so the handlers show
+    ''' each result on its row and raise or clear that entry's alert. The row then shows how many
+    ''' of them failed, as the service gives it.
+    ''' </summary>
+    Private Sub CheckSavedList(ByVal row As Integer, ByVal idx As Integer, ByVal dw As DWGMod.DWEntries)
+        Dim SavedList() As DWGMod.DWEntries
+        Dim r As String = DWE.LoadEntryList(dw.param1, SavedList)
+        If r <> "Ok" Then
+            UpdateStatus(idx, r)
+            Zaddtolog(r)
+            Exit Sub
+        End If
+        Dim j, failed As Integer
+        For j = 0 To SavedList.Length - 1
+            Dim sl As DWGMod.DWEntries = SavedList(j)
+            If Not sl.Isactive OrElse sl.service.ToUpper = "SAVED LIST" Then Continue For
+            ' ProcessEntryFail flags the SAVED LIST entry when this one fails.
+            DWMain.Entries(idx).CurrentlyAlerted = False
+            Try
+                Select Case sl.service.ToUpper
+                    Case "PING"
+                        PingF2 = New DBIcmpS
+                        DBIcmpS.pHip = sl.node
+                        DBIcmpS.pttl = Val(sl.param1)
+                        DBIcmpS.ptout = Val(sl.param2)
+                        DBIcmpS.Taskid = idx
+                        DBIcmpS.DWE = sl
+                        PingF2.Pingit()
+                    Case "PORTSCANTCP"
+                        ps = New PortScanTCP
+                        ps.HostName = sl.node
+                        ps.Portnumber = Val(sl.param1)
+                        ps.DWID = idx
+                        ps.DWE = sl
+                        ps.DoPortScan()
+                    Case "HTTPGET"
+                        httpg2 = New W32HTTP
+                        httpg2.hServer = sl.node
+                        httpg2.hUrl = sl.param1
+                        httpg2.hIDNum = idx
+                        httpg2.dWe = sl
+                        httpg2.httpGetPageT()
+                    Case "FILE MODIFIED"
+                        fm = New W32FileModified
+                        fm.Devname = sl.node
+                        fm.Filename = sl.param1
+                        fm.DWID = idx
+                        fm.DWX = sl
+                        fm.ModDate = sl.CurrentStatus
+                        fm.CheckFileMod()
+                    Case "CUSTOM ENTRY"
+                        c1 = New W32Custom(sl.node, idx, sl.param1, sl)
+                        c1.Doit()
+                    Case "DISKMONITOR"
+                        z2 = New DiskInfo
+                        z2.DServ = sl.node
+                        z2.DDrive = sl.param1
+                        z2.DPcnt = Val(sl.param2)
+                        z2.DId = idx
+                        z2.DW = sl
+                        z2.GetDRSpaceEV2()
+                    Case "CPU UTILIZATION"
+                        CpuUtil2 = New W32CpuUtil(sl.node, idx, sl)
+                        CpuUtil2.WMIUtil()
+                    Case "SERVICEMONITOR"
+                        SVCS2 = New W32Services
+                        Proc_ServiceStatusB(sl.node, sl.param1, idx, sl)
+                    Case "PROCESSMONITOR"
+                        proc2 = New WProcess
+                        proc2.CHeckProc(sl.node, sl.param1, idx, sl)
+                    Case "LOGGED ON LOCALLY"
+                        Lol2 = New W32Lol
+                        Lol2.DEv = sl.node
+                        Lol2.DwTagid = idx
+                        Lol2.dwx = sl
+                        Lol2.GetUl2()
+                    Case "OPEN FILES"
+                        OpenF2 = New W32OpenFiles
+                        OpenF2.GetOpenFiles(sl.node, "", "", idx, sl)
+                    Case "CONNECTIONS"
+                        Cons2 = New Connections
+                        Cons2.Process(sl.node, sl, idx)
+                    Case "EVENTLOGS", "EVENT ID", "EVENT SOURCE"
+                        Evnt2 = New W32Eventlogs
+                        Evnt2.DW = sl
+                        Select Case sl.service.ToUpper
+                            Case "EVENTLOGS"
+                                Evnt2.TDevice = sl.node
+                                Evnt2.TEventlogType = sl.param1
+                                Evnt2.TEventtype = sl.param2
+                                Evnt2.TEventDate = sl.param4
+                                Evnt2.Tid = idx
+                                Evnt2.TEventid = ""
+                                Evnt2.ReadLogsT()
+                            Case "EVENT ID"
+                                Evnt2.ReadLogs(sl.node, sl.param1, sl.param2, sl.param4, idx, sl.param3)
+                            Case "EVENT SOURCE"
+                                Evnt2.ReadLogsSource(sl.node, sl.param1, sl.param2, sl.param4, idx, sl.param3)
+                        End Select
+                End Select
+            Catch ex As Exception
+                Zaddtolog("Error checking " & sl.node & " " & sl.service & ": " & ex.Message)
+            End Try
+            If DWMain.Entries(idx).CurrentlyAlerted Then failed += 1
+        Next
+        DWMain.Entries(idx).CurrentStatus = failed & " of " & SavedList.Length & " failed"
+        DWMain.Entries(idx).CurrentlyAlerted = failed > 0
+        UpdateStatus(idx, DWMain.Entries(idx).CurrentStatus)
+        If failed > 0 Then ListView1.Items(row).ImageIndex = AlertIcon() Else ListView1.Items(row).ImageIndex = NormalIcon()
     End Sub
 
     ''' <summary>

@@ -390,7 +390,7 @@ Partial Public Class Form1
 
     Private Sub Proc_ServiceStatusB(ByVal Devn As String, ByVal servname As String, ByVal Index As Integer, ByVal dw As DWGMod.DWEntries)
         Dim stat As String
-        stat = SVCS.GetServiceStatus(Devn, servname, DWMain.Entries(Index))
+        stat = SVCS2.GetServiceStatus(Devn, servname, DWMain.Entries(Index))
         Dim ix As Integer
         For ix = 0 To ListView1.Items.Count - 1
             If Val(ListView1.Items(ix).Tag) = Index Then
