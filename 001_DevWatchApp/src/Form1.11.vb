@@ -534,6 +534,16 @@ Partial Public Class Form1
 
 
     Private Sub ppreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ppreview.Click
+        If Not MakePrintDoc() Then Exit Sub
+        PrintPreviewDialog1.Document = pdoc
+        PrintPreviewDialog1.ShowDialog()
+    End Sub
+
+    ''' <summary>
+    ''' pdoc becomes a TextDocument of the list as ConvertToFileh2 lays it out, with the page
+    ''' settings of Page Setup. False when the list could not be written out or read back.
+    ''' </summary>
+    Private Function MakePrintDoc() As Boolean
         'open and print the HTML file 
         Dim tFn As String
         Dim printvalues() As String
@@ -543,10 +553,10 @@ Partial Public Class Form1
             tFn = ConvertToFileh2()
         Catch e2
             MsgBox("Unable to create temporary file. " & e2.Message)
-            Exit Sub
+            Return False
         End Try
         If tFn.Length = 0 Then
-            Exit Sub
+            Return False
         End If
 
         ' read in the file to varible
@@ -576,7 +586,7 @@ Partial Public Class Form1
             tread.Close()
         Catch e2
             MsgBox("Unable to read print temporary file. " & e2.Message)
-            Exit Sub
+            Return False
         End Try
 
         Try
@@ -584,14 +594,10 @@ Partial Public Class Form1
         Catch e2
             MsgBox("Error " & e2.Message)
         End Try
-        ' The preview uses the page settings held in zDoc.
+        ' The preview and the print use the page settings held in zDoc.
         pdoc.DefaultPageSettings = zDoc
-        PrintPreviewDialog1.Document = pdoc
-        PrintPreviewDialog1.ShowDialog()
-
-        'execute print dialog
-
-    End Sub
+        Return True
+    End Function
     Private Sub pdoc_PrintPage(ByVal sender As Object, ByVal e As System.Drawing.Printing.PrintPageEventArgs) Handles pdoc.PrintPage
         Dim doc As TextDocument
         Dim sFormat As StringFormat
@@ -658,6 +664,7 @@ Partial Public Class Form1
     Private Sub pprint()
         Dim PS As PrintDialog
 
+        If Not MakePrintDoc() Then Exit Sub
         PS = New PrintDialog()
         PS.Document = Me.pdoc
         If PS.ShowDialog = DialogResult.OK Then
