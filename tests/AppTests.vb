@@ -20,8 +20,8 @@ Public Class AppTests
     End Function
 
     ''' <summary>A DWMain.ini line: node, service, active, param1..3, description, popup, send, mail, action, interval, start, end, days.</summary>
-    Private Shared Function Entry(ByVal node As String, ByVal service As String, ByVal p1 As String, Optional ByVal mail As String = "-", Optional ByVal interval As String = "000030") As String
-        Return String.Join(vbTab, {node, service, "Y", p1, "", "", "-", "N", "-", mail, "-", interval, "", "", "SUNMONTUEWEDTHUFRISAT"})
+    Private Shared Function Entry(ByVal node As String, ByVal service As String, ByVal p1 As String, Optional ByVal mail As String = "-", Optional ByVal interval As String = "000030", Optional ByVal popup As String = "N") As String
+        Return String.Join(vbTab, {node, service, "Y", p1, "", "", "-", popup, "-", mail, "-", interval, "", "", "SUNMONTUEWEDTHUFRISAT"})
     End Function
 
     ''' <summary>
@@ -111,6 +111,17 @@ Public Class AppTests
         Return reply.ToString()
     End Function
 
+    ''' <summary>What the SMTP session has had so far, once it holds text (at most 10 s).</summary>
+    Private Shared Function MailWith(ByVal mail As StringBuilder, ByVal text As String) As String
+        Dim till As Date = Now.AddSeconds(10)
+        Do
+            Pump(50)
+            SyncLock mail
+                If mail.ToString().Contains(text) Or Now > till Then Return mail.ToString()
+            End SyncLock
+        Loop
+    End Function
+
     Private Shared Sub WaitForServer()
         For i As Integer = 1 To 100
             Try
@@ -163,6 +174,18 @@ Public Class AppTests
             Assert.Equal("Ok", New DWDeviceList().LoadEntryList(d & "saved.ini", back))
             Assert.Equal({"host1", "host2"}, back.Select(Function(x) x.node).ToArray())
             Assert.Equal({"30", "8080"}, back.Select(Function(x) x.param1).ToArray())
+        Finally
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub Print_GivesThePrintDialogTheListAsText()
+        Dim f As Form1 = OpenConsole(NewDir(), Entry("host1", "PING", "30"))
+        Try
+            Dim printed() As String = ReportTests.PrintedLines(Sub() Click(f, "print_file"))
+            Assert.StartsWith("Device", printed(0))
+            Assert.StartsWith("host1", printed(1))
         Finally
             CloseConsole(f)
         End Try
@@ -223,52 +246,70 @@ Public Class AppTests
     End Sub
 
     <Fact>
-    Public Sub PortCheck_FailsWithAlertRowAndMail_ThenRecovers()
+    Public Sub HttpGet_FailsWithAlertRowAndMail_ThenRecoversWithMail()
         Dim d As String = NewDir()
-        Dim port As Integer = 18913
+        Dim site As String = "127.0.0.1:18913"
         DWGMod.MailStuff._mMailServer = "127.0.0.1"
         DWGMod.MailStuff._mEmailAccount = "devwatch@example.org"
+        DWMain.NotifyEnable = True
         Dim smtp As New TcpListener(IPAddress.Loopback, 25)
         smtp.Start()
         Dim mail As New StringBuilder
-        Dim smtpThread As New Thread(Sub() SvcTests.SmtpSession(smtp, mail))
+        Dim smtpThread As New Thread(Sub()
+                                         SvcTests.SmtpSession(smtp, mail)
+                                         SvcTests.SmtpSession(smtp, mail)
+                                     End Sub)
         smtpThread.IsBackground = True
         smtpThread.Start()
-        Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", port.ToString, "ops@example.org"))
-        Dim svc As TcpListener = Nothing
+        Dim f As Form1 = OpenConsole(d, Entry(site, "HTTPGET", "/", "ops@example.org"))
+        Dim web As New HttpListener
         Try
             SelectRows(f, 0)
             Click(f, "runselectedEntries_devices")
-            Assert.Equal("closed", f.ListView1.Items(0).SubItems(2).Text)
-            Assert.Equal(1, f.lvAlerts.Items.Count)
-            Assert.Equal("Port " & port & " on 127.0.0.1 is not open", f.lvAlerts.Items(0).SubItems(4).Text)
-            Assert.True(DWMain.Entries(0).CurrentlyAlerted)
-            Dim till As Date = Now.AddSeconds(10)
-            While smtpThread.IsAlive And Now < till
-                Pump(50)
-            End While
-            Assert.Contains("RCPT TO:", mail.ToString())
-            Assert.Contains("ops@example.org>", mail.ToString())
-            Assert.Contains("Port " & port & " on 127.0.0.1 is not open", mail.ToString())
+            Assert.Equal("HTTPGET for " & site & "/ could not open the page", f.lvAlerts.Items(0).SubItems(4).Text)
+            Assert.Contains("ops@example.org>", MailWith(mail, "could not open the page"))
 
-            svc = New TcpListener(IPAddress.Loopback, port)
-            svc.Start()
+            web.Prefixes.Add("http://" & site & "/")
+            web.Start()
+            web.BeginGetContext(Sub(r) web.EndGetContext(r).Response.Close(), Nothing)
             Click(f, "runselectedEntries_devices")
-            Assert.Equal("Open", f.ListView1.Items(0).SubItems(2).Text)
+            Assert.Equal("Ok", f.ListView1.Items(0).SubItems(2).Text)
             Assert.Equal(0, f.lvAlerts.Items.Count)
+            Assert.False(DWMain.Entries(0).CurrentlyAlerted)
+            Assert.Contains("HTTPGET / on " & site & " is Ok again", MailWith(mail, "is Ok again"))
         Finally
-            If svc IsNot Nothing Then svc.Stop()
+            DWMain.NotifyEnable = False
+            web.Close()
             smtp.Stop()
             CloseConsole(f)
         End Try
     End Sub
 
     <Fact>
-    Public Sub Timer_ChecksAnEntryWhenItsIntervalRunsOut()
+    Public Sub SavedList_ChecksEachEntryOfItsList_AndShowsHowManyFailed()
+        Dim d As String = NewDir()
+        File.WriteAllLines(d & "list.ini", {Entry("127.0.0.1", "PORTSCANTCP", "18916"), Entry("127.0.0.1:18917", "HTTPGET", "/")})
+        Dim svc As New TcpListener(IPAddress.Loopback, 18916)
+        svc.Start()
+        Dim f As Form1 = OpenConsole(d, Entry("localhost", "SAVED LIST", d & "list.ini"))
+        Try
+            SelectRows(f, 0)
+            Click(f, "runselectedEntries_devices")
+            Assert.Equal("1 of 2 failed", f.ListView1.Items(0).SubItems(2).Text)
+            Assert.Equal({"HTTPGET for 127.0.0.1:18917/ could not open the page"}, f.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(a) a.SubItems(4).Text).ToArray())
+        Finally
+            svc.Stop()
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub StartTimerCommand_MakesTheTimerCheckAnEntryWhenItsIntervalRunsOut()
         Dim d As String = NewDir()
         Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", "18914", interval:="000001"))
         Try
-            Click(f, "start_timer")
+            WaitForServer()
+            Assert.Equal("Start timer Ok" & Chr(27), Send("START_TIMER:"))
             Pump(2500)
             Click(f, "Stop_Timer")
             Assert.Equal("closed", f.ListView1.Items(0).SubItems(2).Text)
@@ -295,6 +336,21 @@ Public Class AppTests
             Assert.Equal(2, lines.Length)
             Assert.Equal(20, lines(1).Split(CChar(vbTab)).Length)
             Assert.StartsWith("host2" & vbTab & "PORTSCANTCP" & vbTab, lines(1))
+        Finally
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub RunEntryCommand_ChecksTheEntryOfThatNumber_AndAnswersWithItsPopupShown()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", "18919", popup:="Y"), Entry("127.0.0.1", "PORTSCANTCP", "18918"))
+        Try
+            WaitForServer()
+            ' A click on the Param1 column puts entry 1 on the first row.
+            GetType(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.ListView1, {New ColumnClickEventArgs(4)})
+            Assert.EndsWith("RUNENTRY Ok" & Chr(27), Send("RUNENTRY:" & vbTab & "0"))
+            Assert.Equal({"18918|-", "18919|closed"}, f.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(4).Text & "|" & i.SubItems(2).Text).ToArray())
         Finally
             CloseConsole(f)
         End Try

@@ -48,10 +48,10 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>
-    ''' Runs File > Print and returns the lines of the document the print dialog was given; the
-    ''' dialog is cancelled (no printer here).
+    ''' Runs print (a File > Print click) and returns the lines of the document the print dialog was
+    ''' given; the dialog is cancelled (no printer here).
     ''' </summary>
-    Private Shared Function PrintedLines(ByVal rb As ReportFormB) As String()
+    Friend Shared Function PrintedLines(ByVal print As Action) As String()
         Dim printed As TextDocument = Nothing
         Dim drv As New FormsTests.Driver
         drv.When("DialogForm", Sub(f As Form)
@@ -59,7 +59,7 @@ Public Class ReportTests
                                    printed = CType(CType(owner.GetValue(f), PrintDialog).Document, TextDocument)
                                    Click(f, "Cancel")
                                End Sub)
-        rb.MenuItem3.PerformClick()
+        print()
         drv.Done()
         Return printed.text
     End Function
@@ -83,7 +83,7 @@ Public Class ReportTests
                                End Sub)
         rb.MenuItem2.PerformClick()
         drv.Done()
-        Dim printed() As String = PrintedLines(rb)
+        Dim printed() As String = PrintedLines(AddressOf rb.MenuItem3.PerformClick)
         rb.Close()
 
         Assert.Equal(0, drv.Pending)
@@ -100,7 +100,7 @@ Public Class ReportTests
     <Fact>
     Public Sub ServicesReport_PrintsItsHeadersThenEachRowsCells()
         Dim rb As ReportFormB = OpenReport("SERVICES", "PC1" & vbTab & "Spooler" & vbTab & "Started" & vbTab & "Automatic" & vbTab & "LocalSystem", "PC2" & vbTab & "Fax" & vbTab & "" & vbTab & "Manual")
-        Dim printed() As String = PrintedLines(rb)
+        Dim printed() As String = PrintedLines(AddressOf rb.MenuItem3.PerformClick)
         rb.Close()
         Assert.Equal({"Device", "ServiceName", "Status", "Startup", "Account", "PC1", "Spooler", "Started", "Automatic", "LocalSystem", "PC2", "Fax", "", "Manual", ""}, printed)
     End Sub
