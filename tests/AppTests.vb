@@ -186,6 +186,8 @@ Public Class AppTests
             Dim printed() As String = ReportTests.PrintedLines(Sub() Click(f, "print_file"))
             Assert.StartsWith("Device", printed(0))
             Assert.StartsWith("host1", printed(1))
+            ' With no page settings (no Page Setup before) Mono's print stops with a NullReferenceException.
+            Assert.NotNull(CType(GetType(Form1).GetProperty("pdoc", BindingFlags.NonPublic Or BindingFlags.Instance).GetValue(f), Drawing.Printing.PrintDocument).DefaultPageSettings)
         Finally
             CloseConsole(f)
         End Try

@@ -167,7 +167,8 @@ Partial Public Class Form1
     Dim tdis As Integer
     Dim emSend As EmailSend
 
-    Dim zDoc As PageSettings
+    ' The page settings Print and Print Preview give the document: pdoc's own until Page Setup.
+    Dim zDoc As PageSettings = pdoc.DefaultPageSettings
     Dim NumberOfCols As Integer
     ''' <summary>
     ''' Code running on this thread is off the UI thread. Windows Forms controls may only be touched
