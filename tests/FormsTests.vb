@@ -198,4 +198,17 @@ Public Class FormsTests
         Assert.True(LANBmain.SPInitialized)
     End Sub
 
+    <Fact>
+    Public Sub PermissionPassword_IsReadBackAtTheNextStart()
+        Settings()
+        GLobals.AllowPermPWD = "kept"
+        Dim fs As New FrmSettings
+        fs.Show()
+        fs.bnOk.PerformClick()
+        fs.Dispose()
+        GLobals.AllowPermPWD = ""
+        GLobals.GetRegistrySettings()
+        Assert.Equal("kept", GLobals.AllowPermPWD)
+    End Sub
+
 End Class

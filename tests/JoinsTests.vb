@@ -452,4 +452,36 @@ Public Class JoinsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub SpawnDeviceList_GivesEachDeviceTheTimeoutDevWatchSaved()
+        Dim f As Form1 = NewForm()
+        Microsoft.Win32.Registry.SetValue("HKEY_LOCAL_MACHINE\Software\MelreNor\Devwatch\Settings", "DefaultTout", "45")
+        For Each old As String In Directory.GetFiles(GLobals.DefDir, "~tmp*.tmp")
+            File.Delete(old)
+        Next
+        f.ListView1.Items.Add("PC1")
+        Try
+            f.MenuItem10.PerformClick()
+        Catch ex As System.ComponentModel.Win32Exception
+            ' No DevWatchApp.exe in DefDir here; the list file is written before the start.
+        End Try
+        Assert.StartsWith("PC1" & vbTab & "PING" & vbTab & "Y" & vbTab & "30" & vbTab & "45" & vbTab, File.ReadAllText(Directory.GetFiles(GLobals.DefDir, "~tmp*.tmp").Single()))
+    End Sub
+
+    <Fact>
+    Public Sub EventLogQuery_OpensAgainWithTheLogAndTypeItRanWith()
+        LANBmain.MainForm = NewForm()
+        GLobals.DetailedQuery = "Eventlog"
+        Dim q As New frmDetailedQuery3
+        q.Show()
+        q.ddbevlog.SetItemChecked(2, True)
+        q.cbwarning.Checked = True
+        q.ListView2.Items.Add("PC1")
+        q.bnOk.PerformClick()
+        GLobals.GlobalCollection.Clear()
+        q = New frmDetailedQuery3
+        Assert.True(q.ddbevlog.GetItemChecked(2))
+        Assert.True(q.cbwarning.Checked)
+    End Sub
+
 End Class

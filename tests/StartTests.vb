@@ -217,4 +217,32 @@ Public Class StartTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub MainWindow_OpensAgainAtTheSizeItClosedAt()
+        Dim f As Form1 = MainWindow()
+        Dim was As Drawing.Size = f.Size
+        f.Location = New Drawing.Point(10, 10)
+        f.Size = New Drawing.Size(600, 400)
+        f.Close()
+        f = MainWindow()
+        Dim got As Drawing.Size = f.Size
+        f.Size = was
+        f.Close()
+        Assert.Equal(New Drawing.Size(600, 400), got)
+    End Sub
+
+    <Fact>
+    Public Sub Start_WritesTheDefaultChangeLogBackUnderTheNameItReads()
+        Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
+        k.DeleteValue("Changelog", False)
+        k.Close()
+        Dim dir As String = GLobals.DefDir, sys As String = GLobals.Systemlog, ch As String = GLobals.Changelog
+        GLobals.DefDir = "/tmp/starttests/"
+        GetType(LANBmain).GetMethod("GetLogValues", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+        GLobals.DefDir = dir
+        GLobals.Systemlog = sys
+        GLobals.Changelog = ch
+        Assert.Equal("/tmp/starttests/lbchanges.log", Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("Changelog"))
+    End Sub
+
 End Class

@@ -696,7 +696,7 @@ Partial Public Class Form1
 
         End Try
         Try
-            customttl_Out = ptreg.GetValue("Defaulttout", 30)
+            customttl_Out = ptreg.GetValue("DefaultTout", 30)
         Catch ex As Exception
 
         End Try

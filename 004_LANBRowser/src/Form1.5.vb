@@ -36,7 +36,7 @@ Partial Public Class Form1
     ''' </summary>
     Private Sub GetFormLocationAndSize()
         Dim Txml, Tyml, TWml, THml As String
-        Txml = GLobals.GetRegSettings("mfrmX")
+        Txml = GLobals.GetRegSettings("mfrmx")
         Tyml = GLobals.GetRegSettings("mfrmy")
         TWml = GLobals.GetRegSettings("mfrmW")
         THml = GLobals.GetRegSettings("mfrmH")

@@ -219,8 +219,7 @@ Module LANBmain
 
     ''' <summary>
     ''' Each log path falls back to a file in DefDir when the registry value is missing, empty or
-    ''' unreadable, and that default is written back. DefDir must already be set. Registry value
-    ''' names are case-insensitive, so "ChangeLog" and "Changelog" are the same value.
+    ''' unreadable, and that default is written back. DefDir must already be set.
     ''' </summary>
     Private Sub GetLogValues()
 
@@ -247,18 +246,18 @@ Module LANBmain
             Dim tempchangelog As String = rk.GetValue("Changelog")
             If tempchangelog Is Nothing Then
                 GLobals.Changelog = GLobals.DefDir & "lbchanges.log"
-                GLobals.SetRegValue(GLobals.AppRegParmPath, "ChangeLog", GLobals.Changelog)
+                GLobals.SetRegValue(GLobals.AppRegParmPath, "Changelog", GLobals.Changelog)
                 Exit Try
             End If
             If tempchangelog.Length = 0 Then
                 GLobals.Changelog = GLobals.DefDir & "lbchanges.log"
-                GLobals.SetRegValue(GLobals.AppRegParmPath, "ChangeLog", GLobals.Changelog)
+                GLobals.SetRegValue(GLobals.AppRegParmPath, "Changelog", GLobals.Changelog)
                 Exit Try
             End If
             GLobals.Changelog = tempchangelog
         Catch ex As Exception
             GLobals.Changelog = GLobals.DefDir & "lbchanges.log"
-            GLobals.SetRegValue(GLobals.AppRegParmPath, "ChangeLog", GLobals.Changelog)
+            GLobals.SetRegValue(GLobals.AppRegParmPath, "Changelog", GLobals.Changelog)
         End Try
         rk.Close()
 

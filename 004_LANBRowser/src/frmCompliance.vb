@@ -215,7 +215,7 @@ Public Class frmCompliance
         Dim spc As String = GetRegSettings("ComplianceSP")
         Dim partc As String = GetRegSettings("CompliancePartition")
         Dim progc As String = GetRegSettings("CompliancePrograms")
-        Dim ramc As String = GetRegSettings("ComplianceRAM")
+        Dim ramc As String = GetRegSettings("ComplianceRam")
         Dim serc As String = GetRegSettings("ComplianceServices")
         Try
             ' GetRegSettings may return Nothing. Length then throws, the catch swallows it, and

@@ -45,7 +45,7 @@ Partial Public Class frmDWAlarms
     ''' </summary>
     Private Sub GetFormLocationAndSize()
         Dim fwview As Point
-        Dim fsx As String = GLobals.GetRegSettings("dwamfrmX")
+        Dim fsx As String = GLobals.GetRegSettings("dwamfrmx")
         Dim fsy As String = GLobals.GetRegSettings("dwamfrmy")
         Dim fsw As String = GLobals.GetRegSettings("dwamfrmW")
         Dim fsh As String = GLobals.GetRegSettings("dwamfrmH")

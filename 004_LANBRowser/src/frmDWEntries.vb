@@ -188,7 +188,7 @@ Public Class frmDWEntries
         If GLobals.DWEntryColumnString.Length = 0 Then GLobals.DWEntryColumnString = "1111111111111111111"
         Dim w, h As Integer
         Dim locx, locy As String
-        locx = GLobals.GetRegSettings("dwemfrmX")
+        locx = GLobals.GetRegSettings("dwemfrmx")
         locy = GLobals.GetRegSettings("dwemfrmy")
         Dim strWidth, strHeight As String
         strWidth = GLobals.GetRegSettings("dwemfrmW")

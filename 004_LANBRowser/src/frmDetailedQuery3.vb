@@ -782,7 +782,7 @@ x:
             For Each i In ddbevlog.CheckedIndices
                 eventoptions = eventoptions & i.ToString
             Next
-            GLobals.SetRegValue(GLobals.AppRegParmPath, "EvParm1", eventoptions)
+            GLobals.SetRegValue(GLobals.AppRegParmPath, "EVParm1", eventoptions)
             ' A fresh queue is created for each event-log run.
             GLobals.EventInfo.QCollection = New Queue
             GLobals.SearchStuff = GetSearchParms2()
@@ -806,7 +806,7 @@ x:
             If cbauds.Checked = True Then daysback = daysback & "3"
             If cbaudf.Checked = True Then daysback = daysback & "4"
 
-            GLobals.SetRegValue(GLobals.AppRegParmPath, "EvParm2", daysback)
+            GLobals.SetRegValue(GLobals.AppRegParmPath, "EVParm2", daysback)
         End If
 
         ' Selections are queued after the search parameters are stored.

@@ -112,7 +112,7 @@ Partial Class frmDwEvents
         Dim win As Integer
         Dim hin As Integer
 
-        varX = GetRegSettings("dwevmfrmX")
+        varX = GetRegSettings("dwevmfrmx")
         varY = GetRegSettings("dwevmfrmy")
         varWidth = GetRegSettings("dwevmfrmW")
         varHeight = GetRegSettings("dwevmfrmH")

@@ -174,7 +174,7 @@ Public Class frmFavorits
         Dim x, y, xs, ys As String
         Dim SS As Integer
         Dim SSy As Integer
-        x = GLobals.GetRegSettings("ffrmX")
+        x = GLobals.GetRegSettings("ffrmx")
         y = GLobals.GetRegSettings("ffrmy")
         xs = GLobals.GetRegSettings("ffrmW")
         ys = GLobals.GetRegSettings("ffrmH")

@@ -663,7 +663,7 @@ Module GLobals
 
             End Try
             Try
-                zo.SetValue("Includeopt", IncludeOpt)
+                zo.SetValue("IncludeOpt", IncludeOpt)
             Catch ex As Exception
 
 
@@ -766,7 +766,7 @@ Module GLobals
             VerifyMethod = 0
         End Try
         Try
-            IncludeOpt = zo.GetValue("Includeopt")
+            IncludeOpt = zo.GetValue("IncludeOpt")
         Catch ex As Exception
             IncludeOpt = 0
         End Try
@@ -862,7 +862,7 @@ Module GLobals
 
         End Try
         Try
-            Dim taa As String = zo.GetValue("AllowPermPwd")
+            Dim taa As String = zo.GetValue("AllowpermPWD")
 
             AllowPermPWD = UnScrambleString(taa)
 
