@@ -1,8 +1,8 @@
 ' Tests of the LANBRowser dialogs that hold logic, opened as their callers open them: the device
 ' picker of the file compare window, the permission password change of the settings window, the
-' account search picker, the entry correction dialog, the column chooser and the splash that
-' LANBmain.main waits on. Modal dialogs are answered by a Driver that acts on them from
-' Application.Idle, which the dialogs' own message loops raise.
+' account search picker, the entry correction dialog and the column chooser. Modal dialogs are
+' answered by a Driver that acts on them from Application.Idle, which the dialogs' own message
+' loops raise.
 Imports System.Collections.Generic
 Imports System.Linq
 Imports System.Windows.Forms
@@ -182,20 +182,6 @@ Public Class FormsTests
         f.Button1.PerformClick()
         f.Dispose()
         Assert.Equal({"DEVICE", "NAME"}, GLobals.SelectColumns)
-    End Sub
-
-    <Fact>
-    Public Sub Splash_SetsTheFlagMainWaitsOn()
-        LANBmain.SPInitialized = False
-        Dim f As New FrmSplash
-        f.Show()
-        Dim until As Date = Date.Now.AddSeconds(10)
-        Do Until LANBmain.SPInitialized Or Date.Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Loop
-        f.Close()
-        Assert.True(LANBmain.SPInitialized)
     End Sub
 
 End Class

@@ -1,7 +1,8 @@
 ' Tests of LANBRowser's start and its device list, through the main window's own menus: File > Save
 ' and Load, Save selected, Remove, Insert a Device (fInsertDev's AddNewDev event), View > By Subnets,
-' Exclusions, and LANBmain.main refusing to start without Defdir. Dialogs are answered from
-' Application.Idle, which their own message loops raise; Mono's file dialogs through their fields.
+' Exclusions, and LANBmain.main refusing to start without Defdir and reading back the saved
+' workgroups. Dialogs are answered from Application.Idle, which their own message loops raise;
+' Mono's file dialogs through their fields.
 Imports System.Collections.Generic
 Imports System.Linq
 Imports System.Reflection
@@ -197,24 +198,49 @@ Public Class StartTests
 
     <Fact>
     Public Sub Start_RefusesWithoutDefdir()
-        ' The program as its user starts it, on a registry of its own that holds no settings.
+        ' The program's start in Mono's C# shell, on a registry of its own whose settings hold no
+        ' Defdir: each window that opens is printed with its message and closed.
         Dim reg As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(reg)
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LANBRowser.exe")
-        Dim psi As New System.Diagnostics.ProcessStartInfo("mono", """" & exe & """")
+        Dim script As String = Path.Combine(reg, "start.cs")
+        File.WriteAllLines(script, {
+            "using System.Windows.Forms;",
+            "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@""" & GLobals.AppRegParmPath & """).Close();",
+            "Application.Idle += (s, e) => { foreach (Form f in Application.OpenForms) { Console.WriteLine(f.GetType().GetField(""msgbox_text"", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)?.GetValue(f)); f.Close(); break; } };",
+            "System.Reflection.Assembly.LoadFrom(@""" & GetType(Form1).Assembly.Location & """).EntryPoint.Invoke(null, new object[] { new string[0] });",
+            "Console.WriteLine(""main returned"");"})
+        Dim psi As New System.Diagnostics.ProcessStartInfo("csharp", "-r:System.Windows.Forms " & script)
         psi.UseShellExecute = False
-        psi.RedirectStandardError = True
+        psi.RedirectStandardOutput = True
         psi.EnvironmentVariables("MONO_REGISTRY_PATH") = reg
         Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
-        Try
-            ' It waits on its "not installed correctly" message; nothing after the Defdir check ran
-            ' (GetLogValues would have written the log paths).
-            If p.WaitForExit(8000) Then Assert.Fail(p.StandardError.ReadToEnd())
-            Assert.False(Directory.Exists(Path.Combine(reg, "LocalMachine", "software", "melrenor", "lanbrowser")))
-        Finally
-            If Not p.HasExited Then p.Kill()
-            p.WaitForExit()
-        End Try
+        Dim output As String = p.StandardOutput.ReadToEnd()
+        Assert.True(p.WaitForExit(20000))
+        ' The message, then End: main never returns.
+        Assert.Equal("LANBrowser has not been installed correctly.  Please reinstall", output.Trim())
+    End Sub
+
+    <Fact>
+    Public Sub Start_ReadsBackTheSavedWorkgroups()
+        ' main on a Defdir written as the README writes it, holding the workgroups View > Domains saved.
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "tmp"))
+        File.WriteAllLines(Path.Combine(dir, "WGR.CFG"), {"WG1", "WG2"})
+        Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
+        k.SetValue("Defdir", dir & "\")
+        k.SetValue("UpdateMethod", "0")
+        k.SetValue("AutoLoad", "0")
+        k.Close()
+        Dim status As String = Nothing
+        Dim a As New Answers(Function(f As Form) TypeOf f Is Form1 AndAlso Later(f, Sub()
+                                                                                          status = CType(f, Form1).StatusBar1.Panels(1).Text
+                                                                                          f.Close()
+                                                                                      End Sub))
+        LANBmain.main(New String() {})
+        a.Done()
+        Assert.Equal("Domains/Workgroups:0/2", status)
+        ' Create Users writes its results there, and its result window reads them back.
+        Assert.Equal(dir & "\$creuser.tmp", GLobals.CreateUserFile)
     End Sub
 
 End Class

@@ -16,10 +16,13 @@ Public Class FrmSplash
     End Sub
 
     ''' <summary>
-    ''' LANBmain.main shows the splash and waits until SPInitialized is True, then closes it.
+    ''' LANBmain.main shows the splash and waits until SPInitialized is True, then closes it: the
+    ''' start-up work (result file paths, saved domains and workgroups) is done first.
     ''' </summary>
     Private Sub Timer1_Tick(ByVal sender As Object, ByVal e As System.EventArgs) Handles Timer1.Tick
         Timer1.Stop()
+        GLobals.InitializeApplication()
+        LANBmain.GetDomainsFromFiles()
         LANBmain.SPInitialized = True
     End Sub
 

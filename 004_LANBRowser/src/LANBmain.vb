@@ -284,7 +284,7 @@ Module LANBmain
         GetMyDomain()
         GetMyUserName()
         GLobals.DefDir = GLobals.GetRegSettings("Defdir")
-        If GLobals.DefDir Is Nothing Or GLobals.DefDir.Length = 0 Then
+        If GLobals.DefDir Is Nothing OrElse GLobals.DefDir.Length = 0 Then
             MsgBox("LANBrowser has not been installed correctly.  Please reinstall")
             End
         End If
