@@ -338,7 +338,8 @@ Public Class JoinsTests
             f.settings_file.PerformClick()
             Assert.Equal(newLog, GLobals.Systemlog)
             Assert.True(IO.File.Exists(newLog))
-            Assert.Equal(newLog, Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("SystemLog"))
+            ' Under the name the next start reads it back by (LANBmain.GetLogValues).
+            Assert.Equal(newLog, Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("Systemlog"))
         Finally
             GLobals.Systemlog = oldLog
             GLobals.SaveRegistrySettings()

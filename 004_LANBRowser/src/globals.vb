@@ -692,7 +692,7 @@ Module GLobals
             End Try
 
             Try
-                zo.SetValue("SystemLog", Systemlog)
+                zo.SetValue("Systemlog", Systemlog)
             Catch ex As Exception
 
             End Try
