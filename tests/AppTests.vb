@@ -16,7 +16,7 @@ Public Class AppTests
     Private Shared Function NewDir() As String
         Dim d As String = Path.Combine("/tmp", "apptests_" & Guid.NewGuid.ToString("N").Substring(0, 8))
         Directory.CreateDirectory(d)
-        Return d & "/"
+        Return d & "\"
     End Function
 
     ''' <summary>A DWMain.ini line: node, service, active, param1..3, description, popup, send, mail, action, interval, start, end, days.</summary>

@@ -38,7 +38,7 @@ Public Class JoinsTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests")
         Directory.CreateDirectory(Path.Combine(dir, "tasks"))
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
-        GLobals.DefDir = dir & "/"
+        GLobals.DefDir = dir & "\"
         GLobals.Refreshdir = GLobals.DefDir & "tmp"
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
         If GLobals.Changelog Is Nothing Then GLobals.Changelog = Path.Combine(dir, "lbchanges.log")

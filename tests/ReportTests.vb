@@ -27,7 +27,7 @@ Public Class ReportTests
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
         ' The task's file and the print's temporary files lie under DefDir (kept where another test
         ' class has set it); Mono maps the backslashes of absolute paths only.
-        If String.IsNullOrEmpty(GLobals.DefDir) Then GLobals.DefDir = Path.Combine(Path.GetTempPath(), "reporttests") & "/"
+        If String.IsNullOrEmpty(GLobals.DefDir) Then GLobals.DefDir = Path.Combine(Path.GetTempPath(), "reporttests") & "\"
         Directory.CreateDirectory(Path.Combine(GLobals.DefDir, "tmp"))
         Dim task As Integer = GLobals.AddtoTaskList(reportType & "(PC1 ..", reportType, "NORMAL")
         Dim file As String = Path.GetFullPath(GLobals.GetTaskLogFile(task).Replace("\", "/"))

@@ -70,7 +70,7 @@ Public Class StartTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(dir, "tasks"))
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
-        GLobals.DefDir = dir & "/"
+        GLobals.DefDir = dir & "\"
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
         Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
         k.SetValue("AutoLoad", "0")
