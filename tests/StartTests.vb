@@ -243,4 +243,30 @@ Public Class StartTests
         Assert.Equal(dir & "\$creuser.tmp", GLobals.CreateUserFile)
     End Sub
 
+    <Fact>
+    Public Sub SpawnDeviceList_StartsDevWatchOnTheList()
+        ' DevWatch > Spawn Current Device List on a Defdir that holds DevWatchApp and its DLLs (a copy
+        ' of this folder): the DevWatchApp it starts loads the list it is handed, deletes it, and is
+        ' then ended.
+        Dim f As Form1 = MainWindow()
+        Dim dir As String = GLobals.DefDir.TrimEnd("\"c)
+        For Each fn As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            File.Copy(fn, Path.Combine(dir, Path.GetFileName(fn)))
+        Next
+        Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(DevWatchApp.DWMain.RegPath)
+        k.SetValue("DEFDir", GLobals.DefDir)
+        k.Close()
+        AddDevices(f, PC1)
+        f.MenuItem10.PerformClick()
+        f.Close()
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do While Directory.GetFiles(dir, "~tmp*").Length > 0 AndAlso Date.Now < until
+            Threading.Thread.Sleep(100)
+        Loop
+        For Each p As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
+            If File.Exists("/proc/" & p.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(dir) Then p.Kill()
+        Next
+        Assert.Empty(Directory.GetFiles(dir, "~tmp*"))
+    End Sub
+
 End Class

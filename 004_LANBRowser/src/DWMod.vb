@@ -208,7 +208,7 @@ Module DWMod
                 If MsgBox("Devwatch isn't running.  Do you want to start it?", vbYesNo) = vbYes Then
                     ' DefDir is joined with no separator, so it must end with a path separator.
                     ' Process.Start throws if the file is missing.
-                    Process.Start(DefDir & "DevWatchApp.exe")
+                    Process.Start((DefDir & "DevWatchApp.exe").Replace("\"c, IO.Path.DirectorySeparatorChar))
 
                 Else
                     Return False

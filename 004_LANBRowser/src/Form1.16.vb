@@ -725,9 +725,9 @@ Partial Public Class Form1
         Next
         strm.Close()
 
-        Dim tstart As New System.Diagnostics.ProcessStartInfo(DefDir & "DevWatchApp.exe")
+        Dim tstart As New System.Diagnostics.ProcessStartInfo((DefDir & "DevWatchApp.exe").Replace("\"c, Path.DirectorySeparatorChar))
         tstart.WindowStyle = ProcessWindowStyle.Normal
-        tstart.Arguments = tfile
+        tstart.Arguments = tfile.Replace("\"c, Path.DirectorySeparatorChar)
         Process.Start(tstart)
 
     End Sub

@@ -179,7 +179,7 @@ Partial Public Class Form1
         Try
             procInfo = New System.Diagnostics.ProcessStartInfo(Application.ExecutablePath)
             procInfo.WindowStyle = ProcessWindowStyle.Normal
-            procInfo.Arguments = "LOAD: " & tfname
+            procInfo.Arguments = "LOAD: " & tfname.Replace("\"c, IO.Path.DirectorySeparatorChar)
             System.Diagnostics.Process.Start(procInfo)
         Catch exInfo
             MsgBox("Unable to Launch LANBrowser.  " & exInfo.Message)
@@ -203,7 +203,7 @@ Partial Public Class Form1
             End If
         Next
         If File_Exists = False Then
-            System.Diagnostics.Process.Start(GLobals.DefDir & "DevWatchApp.exe")
+            System.Diagnostics.Process.Start((GLobals.DefDir & "DevWatchApp.exe").Replace("\"c, IO.Path.DirectorySeparatorChar))
         End If
 
     End Sub
