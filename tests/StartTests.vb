@@ -196,51 +196,52 @@ Public Class StartTests
         Assert.False(dev.IsInList("PC8"))
     End Sub
 
-    <Fact>
-    Public Sub Start_RefusesWithoutDefdir()
-        ' The program's start in Mono's C# shell, on a registry of its own whose settings hold no
-        ' Defdir: each window that opens is printed with its message and closed.
+    ''' <summary>
+    ''' LANBRowser's start (its main) in Mono's C# shell, in a process of its own: its registry gets
+    ''' the settings (C# statements on the settings key k), its DLLs are found in this folder
+    ''' (MONO_PATH). The first window of the type named that shows is printed (the C# expression
+    ''' show, on f) and closed; "main returned" is printed if main ends by returning.
+    ''' </summary>
+    Private Shared Function Started(ByVal settings As String, ByVal window As String, ByVal show As String) As String()
         Dim reg As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(reg)
         Dim script As String = Path.Combine(reg, "start.cs")
         File.WriteAllLines(script, {
-            "using System.Windows.Forms;",
-            "Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@""" & GLobals.AppRegParmPath & """).Close();",
-            "Application.Idle += (s, e) => { foreach (Form f in Application.OpenForms) { Console.WriteLine(f.GetType().GetField(""msgbox_text"", System.Reflection.BindingFlags.NonPublic | System.Reflection.BindingFlags.Instance)?.GetValue(f)); f.Close(); break; } };",
-            "System.Reflection.Assembly.LoadFrom(@""" & GetType(Form1).Assembly.Location & """).EntryPoint.Invoke(null, new object[] { new string[0] });",
+            "using System.Reflection; using System.Windows.Forms;",
+            "var k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@""" & GLobals.AppRegParmPath & """); " & settings & " k.Close();",
+            "var lb = Assembly.LoadFrom(@""" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LANBRowser.exe") & """);",
+            "Application.Idle += (s, e) => { foreach (Form f in Application.OpenForms) if (f.Visible && f.GetType().Name == """ & window & """) { Console.WriteLine(" & show & "); f.Close(); break; } };",
+            "object r = lb.EntryPoint.Invoke(null, new object[] { new string[0] });",
             "Console.WriteLine(""main returned"");"})
         Dim psi As New System.Diagnostics.ProcessStartInfo("csharp", "-r:System.Windows.Forms " & script)
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.EnvironmentVariables("MONO_REGISTRY_PATH") = reg
+        psi.EnvironmentVariables("MONO_PATH") = AppDomain.CurrentDomain.BaseDirectory
         Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
-        Dim output As String = p.StandardOutput.ReadToEnd()
-        Assert.True(p.WaitForExit(20000))
-        ' The message, then End: main never returns.
-        Assert.Equal("LANBrowser has not been installed correctly.  Please reinstall", output.Trim())
+        Dim ended As Boolean = p.WaitForExit(30000)
+        If Not ended Then p.Kill()
+        Assert.True(ended)
+        Return p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    <Fact>
+    Public Sub Start_RefusesWithoutDefdir()
+        ' Settings without Defdir: the message, then End (main does not return).
+        Assert.Equal({"LANBrowser has not been installed correctly.  Please reinstall"},
+                     Started("", "MessageBoxForm", "f.GetType().GetField(""msgbox_text"", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f)"))
     End Sub
 
     <Fact>
     Public Sub Start_ReadsBackTheSavedWorkgroups()
-        ' main on a Defdir written as the README writes it, holding the workgroups View > Domains saved.
+        ' Defdir written as the README writes it, holding the workgroups View > Domains saved: the main
+        ' window counts them, and Create Users' result file lies in Defdir.
         Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
         File.WriteAllLines(Path.Combine(dir, "WGR.CFG"), {"WG1", "WG2"})
-        Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
-        k.SetValue("Defdir", dir & "\")
-        k.SetValue("UpdateMethod", "0")
-        k.SetValue("AutoLoad", "0")
-        k.Close()
-        Dim status As String = Nothing
-        Dim a As New Answers(Function(f As Form) TypeOf f Is Form1 AndAlso Later(f, Sub()
-                                                                                          status = CType(f, Form1).StatusBar1.Panels(1).Text
-                                                                                          f.Close()
-                                                                                      End Sub))
-        LANBmain.main(New String() {})
-        a.Done()
-        Assert.Equal("Domains/Workgroups:0/2", status)
-        ' Create Users writes its results there, and its result window reads them back.
-        Assert.Equal(dir & "\$creuser.tmp", GLobals.CreateUserFile)
+        Assert.Equal({"Domains/Workgroups:0/2 " & dir & "\$creuser.tmp", "main returned"},
+                     Started("k.SetValue(""Defdir"", @""" & dir & "\""); k.SetValue(""UpdateMethod"", ""0""); k.SetValue(""AutoLoad"", ""0"");", "Form1",
+                             "((StatusBar)f.Controls.Find(""StatusBar1"", true)[0]).Panels[1].Text + "" "" + lb.GetType(""LANBRowser.GLobals"").GetField(""CreateUserFile"").GetValue(null)"))
     End Sub
 
     <Fact>
