@@ -1,6 +1,6 @@
 ' Tests of the LANBRowser dialogs that hold logic, opened as their callers open them: the device
-' picker of the file compare window, the permission password change of the settings window and the
-' splash that LANBmain.main waits on. Modal dialogs are answered by a Driver that acts on them from
+' picker of the file compare window and the permission password change of the settings window, read
+' back at the next start. Modal dialogs are answered by a Driver that acts on them from
 ' Application.Idle, which the dialogs' own message loops raise.
 Imports System.Collections.Generic
 Imports System.Linq
@@ -131,20 +131,6 @@ Public Class FormsTests
         Assert.Equal(2, messages.Count)
         Assert.Equal("new1", GLobals.AllowPermPWD)
         Assert.Equal("", LANBmain.NewPassword)
-    End Sub
-
-    <Fact>
-    Public Sub Splash_SetsTheFlagMainWaitsOn()
-        LANBmain.SPInitialized = False
-        Dim f As New FrmSplash
-        f.Show()
-        Dim until As Date = Date.Now.AddSeconds(10)
-        Do Until LANBmain.SPInitialized Or Date.Now > until
-            Application.DoEvents()
-            Threading.Thread.Sleep(50)
-        Loop
-        f.Close()
-        Assert.True(LANBmain.SPInitialized)
     End Sub
 
     <Fact>

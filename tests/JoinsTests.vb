@@ -38,7 +38,7 @@ Public Class JoinsTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests")
         Directory.CreateDirectory(Path.Combine(dir, "tasks"))
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
-        GLobals.DefDir = dir & "/"
+        GLobals.DefDir = dir & "\"
         GLobals.Refreshdir = GLobals.DefDir & "tmp"
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
         If GLobals.Changelog Is Nothing Then GLobals.Changelog = Path.Combine(dir, "lbchanges.log")
@@ -445,7 +445,8 @@ Public Class JoinsTests
             f.settings_file.PerformClick()
             Assert.Equal(newLog, GLobals.Systemlog)
             Assert.True(IO.File.Exists(newLog))
-            Assert.Equal(newLog, Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("SystemLog"))
+            ' Under the name the next start reads it back by (LANBmain.GetLogValues).
+            Assert.Equal(newLog, Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("Systemlog"))
         Finally
             GLobals.Systemlog = oldLog
             GLobals.SaveRegistrySettings()

@@ -1,8 +1,9 @@
 ' Tests of LANBRowser's start and its device list, through the main window's own menus: File > Save
 ' and Load, Save selected, Remove, Insert a Device (fInsertDev's AddNewDev event), View > By Subnets,
 ' Exclusions, Start Here's discovery from the include list, Run a Command on this machine, and
-' LANBmain.main refusing to start without Defdir. Dialogs are answered from
-' Application.Idle, which their own message loops raise; Mono's file dialogs through their fields.
+' LANBmain.main refusing to start without Defdir and reading back the saved workgroups. Dialogs are
+' answered from Application.Idle, which their own message loops raise; Mono's file dialogs through
+' their fields.
 Imports System.Collections.Generic
 Imports System.Linq
 Imports System.Reflection
@@ -70,7 +71,7 @@ Public Class StartTests
         Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(Path.Combine(dir, "tasks"))
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
-        GLobals.DefDir = dir & "/"
+        GLobals.DefDir = dir & "\"
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = Path.Combine(dir, "lb.log")
         Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
         k.SetValue("AutoLoad", "0")
@@ -250,26 +251,78 @@ Public Class StartTests
         f.Close()
     End Sub
 
-    <Fact>
-    Public Sub Start_RefusesWithoutDefdir()
-        ' The program as its user starts it, on a registry of its own that holds no settings.
+    ''' <summary>
+    ''' LANBRowser's start (its main) in Mono's C# shell, in a process of its own: its registry gets
+    ''' the settings (C# statements on the settings key k), its DLLs are found in this folder
+    ''' (MONO_PATH). The first window of the type named that shows is printed (the C# expression
+    ''' show, on f) and closed; "main returned" is printed if main ends by returning.
+    ''' </summary>
+    Private Shared Function Started(ByVal settings As String, ByVal window As String, ByVal show As String) As String()
         Dim reg As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(reg)
-        Dim exe As String = Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LANBRowser.exe")
-        Dim psi As New System.Diagnostics.ProcessStartInfo("mono", """" & exe & """")
+        Dim script As String = Path.Combine(reg, "start.cs")
+        File.WriteAllLines(script, {
+            "using System.Reflection; using System.Windows.Forms;",
+            "var k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@""" & GLobals.AppRegParmPath & """); " & settings & " k.Close();",
+            "var lb = Assembly.LoadFrom(@""" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LANBRowser.exe") & """);",
+            "Application.Idle += (s, e) => { foreach (Form f in Application.OpenForms) if (f.Visible && f.GetType().Name == """ & window & """) { Console.WriteLine(" & show & "); f.Close(); break; } };",
+            "object r = lb.EntryPoint.Invoke(null, new object[] { new string[0] });",
+            "Console.WriteLine(""main returned"");"})
+        Dim psi As New System.Diagnostics.ProcessStartInfo("csharp", "-r:System.Windows.Forms " & script)
         psi.UseShellExecute = False
-        psi.RedirectStandardError = True
+        psi.RedirectStandardOutput = True
         psi.EnvironmentVariables("MONO_REGISTRY_PATH") = reg
+        psi.EnvironmentVariables("MONO_PATH") = AppDomain.CurrentDomain.BaseDirectory
         Dim p As System.Diagnostics.Process = System.Diagnostics.Process.Start(psi)
-        Try
-            ' It waits on its "not installed correctly" message; nothing after the Defdir check ran
-            ' (GetLogValues would have written the log paths).
-            If p.WaitForExit(8000) Then Assert.Fail(p.StandardError.ReadToEnd())
-            Assert.False(Directory.Exists(Path.Combine(reg, "LocalMachine", "software", "melrenor", "lanbrowser")))
-        Finally
-            If Not p.HasExited Then p.Kill()
-            p.WaitForExit()
-        End Try
+        Dim ended As Boolean = p.WaitForExit(30000)
+        If Not ended Then p.Kill()
+        Assert.True(ended)
+        Return p.StandardOutput.ReadToEnd().Split({vbLf}, StringSplitOptions.RemoveEmptyEntries)
+    End Function
+
+    <Fact>
+    Public Sub Start_RefusesWithoutDefdir()
+        ' Settings without Defdir: the message, then End (main does not return).
+        Assert.Equal({"LANBrowser has not been installed correctly.  Please reinstall"},
+                     Started("", "MessageBoxForm", "f.GetType().GetField(""msgbox_text"", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f)"))
+    End Sub
+
+    <Fact>
+    Public Sub Start_ReadsBackTheSavedWorkgroups()
+        ' Defdir written as the README writes it, holding the workgroups View > Domains saved: the main
+        ' window counts them, and Create Users' result file lies in Defdir.
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "tmp"))
+        File.WriteAllLines(Path.Combine(dir, "WGR.CFG"), {"WG1", "WG2"})
+        Assert.Equal({"Domains/Workgroups:0/2 " & dir & "\$creuser.tmp", "main returned"},
+                     Started("k.SetValue(""Defdir"", @""" & dir & "\""); k.SetValue(""UpdateMethod"", ""0""); k.SetValue(""AutoLoad"", ""0"");", "Form1",
+                             "((StatusBar)f.Controls.Find(""StatusBar1"", true)[0]).Panels[1].Text + "" "" + lb.GetType(""LANBRowser.GLobals"").GetField(""CreateUserFile"").GetValue(null)"))
+    End Sub
+
+    <Fact>
+    Public Sub SpawnDeviceList_StartsDevWatchOnTheList()
+        ' DevWatch > Spawn Current Device List on a Defdir that holds DevWatchApp and its DLLs (a copy
+        ' of this folder): the DevWatchApp it starts loads the list it is handed, deletes it, and is
+        ' then ended.
+        Dim f As Form1 = MainWindow()
+        Dim dir As String = GLobals.DefDir.TrimEnd("\"c)
+        For Each fn As String In Directory.GetFiles(AppDomain.CurrentDomain.BaseDirectory)
+            File.Copy(fn, Path.Combine(dir, Path.GetFileName(fn)))
+        Next
+        Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(DevWatchApp.DWMain.RegPath)
+        k.SetValue("DEFDir", GLobals.DefDir)
+        k.Close()
+        AddDevices(f, PC1)
+        f.MenuItem10.PerformClick()
+        f.Close()
+        Dim until As Date = Date.Now.AddSeconds(20)
+        Do While Directory.GetFiles(dir, "~tmp*").Length > 0 AndAlso Date.Now < until
+            Threading.Thread.Sleep(100)
+        Loop
+        For Each p As System.Diagnostics.Process In System.Diagnostics.Process.GetProcesses()
+            If File.Exists("/proc/" & p.Id & "/cmdline") AndAlso File.ReadAllText("/proc/" & p.Id & "/cmdline").Contains(dir) Then p.Kill()
+        Next
+        Assert.Empty(Directory.GetFiles(dir, "~tmp*"))
     End Sub
 
     <Fact>
