@@ -405,8 +405,9 @@ Public Class AppTests
     Public Sub MyTools_AddedToolIsSavedAndRunsForTheSelectedEntry()
         Dim d As String = NewDir()
         Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"))
-        Dim tool As String = d & "lister"
-        File.WriteAllText(tool, "#!/bin/sh" & vbLf & "echo ""$@"" > " & d & "out.txt" & vbLf)
+        ' A command line as a user types it here: the tool's path with /.
+        Dim tool As String = d.Replace("\", "/") & "lister"
+        File.WriteAllText(tool, "#!/bin/sh" & vbLf & "echo ""$@"" > " & d.Replace("\", "/") & "out.txt" & vbLf)
         Process.Start("chmod", "+x " & tool).WaitForExit()
         Dim tools As New frmMyTools
         Dim t As New System.Windows.Forms.Timer()

@@ -233,7 +233,7 @@ Public Class StartTests
         Dim f As Form1 = MainWindow()
         AddDevices(f, {"localhost", "Workstation", "WG", "-", "127.0.0.1", "-"})
         f.ListView1.Items(0).Selected = True
-        Dim made As String = GLobals.DefDir & "ran"
+        Dim made As String = GLobals.DefDir.Replace("\", "/") & "ran"
         Dim a As New Answers(Function(d As Form) d.Text = "Run a Command" AndAlso Later(d, Sub()
                                                                                              d.Controls.OfType(Of TextBox)().Single().Text = "touch " & made
                                                                                              d.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
