@@ -252,23 +252,16 @@ Public Class StartTests
     End Sub
 
     ''' <summary>
-    ''' LANBRowser's start (its main) in Mono's C# shell, in a process of its own: its registry gets
-    ''' the settings (C# statements on the settings key k), its DLLs are found in this folder
-    ''' (MONO_PATH). The first window of the type named that shows is printed (the C# expression
-    ''' show, on f) and closed; "main returned" is printed if main ends by returning.
+    ''' LANBRowser's start (its main) in StartHost, a process of its own: its registry gets the
+    ''' settings (name=value), its DLLs are found in this folder (MONO_PATH). What StartHost prints of
+    ''' the first window of the type named that shows (show: msgbox, status or lastrun) comes back,
+    ''' and "main returned" if main ends by returning. Mono splits the command line as a shell does:
+    ''' in single quotes a \ is kept.
     ''' </summary>
-    Private Shared Function Started(ByVal settings As String, ByVal window As String, ByVal show As String) As String()
+    Private Shared Function Started(ByVal window As String, ByVal show As String, ByVal ParamArray settings() As String) As String()
         Dim reg As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(reg)
-        Dim script As String = Path.Combine(reg, "start.cs")
-        File.WriteAllLines(script, {
-            "using System.Reflection; using System.Windows.Forms;",
-            "var k = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(@""" & GLobals.AppRegParmPath & """); " & settings & " k.Close();",
-            "var lb = Assembly.LoadFrom(@""" & Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "LANBRowser.exe") & """);",
-            "Application.Idle += (s, e) => { foreach (Form f in Application.OpenForms) if (f.Visible && f.GetType().Name == """ & window & """) { Console.WriteLine(" & show & "); f.Close(); break; } };",
-            "object r = lb.EntryPoint.Invoke(null, new object[] { new string[0] });",
-            "Console.WriteLine(""main returned"");"})
-        Dim psi As New System.Diagnostics.ProcessStartInfo("csharp", "-r:System.Windows.Forms " & script)
+        Dim psi As New System.Diagnostics.ProcessStartInfo("mono", String.Join(" ", {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "StartHost.exe"), window, show}.Concat(settings).Select(Function(a) "'" & a & "'")))
         psi.UseShellExecute = False
         psi.RedirectStandardOutput = True
         psi.EnvironmentVariables("MONO_REGISTRY_PATH") = reg
@@ -284,7 +277,7 @@ Public Class StartTests
     Public Sub Start_RefusesWithoutDefdir()
         ' Settings without Defdir: the message, then End (main does not return).
         Assert.Equal({"LANBrowser has not been installed correctly.  Please reinstall"},
-                     Started("", "MessageBoxForm", "f.GetType().GetField(""msgbox_text"", BindingFlags.NonPublic | BindingFlags.Instance).GetValue(f)"))
+                     Started("MessageBoxForm", "msgbox"))
     End Sub
 
     <Fact>
@@ -295,8 +288,7 @@ Public Class StartTests
         Directory.CreateDirectory(Path.Combine(dir, "tmp"))
         File.WriteAllLines(Path.Combine(dir, "WGR.CFG"), {"WG1", "WG2"})
         Assert.Equal({"Domains/Workgroups:0/2 " & dir & "\$creuser.tmp", "main returned"},
-                     Started("k.SetValue(""Defdir"", @""" & dir & "\""); k.SetValue(""UpdateMethod"", ""0""); k.SetValue(""AutoLoad"", ""0"");", "Form1",
-                             "((StatusBar)f.Controls.Find(""StatusBar1"", true)[0]).Panels[1].Text + "" "" + lb.GetType(""LANBRowser.GLobals"").GetField(""CreateUserFile"").GetValue(null)"))
+                     Started("Form1", "status", "Defdir=" & dir & "\", "UpdateMethod=0", "AutoLoad=0"))
     End Sub
 
     <Fact>
