@@ -291,6 +291,55 @@ Public Class StartTests
                      Started("Form1", "status", "Defdir=" & dir & "\", "UpdateMethod=0", "AutoLoad=0"))
     End Sub
 
+    ''' <summary>
+    ''' An updater in folder dir named name: a shell script that makes the file it returns.
+    ''' </summary>
+    Private Shared Function Updater(ByVal dir As String, ByVal name As String) As String
+        Dim made As String = Path.Combine(dir, name & ".ran")
+        File.WriteAllText(Path.Combine(dir, name), "#!/bin/sh" & vbLf & "touch " & made & vbLf)
+        System.Diagnostics.Process.Start("chmod", "+x " & Path.Combine(dir, name)).WaitForExit()
+        Return made
+    End Function
+
+    Private Shared Function Ran(ByVal made As String) As Boolean
+        Dim until As Date = Date.Now.AddSeconds(10)
+        Do Until File.Exists(made) Or Date.Now > until
+            Threading.Thread.Sleep(100)
+        Loop
+        Return File.Exists(made)
+    End Function
+
+    <Fact>
+    Public Sub Start_RunsTheWeeklyUpdateCheck()
+        ' UpdateMethod 1 and no check run recorded yet: main starts Defdir's updatecheck.exe and
+        ' records the run.
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "starttests", Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(Path.Combine(dir, "tmp"))
+        Dim made As String = Updater(dir, "updatecheck.exe")
+        Dim shown As String() = Started("Form1", "lastrun", "Defdir=" & dir & "\", "UpdateMethod=1", "AutoLoad=0")
+        Assert.True(Ran(made))
+        Assert.Equal("main returned", shown(1))
+        Assert.InRange(Date.Now - Date.Parse(shown(0)), TimeSpan.Zero, TimeSpan.FromMinutes(1))
+    End Sub
+
+    <Fact>
+    Public Sub CheckForUpdates_StartsTheUpdater()
+        ' Help > Check for Updates, not licensed: only the check is offered, and it starts Defdir's
+        ' softupdate20.exe.
+        Dim f As Form1 = MainWindow()
+        Dim made As String = Updater(GLobals.DefDir.TrimEnd("\"c), "softupdate20.exe")
+        Dim offered As String() = Nothing
+        Dim a As New Answers(Function(d As Form) TypeOf d Is frmchkUpdates AndAlso Later(d, Sub()
+                                                                                              offered = CType(d, frmchkUpdates).ComboBox1.Items.Cast(Of String)().ToArray()
+                                                                                              CType(d, frmchkUpdates).Button1.PerformClick()
+                                                                                          End Sub))
+        f.checkupdates_help.PerformClick()
+        a.Done()
+        f.Close()
+        Assert.Equal({"Check for updates"}, offered)
+        Assert.True(Ran(made))
+    End Sub
+
     <Fact>
     Public Sub SpawnDeviceList_StartsDevWatchOnTheList()
         ' DevWatch > Spawn Current Device List on a Defdir that holds DevWatchApp and its DLLs (a copy
