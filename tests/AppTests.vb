@@ -306,6 +306,22 @@ Public Class AppTests
     End Sub
 
     <Fact>
+    Public Sub RunSelected_AsAnotherUser_TriesEachEntryThoughTheLogonFails()
+        Dim d As String = NewDir()
+        Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", "18918"), Entry("127.0.0.1", "PORTSCANTCP", "18919"))
+        DWMain.UseImpersonation = True
+        Try
+            SelectRows(f, 0, 1)
+            Click(f, "runselectedEntries_devices")
+            ' Here LogonUser (advapi32) fails: each entry's row says so, the second as well.
+            Assert.All(f.ListView1.Items.Cast(Of ListViewItem), Sub(i) Assert.StartsWith("Error: Error Occured in ImpersonateUser()", i.SubItems(2).Text))
+        Finally
+            DWMain.UseImpersonation = False
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub StartTimerCommand_MakesTheTimerCheckAnEntryWhenItsIntervalRunsOut()
         Dim d As String = NewDir()
         Dim f As Form1 = OpenConsole(d, Entry("127.0.0.1", "PORTSCANTCP", "18914", interval:="000001"))

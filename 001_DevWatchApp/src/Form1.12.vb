@@ -14,9 +14,10 @@ Partial Public Class Form1
     Private Sub CheckItem(ByVal row As Integer)
         Dim idx As Integer = Val(ListView1.Items(row).Tag)
         Dim dw As DWGMod.DWEntries = DWMain.Entries(idx)
+        Dim Impersonated As Boolean = False
         Try
             ' Remote checks run in the security context of the settings when one is set.
-            ImpersonAte()
+            Impersonated = ImpersonAte()
             Select Case dw.service.ToUpper
                 Case "PING"
                     PingF = New DBIcmpS
@@ -109,7 +110,7 @@ Partial Public Class Form1
             ListView1.Items(row).ImageIndex = AlertIcon()
             Zaddtolog("Error checking " & dw.node & " " & dw.service & ": " & ex.Message)
         Finally
-            UnImpersonate()
+            If Impersonated Then UnImpersonate()
         End Try
     End Sub
 
