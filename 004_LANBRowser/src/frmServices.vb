@@ -651,13 +651,15 @@ Public Class frmServices
                         xComp.Refresh()
                     End If
                     ' The dependents are listed in the reverse of their start order, so from the end.
-                    If ok AndAlso StopIt AndAlso StartIt AndAlso Not GetDepsT(xComp) Is Nothing Then
+                    If ok AndAlso StopIt AndAlso StartIt Then
                         Dim dps As ServiceProcess.ServiceController() = GetDepsT(xComp)
-                        For inx As Integer = dps.Length - 1 To 0 Step -1
-                            ok = StartServ(dps(inx))
-                            If Not ok Then Exit For
-                            UpdateStatus(dps(inx).DisplayName, "Started")
-                        Next
+                        If Not dps Is Nothing Then
+                            For inx As Integer = dps.Length - 1 To 0 Step -1
+                                ok = StartServ(dps(inx))
+                                If Not ok Then Exit For
+                                UpdateStatus(dps(inx).DisplayName, "Started")
+                            Next
+                        End If
                     End If
                     UpdateServiceStatus(xComp, SelIndex)
                     SetServiceButtons(xComp.DisplayName, SelIndex)
