@@ -19,7 +19,7 @@ Friend Class DWDeviceList
     ''' </summary>
     Public Sub SaveAs(ByVal Filename As String)
         Dim TextLine As String = ""
-        Dim sw As StreamWriter
+        Dim sw As StreamWriter = Nothing
         Dim append As Boolean
         Dim i As Integer
         Dim ActiveFlag As String, file As String
@@ -63,12 +63,14 @@ Friend Class DWDeviceList
             sw.Close()
         Catch ex As Exception
             MsgBox("Save as failed:" & ex.Message)
+        Finally
+            If sw IsNot Nothing Then sw.Close()
         End Try
     End Sub
 
     Public Sub SaveEntries()
         Dim TextLine As String = ""
-        Dim sw As StreamWriter
+        Dim sw As StreamWriter = Nothing
         Dim append As Boolean
         Dim i As Integer
         Dim ActiveFlag As String
@@ -113,6 +115,8 @@ Friend Class DWDeviceList
             sw.Close()
         Catch ex As Exception
             MsgBox("SaveEntries:" & ex.Message)
+        Finally
+            If sw IsNot Nothing Then sw.Close()
         End Try
     End Sub
 
@@ -123,13 +127,14 @@ Friend Class DWDeviceList
     Public Function LoadEntryList(ByVal Filename As String, ByRef EntryArray() As DWEntries) As String
         Dim FilePath As String
         Dim Entry As DWEntries
+        Dim sr As StreamReader = Nothing
         Try
             FilePath = Filename
             If Not File.Exists(FilePath) Then
                 LoadEntryList = "LoadEntries:" & FilePath & " does not exist"
                 Exit Function
             End If
-            Dim sr As New StreamReader(FilePath)
+            sr = New StreamReader(FilePath)
             Dim files As New FileInfo(FilePath)
             If files.Length = 0 Then
                 LoadEntryList = "LoadEntries:" & FilePath & " is empty"
@@ -194,19 +199,22 @@ Friend Class DWDeviceList
             LoadEntryList = "Ok"
         Catch ex As Exception
             LoadEntryList = "Load List: Error:" & ex.Message
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
     End Function
 
     Public Sub LoadFile(ByVal filename As String, Optional ByVal initializing As Boolean = True)
         Dim Entry As DWEntries
         Dim FilePath As String
+        Dim sr As StreamReader = Nothing
         Try
             FilePath = filename
             If Not File.Exists(FilePath) Then
                 Zaddtolog("LoadEntries:" & FilePath & " does not exist")
                 Exit Sub
             End If
-            Dim sr As New StreamReader(FilePath)
+            sr = New StreamReader(FilePath)
             ' CurrentDefault and CurrentActive are set before the empty check, so an empty file
             ' still becomes the current one.
             If initializing Then
@@ -270,6 +278,8 @@ Friend Class DWDeviceList
             sr.Close()
         Catch ex As Exception
             MsgBox("LoadFile: Error:" & ex.Message)
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
 
     End Sub
@@ -280,13 +290,14 @@ Friend Class DWDeviceList
     Public Sub LoadEntries(Optional ByVal Initializing As Boolean = False)
         Dim Entry As DWEntries
         Dim FilePath As String
+        Dim sr As StreamReader = Nothing
         Try
             FilePath = DWMain.DEFDir & "DWMain.ini"
             If Not File.Exists(FilePath) Then
                 Zaddtolog("LoadEntries:" & FilePath & " does not exist")
                 Exit Sub
             End If
-            Dim sr As New StreamReader(FilePath)
+            sr = New StreamReader(FilePath)
             If Initializing Then
                 DWMain.CurrentDefault = FilePath
                 DWMain.CurrentActive = FilePath
@@ -345,6 +356,8 @@ Friend Class DWDeviceList
             sr.Close()
         Catch ex As Exception
             MsgBox("LoadEntries: Error:" & ex.Message)
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
 
     End Sub
