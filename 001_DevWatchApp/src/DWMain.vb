@@ -193,16 +193,17 @@ Module DWMain
             regkey.SetValue("mPassword", MailStuff._mPassword)
             regkey.Close()
         Catch ex As Exception
-
+            Zaddtolog("Error saving mail settings: " & ex.Message)
+            MsgBox("Error: " & ex.Message & ".  The mail settings could not be saved.")
         End Try
 
     End Sub
     Public Sub SaveRegSettings()
         Dim regkey As RegistryKey
 
-        regkey = Registry.LocalMachine.OpenSubKey(RegPath, True)
-
         Try
+            regkey = Registry.LocalMachine.OpenSubKey(RegPath, True)
+
             regkey.SetValue("DefaultLoadFile", CurrentDefault)
             regkey.SetValue("DefaultTTL", Default_ttl)
             regkey.SetValue("DefaultTout", Default_tout)
@@ -234,7 +235,8 @@ Module DWMain
 
             regkey.Close()
         Catch ex As Exception
-
+            Zaddtolog("Error saving settings: " & ex.Message)
+            MsgBox("Error: " & ex.Message & ".  The settings could not be saved.")
         End Try
 
     End Sub
@@ -350,7 +352,11 @@ Module DWMain
                     s = serv.ServiceName.ToUpper()
                     If s = ServiceName.ToUpper() Then
                         serv.Start()
-                        serv.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running)
+                        Try
+                            serv.WaitForStatus(ServiceProcess.ServiceControllerStatus.Running, TimeSpan.FromSeconds(20))
+                        Catch ex As System.ServiceProcess.TimeoutException
+                            Zaddtolog("Unable to start the DEVWatch Service")
+                        End Try
                         Exit Sub
                     End If
                 Next
