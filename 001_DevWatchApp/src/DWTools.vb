@@ -30,7 +30,7 @@ Public Class frmMyTools
             Dim MyTool As System.Windows.Forms.ListViewItem
             Dim row As String()
 
-            Dim MyReader As New StreamReader(strFilename)
+            Using MyReader As New StreamReader(strFilename)
             Dim itemexe As String              'the program to execute
             Dim itemname As String             'the name of the item
             Dim sectionbreak As Integer
@@ -69,6 +69,7 @@ Public Class frmMyTools
                 MyLine = MyReader.ReadLine
             Loop
             MyReader.Close()
+            End Using
         Catch ex As Exception
             MsgBox("An error occurred reading DWTools.ini.  " & ex.Message)
             Zaddtolog("An error occurred reading DWTools.ini.  " & ex.Message)
