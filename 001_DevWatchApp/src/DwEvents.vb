@@ -35,6 +35,8 @@ Public Class DwEvents
                 ImageIndex = 7
             ElseIf sstat = "WARNING" Then
                 ImageIndex = 8
+            Else
+                ImageIndex = -1
             End If
             lvItem.ImageIndex = ImageIndex
             lvItem.StateImageIndex = ImageIndex
