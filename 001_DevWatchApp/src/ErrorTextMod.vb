@@ -11,7 +11,7 @@ Module ErrorTextMod
         Dim response As Integer
         Dim tmpstr As String
         Try
-            If IsNothing(vlmessageid) Then
+            If vlmessageid = 0 Then
                 vlmessageid = GetLastError()
             End If
 
