@@ -144,6 +144,7 @@ Partial Public Class Form1
         Dim i, ctr As Integer
         Dim si() As Integer
         Dim IDX As Integer
+        Dim tagIdx As Integer
         If ListView1.Items.Count = 0 Then Exit Sub
         'First we'll dimension an array of selected items in selectedlist
         ctr = 0
@@ -167,10 +168,11 @@ Partial Public Class Form1
         ' Rows are removed from the highest selected index down, so each removal leaves the
         ' lower indices still waiting to be removed unchanged.
         For i = si.Length - 1 To 0 Step -1
-            For j As Integer = 1 To ListView1.Items.Count - 1
+            tagIdx = Val(ListView1.Items(si(i)).Tag)
+            For j As Integer = 0 To ListView1.Items.Count - 1
                 ' Before an entry is removed, tags pointing above it are lowered by one. They
                 ' then still match the compacted Entries array.
-                If ListView1.Items(j).Tag > si(i) Then
+                If ListView1.Items(j).Tag > tagIdx Then
                     ListView1.Items(j).Tag = ListView1.Items(j).Tag - 1
                     ' An "ARRAYINDEX" column, when present, mirrors the tag and is kept equal
                     ' to it.
@@ -180,7 +182,7 @@ Partial Public Class Form1
                     End If
                 End If
             Next
-            RemoveEntry(si(i))
+            RemoveEntry(tagIdx)
             ListView1.Items.RemoveAt(si(i))
         Next
         ' Intimer is released only if it was taken here. Otherwise it is left for the timer to
