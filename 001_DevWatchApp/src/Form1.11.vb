@@ -155,10 +155,10 @@ Partial Public Class Form1
     End Sub
 
     Private Sub new_file_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles new_file.Click
-        If ListBox1.Items.Count > 0 Then
+        If ListView1.Items.Count > 0 Then
             Dim t As MsgBoxResult
             t = MsgBox("Your about to clear all entries.  Are you sure?", MsgBoxStyle.YesNoCancel)
-            ' No and Cancel both leave the entries in place. The prompt appears only when ListBox1
+            ' No and Cancel both leave the entries in place. The prompt appears only when ListView1
             ' has items.
             If t <> MsgBoxResult.Yes Then Exit Sub
         End If
@@ -261,6 +261,7 @@ Partial Public Class Form1
             Loop
             tempData.Close()
         Catch e
+            If Not tempData Is Nothing Then tempData.Close()
             MsgBox("An error occurred reading DWTools.ini.  " & e.Message)
             DWGMod.Zaddtolog("An error occurred reading DWTools.ini.  " & e.Message)
         End Try
@@ -651,13 +652,14 @@ Partial Public Class Form1
             topMargin += lineFeed
             linesPrinted = topMargin + lineFeed
         Loop Until linesPrinted > e.MarginBounds.Bottom Or doc.offset > doc.text.GetUpperBound(0)
-        If doc.offset < doc.text.GetUpperBound(0) Then
+        If doc.offset <= doc.text.GetUpperBound(0) Then
             e.HasMorePages = True
         Else
             e.HasMorePages = False
-            ' Setting offset back to 0 after the last page makes a later print or preview of the
-            ' same document start again at the first line.
+            ' Setting offset and Pagenumber back to 0 after the last page makes a later print or
+            ' preview of the same document start again at the first line and first page.
             doc.offset = 0
+            doc.Pagenumber = 0
         End If
 
     End Sub
