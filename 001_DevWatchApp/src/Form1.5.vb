@@ -135,8 +135,8 @@ Partial Public Class Form1
         Catch ex As Exception
         End Try
         Try
-            If fa Is Nothing = False And fa.IsDisposed = False Then
-                fa.lvAlerts.Items(indx) = li
+            If fa Is Nothing = False And fa.IsDisposed = False And fa.Created Then
+                fa.lvAlerts.Items(indx) = CType(li.Clone(), ListViewItem)
             End If
         Catch ex As Exception
         End Try
@@ -159,8 +159,8 @@ Partial Public Class Form1
         Catch ex As Exception
         End Try
         Try
-            If fa Is Nothing = False And fa.IsDisposed = False Then
-                fa.lvAlerts.Items.Add(li)
+            If fa Is Nothing = False And fa.IsDisposed = False And fa.Created Then
+                fa.lvAlerts.Items.Add(CType(li.Clone(), ListViewItem))
             End If
         Catch ex As Exception
         End Try
