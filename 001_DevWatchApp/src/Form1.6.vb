@@ -135,8 +135,8 @@ Partial Public Class Form1
             If Val(ListView1.Items(x).Tag) = Index Then
                 If IsRunning Then
                     ListView1.Items(x).SubItems(2).Text = "Ok"
-                    ' The icon is left as it was on success, and False is passed where proc's
-                    ' handler passes True.
+                    ListView1.Items(x).ImageIndex = NormalIcon()
+                    ' False is passed where proc's handler passes True.
                     ProcessEntrySuccess(ListView1.Items(x).Tag, dw, False)
                 Else
                     ListView1.Items(x).SubItems(2).Text = "Not Running"
