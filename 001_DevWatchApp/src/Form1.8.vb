@@ -32,7 +32,7 @@ Partial Public Class Form1
                 Dim ndx As Integer = GetALertIndex(itms)
                 Dim cur As Boolean = DWE.CurrentlyAlerted
                 If cur Then
-                    ListView1.Items(LVIND).ImageIndex = NormalIcon()
+                    If isvisible Then ListView1.Items(LVIND).ImageIndex = NormalIcon()
                 Else
                     cur = DWE.CurrentlyAlerted
                 End If
@@ -52,18 +52,14 @@ Partial Public Class Form1
                         okl.SendMessage("", DWE.SendMsgTo, DWE.node & " is now responding to ping")
                     End If
                     If DWE.mailuser.Length > 1 Then
-                        ' The mail fields are set on the EmailSend type itself, not on emSend. All
-                        ' of them must be assigned before the thread starts reading them.
+                        ' The mail fields are set on the EmailSend type itself, not on emSend. They
+                        ' are assigned on the mail thread under a lock, together with the send.
                         emSend = New EmailSend
-                        EmailSend.emailbody = Date.Now.ToString & " " & DWE.node & " is now responding to ping"
-                        EmailSend.emailfrom = MailStuff._mEmailAccount
-                        EmailSend.emailsubj = Date.Now.ToString & " " & DWE.node & " is now responding to ping"
-                        EmailSend.emailto = DWE.mailuser
-                        EmailSend.SMTPServer = MailStuff._mMailServer
+                        Dim mailParts() As String = New String() {Date.Now.ToString & " " & DWE.node & " is now responding to ping", MailStuff._mEmailAccount, Date.Now.ToString & " " & DWE.node & " is now responding to ping", DWE.mailuser, MailStuff._mMailServer}
                         ' SMTP delivery runs on its own thread, so this handler returns without
                         ' waiting for the mail server.
-                        Dim se As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                        se.Start()
+                        Dim se As New Threading.Thread(AddressOf SendMailSerialized)
+                        se.Start(mailParts)
                         Zaddtolog("Sending email notification to " & DWE.mailuser & " for node " & DWE.node)
                     End If
                     ' Clearing the flag here makes the next success skip the notice block.
@@ -148,6 +144,18 @@ Partial Public Class Form1
                     End If
                 End If
         End Select
+    End Sub
+    Private Shared ReadOnly mailFieldsLock As New Object
+    Private Sub SendMailSerialized(ByVal state As Object)
+        Dim p() As String = CType(state, String())
+        SyncLock mailFieldsLock
+            EmailSend.emailbody = p(0)
+            EmailSend.emailfrom = p(1)
+            EmailSend.emailsubj = p(2)
+            EmailSend.emailto = p(3)
+            EmailSend.SMTPServer = p(4)
+            EmailSend.SendStuff()
+        End SyncLock
     End Sub
     Private Sub pingf2_PingResp(ByVal s As String, ByVal MyNumber As Integer, ByVal dw As DWGMod.DWEntries) Handles PingF2.PingResp
         Dim VTimeB As Integer = MyNumber
