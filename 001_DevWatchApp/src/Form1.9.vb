@@ -296,8 +296,10 @@ Partial Public Class Form1
             End If
             p = InStr(p + 1, line, vbTab)
             line = Mid(line, p + 1, line.Length)
-            ModEntry(line, Val(X(1)))
-            Listener.SendData("MODENTRY: Ok" + Chr(27))
+            Dim r As String = ModEntry(line, Val(X(1)))
+            If r Is Nothing Then r = "MODENTRY: Invalid record"
+            If r = "MODENTRY:Ok" Then r = "MODENTRY: Ok"
+            Listener.SendData(r + Chr(27))
         ElseIf cmd = "GETENTRYSTATUS:" Then
             Dim index As Integer = Val(X(1))
             Dim line As String = EntryToString(index)
@@ -358,7 +360,7 @@ Partial Public Class Form1
                 Next
                 c.Close()
             Catch ex As Exception
-                Listener.SendData("ERROR: sending Events " + ex.Message)
+                Listener.SendData("ERROR: sending Events " + ex.Message + Chr(27))
                 Exit Sub
             End Try
 
@@ -380,6 +382,7 @@ Partial Public Class Form1
             Catch ex As Exception
                 Listener.SendData("ERROR: sending alarms " + ex.Message + Chr(27))
                 Zaddtolog("ERROR: sending alarms " + ex.Message)
+                Exit Sub
             End Try
 
             Listener.SendData("SENDALARMS: " + fname + Chr(27))
@@ -402,6 +405,7 @@ Partial Public Class Form1
                 c.Close()
                 Listener.SendData("REQUESTENTRIES:" + fname + Chr(27))
             Catch ex As Exception
+                If Not c Is Nothing Then c.Close()
                 Listener.SendData("ERROR: sending entries " + ex.Message + Chr(27))
             End Try
 
