@@ -58,6 +58,7 @@ Public Class frmAlerts
     Private Sub ClearallAlerts()
         lvAlerts.Items.Clear()
         mainFrm.lvAlerts.Items.Clear()
+        ShowStatus()
     End Sub
 
     Private Sub MenuItem5_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem5.Click
@@ -168,10 +169,11 @@ Public Class frmAlerts
                     lvAlerts.Items(i).SubItems(3).Text & "," & lvAlerts.Items(i).SubItems(4).Text
                     strm.WriteLine(j)
                 Next
-                strm.Close()
 
             Catch ex As Exception
                 MsgBox("Error saving file " & ex.Message)
+            Finally
+                strm.Close()
             End Try
 
         End If
