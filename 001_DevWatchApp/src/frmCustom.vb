@@ -13,7 +13,7 @@ Public Class frmCustom
         Dim sch2() As String
         Dim li As ListViewItem
         Dim ss As String
-        Dim VC As System.IO.StreamReader
+        Dim VC As System.IO.StreamReader = Nothing
 
         Try
             ListView1.Items.Clear()
@@ -25,6 +25,10 @@ Public Class frmCustom
                 ' Only the first line of each file is read, and its tab-separated fields fill the
                 ' row.
                 ss = VC.ReadLine()
+                If ss Is Nothing Then
+                    VC.Close()
+                    Continue For
+                End If
                 'name,cmd,out,(listcounter & ">"),inpString & vbTab & inpeq & vbTab & AlertText & vbTab & MsgTo & vbTab & EMailto
 
                 sch = ss.Split(vbTab)
@@ -62,6 +66,10 @@ Public Class frmCustom
             Next
         Catch ex As Exception
             MsgBox("Error opening custom files " & ex.Message)
+        Finally
+            If VC IsNot Nothing Then
+                VC.Close()
+            End If
         End Try
 
     End Sub
