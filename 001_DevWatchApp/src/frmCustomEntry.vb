@@ -91,11 +91,15 @@ Public Class frmCustomEntry
         'Save it to the disk.
         Dim fn As String = DWMain.DEFDir & tbname.Text & ".cus"
         Try
-            Dim fs As New System.IO.StreamWriter(fn)
-            fs.WriteLine(l)
-            fs.Close()
+            Using fs As New System.IO.StreamWriter(fn)
+                fs.WriteLine(l)
+            End Using
+            If editing AndAlso String.Compare(DWMain.DEFDir & EditName, fn, True) <> 0 Then
+                System.IO.File.Delete(DWMain.DEFDir & EditName)
+            End If
         Catch ex As Exception
             MsgBox("Error saving file " & fn & ".  Make sure the characters are valid.  Error returned was " & ex.Message)
+            Exit Sub
         End Try
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
