@@ -222,10 +222,10 @@ Partial Class frmEntryAdd
                     Me.tbParm1.Visible = True
                 Case "PROCESSMONITOR"
                     Me.cbParm1.Visible = True
-                    Me.cbParm1.Text = DWGMod.EditEntry.param1
                     ' From here on the box also accepts typed process names that are not in the
                     ' list.
                     Me.cbParm1.DropDownStyle = ComboBoxStyle.DropDown
+                    Me.cbParm1.Text = DWGMod.EditEntry.param1
                 Case "SERVICEMONITOR"
                     Me.cbParm1.Visible = True
                     Me.cbParm1.Text = DWGMod.EditEntry.param1
