@@ -282,6 +282,10 @@ Class Connections
                     duziel = duziel + Len(zgSesInfo2)
                 Next
             End If
+            If zgPtr > 0 Then
+                result = NetAPIBufferFree(zgPtr)
+                zgPtr = 0
+            End If
             'Repeat is only at buffer overflow
             If ret_code = ERROR_MORE_DATA Then Error_Renamed = False
 
