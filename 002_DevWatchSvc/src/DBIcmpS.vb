@@ -328,6 +328,7 @@ Friend Class DBIcmpS
                 If ipaddy.Length = 0 Then
                     Zaddtolog("Unable to resolve host " & hostname)
                     RaiseEvent PingResp("Unable to resolve host " & hostname, MyNumber, DWE)
+                    Exit Sub
                 End If
             End If
         End If
@@ -387,6 +388,7 @@ Friend Class DBIcmpS
                 If ipaddy.Length = 0 Then
                     Zaddtolog("Unable to resolve host " & hostname)
                     RaiseEvent PingResp("Unable to resolve host " & hostname, MyNumber, DWE)
+                    Exit Sub
                 End If
             End If
         End If
@@ -443,7 +445,7 @@ Friend Class DBIcmpS
 
     ''' <summary>
     ''' Sends echoes with TTL 1 to 30, raising TraceRoute for each hop. It stops once a reply
-    ''' contains the target address, so DevName must be dotted IPv4 text.
+    ''' comes from the target address, so DevName must be dotted IPv4 text.
     ''' </summary>
     Public ReadOnly Property TraceRT(ByVal DevName As String, ByVal dttl As Short) As String
         Get
@@ -479,7 +481,7 @@ Friend Class DBIcmpS
                 st = vbicmpsendecho2(ipaddy, i, 8, d)
 
                 RaiseEvent TraceRoute(st)
-                If InStr(st, ipaddy) > 0 Then
+                If InStr(st, "from " & ipaddy & " ") > 0 Then
                     Exit For
                 End If
 
@@ -550,6 +552,7 @@ Friend Class DBIcmpS
         If handle.Equals(IntPtr.Zero) Then
             ip = "ICMP Error, unable to open handle!"
         Else
+            Try
 
             addr2 = convert(paddress)
             tip = addr2
@@ -594,11 +597,13 @@ Friend Class DBIcmpS
 
             End If
 
+            Finally
             ' A close failure replaces the reply text.
             bret = IcmpCloseHandle2(handle)
             If bret = False Then
                 ip = "Error closing ICMP handle."
             End If
+            End Try
 
         End If
         vbicmpsendecho2 = ip
@@ -708,6 +713,7 @@ Friend Class DBIcmpS
         hostname = Space(255)
         lError = gethostname(hostname, 255)
         If lError <> 0 Then
+            xWSAStartup = CType(WSACleanup(), Short)
             Return ""
         End If
 
@@ -739,10 +745,15 @@ Friend Class DBIcmpS
         ' pointer, and 0 means failure.
         lError = gethostbyaddr(x2, 4, 2)
         If lError = 0 Then
+            zret = CType(WSACleanup(), Short)
             Return ("Error")
         ElseIf lError = -1 Then
+            zret = CType(WSACleanup(), Short)
             Return ("Error: Windows Sockets error" & x_wsaerrno)
         End If
+        Dim hent As HOSTENTx = CType(Marshal.PtrToStructure(New IntPtr(lError), GetType(HOSTENTx)), HOSTENTx)
+        ' bvar(0) is a placeholder, as the loop below starts at index 1.
+        bvar = System.Text.Encoding.Default.GetBytes(" " & Marshal.PtrToStringAnsi(New IntPtr(hent.tName)))
         hostname = ""
         For x1 = 1 To CType(UBound(bvar), Short)
             hostname = hostname & Chr(bvar(x1))
