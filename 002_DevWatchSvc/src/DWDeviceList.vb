@@ -17,7 +17,7 @@ Friend Class DWDeviceList
                 LoadEntryList = "LoadEntries:" & FN & " does not exist"
                 Exit Function
             End If
-            Dim sr As New System.IO.StreamReader(FN)
+            Using sr As New System.IO.StreamReader(FN)
             Dim fi As New System.IO.FileInfo(FN)
             If fi.Length = 0 Then
                 LoadEntryList = "LoadEntries:" & FN & " is empty"
@@ -106,6 +106,7 @@ Friend Class DWDeviceList
             End While
             sr.Close()
             LoadEntryList = "Ok"
+            End Using
         Catch ex As Exception
             LoadEntryList = "Load List: Error:" & ex.Message
         End Try
@@ -119,7 +120,7 @@ Friend Class DWDeviceList
             Dim FN As String
             FN = DWGMod.DEFDir & "DWMain.ini"
             Dim app As Boolean = False
-            Dim sw As New System.IO.StreamWriter(FN, app)
+            Using sw As New System.IO.StreamWriter(FN, app)
             If Not System.IO.File.Exists(FN) Then
                 DWGMod.Zaddtolog("SaveEntries:" & FN & " does not exist")
                 Exit Sub
@@ -173,6 +174,7 @@ Friend Class DWDeviceList
                 S = ""
             Next
             sw.Close()
+            End Using
         Catch ex As Exception
             DWGMod.Zaddtolog("SaveEntries:" & ex.Message) 'Debug
         End Try
@@ -190,7 +192,7 @@ Friend Class DWDeviceList
                 DWGMod.Zaddtolog("LoadEntries:" & FN & " does not exist")
                 Exit Sub
             End If
-            Dim sr As New System.IO.StreamReader(FN)
+            Using sr As New System.IO.StreamReader(FN)
             If Initializing Then
                 Dim s2 As String
                 s2 = FN
@@ -264,20 +266,20 @@ Friend Class DWDeviceList
                     DW1.CurrentlyAlerted = False
                     devctr += 1
 
+                    RaiseEvent ShowDevices(DW1)
                 Else
                     DWGMod.Zaddtolog("Record is Empty")
                 End If
-
-                RaiseEvent ShowDevices(DW1)
 
                 DW1 = ClearEntry()
                 S = sr.ReadLine
             End While
             sr.Close()
+            End Using
 
         Catch ex As Exception
-            ' Logs the text for Err.LastDllError, not ex.Message.
-            DWGMod.Zaddtolog("LoadEntries: Error:" & DWGMod.ErrText(Err.LastDllError))
+            ' Logs the exception's message.
+            DWGMod.Zaddtolog("LoadEntries: Error:" & ex.Message)
         End Try
 
     End Sub
