@@ -103,8 +103,8 @@ Friend Class DiskInfo
     Private RdriveCount As Short
     Private rdrives() As String
     Public Function GetpercentUsed() As Integer
-        ' A zero Rt, which is also what a failed read leaves behind, returns 0 without dividing.
-        If Rt = 0 Then
+        ' A zero RB, which is what a failed read leaves behind, returns 0 without dividing.
+        If RB = 0 Then
             GetpercentUsed = 0
         Else
             ' Rt/RB is the free fraction, so this is the used share. 50 GB free of 200 GB total
@@ -244,7 +244,7 @@ Friend Class DiskInfo
             Dim VolName As String = GetVolumeINfo("\\" & Trim(CDevice) & "\" & Trim(Mid(cDrive, 1, 1)) & "$\") 'get name of stuff
             ' Reads through the administrative share of the drive letter. Server "SRV1" and drive
             ' "C:" give "\\SRV1\C$\".
-            DevPath = "\\" & CDevice & "\" & Mid(cDrive, 1, 1) & "$\"
+            DevPath = "\\" & IIf(Mid(CDevice, 1, 2) = "\\", Mid(CDevice, 3), CDevice) & "\" & Mid(cDrive, 1, 1) & "$\"
             ' The API fills bytes available to the caller, then total bytes, then total free
             ' bytes, so rbt gets the total and Rft the free count.
             If GetDiskFreeSpaceEx(DevPath, rtf, rbt, Rft) = True Then
@@ -549,7 +549,10 @@ Friend Class DiskInfo
             Next
             RaiseEvent DiskData(Devicename, driveName, Drivetype, VolumeName, FileSystem, DriveSize, FreeSpace, taskid)
             count = count + 1
+            mObject.Dispose()
         Next
+        ManagementObjectCollection.Dispose()
+        searchProcedure.Dispose()
         Return count
     End Function
     Public Sub GetDriveInfo(ByRef Stuff As DWGMod.DWEntries)
