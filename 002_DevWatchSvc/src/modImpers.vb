@@ -73,6 +73,13 @@ Module modImpers
             End If
         Catch ex As Exception
             Throw New Exception("Error Occured in ImpersonateUser() : " & ex.ToString())
+        Finally
+            If Not dupeTokenHandle.Equals(IntPtr.Zero) Then
+                CloseHandle(dupeTokenHandle)
+            End If
+            If Not tokenHandle.Equals(IntPtr.Zero) Then
+                CloseHandle(tokenHandle)
+            End If
         End Try
     End Function
 
