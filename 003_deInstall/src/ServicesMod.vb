@@ -302,10 +302,10 @@ End Enum
     <DllImport("advapi32.dll", EntryPoint:="QueryServiceConfig2", CharSet:=CharSet.Auto)>
     Public Function QueryServiceRecovery(ByVal hService As Integer, ByVal dwInfoLevel As InfoLevel, ByVal IP As IntPtr, ByVal Buffsize As Integer, ByRef bufneeded As Integer) As Boolean
     End Function
-    <DllImport("advapi32.dll", CharSet:=CharSet.Auto)>
+    <DllImport("advapi32.dll", CharSet:=CharSet.Auto, SetLastError:=True)>
     Public Function OpenSCManager(ByVal lpMachineName As String, ByVal lpDatabaseName As String, ByVal dwDesiredAccess As ServiceControlManagerType) As Integer
     End Function
-    <DllImport("advapi32.dll", CharSet:=CharSet.Auto)>
+    <DllImport("advapi32.dll", CharSet:=CharSet.Auto, SetLastError:=True)>
     Public Function LockServiceDatabase(ByVal hSCManager As Integer) As Integer
     End Function
     <DllImport("advapi32.dll", CharSet:=CharSet.Auto)>
@@ -342,10 +342,10 @@ End Enum
             If SCManagerHandle < 1 Then Throw New Exception("Unable to open the Services Manager.")
             Dim Lockstatus As Integer
             Lockstatus = LockServiceDatabase(SCManagerHandle)
-            If Lockstatus < 1 Then Throw New Exception("Unable to lock the Services Manager.")
+            If Lockstatus < 1 Then CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to lock the Services Manager.")
             Dim ServiceHandle As Integer
             ServiceHandle = OpenService(SCManagerHandle, ServiceName, ACCESS_TYPE.SERVICE_ALL_ACCESS)
-            If ServiceHandle < 1 Then Throw New Exception("Unable to open the Service for modification.")
+            If ServiceHandle < 1 Then UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to open the Service for modification.")
 
             Dim FAS As SERVICE_FAILURE_ACTIONSS
             FAS.cActions = FA.cActions
@@ -414,7 +414,7 @@ End Enum
             ServiceHandle = OpenService(SCManagerHandle, ServiceName, ACCESS_TYPE.SERVICE_ALL_ACCESS)
             If ServiceHandle < 1 Then Throw New Exception("Unable to open the Service for modification.")
             Dim result = ChangeServiceConfig(ServiceHandle, ServiceType.SERVICETYPE_NO_CHANGE, ServiceStartType.SERVICESTARTTYPE_NO_CHANGE, ServiceErrorControl.SERVICEERRORCONTROL_NO_CHANGE, Nothing, Nothing, Nothing, Nothing, NewUser, Passwd, Nothing)
-            If (result = False) Then Throw New Exception("Unable to chane service settings")
+            If (result = False) Then CloseServiceHandle(ServiceHandle) : UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to chane service settings")
 
             If ServiceHandle > 0 Then Dim ret2 As Boolean = CloseServiceHandle(ServiceHandle)
             Dim ret6 As Boolean = UnlockServiceDatabase(Lockstatus)
@@ -442,10 +442,10 @@ End Enum
             If Lockstatus < 1 Then Throw New Exception("Unable to lock the Services Manager.")
             Dim ServiceHandle As Integer
             ServiceHandle = OpenService(SCManagerHandle, ServiceName, ACCESS_TYPE.SERVICE_ALL_ACCESS)
-            If ServiceHandle < 1 Then Throw New Exception("Unable to open the Service for modification.")
+            If ServiceHandle < 1 Then UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to open the Service for modification.")
             Dim mydesc As SERVICE_DESCRIPTION
             mydesc.lpDescription = NewDesc
-            If ChangeServiceConfig2(ServiceHandle, InfoLevel.SERVICE_CONFIG_DESCRIPTION, mydesc) = False Then Throw New Exception("Unable to obtain the Description")
+            If ChangeServiceConfig2(ServiceHandle, InfoLevel.SERVICE_CONFIG_DESCRIPTION, mydesc) = False Then CloseServiceHandle(ServiceHandle) : UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to obtain the Description")
             If ServiceHandle > 0 Then Dim ret2 As Boolean = CloseServiceHandle(ServiceHandle)
             Dim ret6 As Boolean = UnlockServiceDatabase(Lockstatus)
             If SCManagerHandle > 0 Then Dim ret5 As Boolean = CloseServiceHandle(SCManagerHandle)
@@ -472,10 +472,10 @@ End Enum
             If SCManagerHandle < 1 Then Throw New Exception("Unable to open the Services Manager.")
             Dim Lockstatus As Integer
             Lockstatus = LockServiceDatabase(SCManagerHandle)
-            If Lockstatus < 1 Then Throw New Exception("Unable to lock the Services Manager.")
+            If Lockstatus < 1 Then CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to lock the Services Manager.")
             Dim ServiceHandle As Integer
             ServiceHandle = OpenService(SCManagerHandle, ServiceName, ACCESS_TYPE.SERVICE_ALL_ACCESS)
-            If ServiceHandle < 1 Then Throw New Exception("Unable to open the Service for modification.")
+            If ServiceHandle < 1 Then UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to open the Service for modification.")
             Dim BufLen As Integer
             Dim BytesNeeded As Integer = 4096
             Dim desc As String
@@ -491,7 +491,7 @@ End Enum
                 oldsize = BytesNeeded
                 BytesNeeded = 0
                 ret = QueryServiceDescription(ServiceHandle, InfoLevel.SERVICE_CONFIG_DESCRIPTION, pi, oldsize, BytesNeeded)
-                If ret = False Then Throw New Exception("Unable to obtain the Description")
+                If ret = False Then Marshal.FreeHGlobal(pi) : CloseServiceHandle(ServiceHandle) : UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Throw New Exception("Unable to obtain the Description")
             End If
 
             Dim MyService1 As SERVICE_DESCRIPTION = CType(Marshal.PtrToStructure(pi, GetType(SERVICE_DESCRIPTION)), SERVICE_DESCRIPTION)
@@ -566,10 +566,10 @@ End Enum
             If SCManagerHandle < 1 Then MsgBox("Unable to open the Services Manager." & ErrText(Marshal.GetLastWin32Error)) : Return (False)
 
             Lockstatus = LockServiceDatabase(SCManagerHandle)
-            If Lockstatus < 1 Then MsgBox("Unable to lock the Services Manager." & ErrText(Marshal.GetLastWin32Error)) : Return (False)
+            If Lockstatus < 1 Then MsgBox("Unable to lock the Services Manager." & ErrText(Marshal.GetLastWin32Error)) : CloseServiceHandle(SCManagerHandle) : Return (False)
 
             ServiceHandle = OpenService(SCManagerHandle, ServiceName, ACCESS_TYPE.SERVICE_ALL_ACCESS)
-            If ServiceHandle < 1 Then MsgBox("Unable to find service " & ServiceName) : Return (False)
+            If ServiceHandle < 1 Then MsgBox("Unable to find service " & ServiceName) : UnlockServiceDatabase(Lockstatus) : CloseServiceHandle(SCManagerHandle) : Return (False)
 
             Try
                 ' The database lock is released on every failure path below before returning, so a
@@ -578,6 +578,8 @@ End Enum
                 If ret = False Then
                     Dim ret5 As Boolean = UnlockServiceDatabase(Lockstatus)
                     MsgBox("Delete Service Error " & ErrText(Marshal.GetLastWin32Error))
+                    CloseServiceHandle(ServiceHandle)
+                    CloseServiceHandle(SCManagerHandle)
                     Return (False)
                 End If
             Catch ex As Exception
@@ -585,6 +587,7 @@ End Enum
                 MsgBox("Delete Service Error " & ex.Message & " " & ErrText(Marshal.GetLastWin32Error))
             End Try
 
+            CloseServiceHandle(ServiceHandle)
             Dim ret4 As Boolean = UnlockServiceDatabase(Lockstatus)
             If SCManagerHandle > 0 Then Dim ret3 As Boolean = CloseServiceHandle(SCManagerHandle)
             Return (True)
@@ -622,6 +625,7 @@ End Enum
                     InstallServiceErrorString = "Unable to create service on " & UNCDevname & ".  Return code=" & CStr(DWError)
                     Return (False)
                 End If
+                CloseServiceHandle(MyServiceHandle)
             Catch ex As Exception
                 InstallServiceErrorString = "Error during InstallService:" & ex.Message
                 Return (False)
@@ -672,6 +676,7 @@ End Enum
             ptpNew.Privileges.pLuid) = 0 Then
             MsgBox("LookupPrivilegeValue Error during reboot. Error code: " _
                 & GetLastError, 16, "LookupPrivilegeValue Error")
+            CloseHandle(phtok)
             Exit Function
         End If
         ' The count is 1 because TOKEN_PRIVILEGES here holds room for a single LUID_AND_ATTRIBUTES
@@ -687,6 +692,7 @@ End Enum
         If retval = 0 Then
             MsgBox("AdjustTokenPrivileges Error during reboot. Error code: " _
                 & GetLastError, 16, "AdjustTokenPrivileges Error")
+            CloseHandle(phtok)
             Exit Function
         End If
         CloseHandle(phtok)
