@@ -340,6 +340,7 @@ Public Class ADDevClass
                 End Select
 
 endd:
+                CDev.Dispose()
 
                 OkToClose = True
                 If CancelUp = False Then Exit For
@@ -351,6 +352,9 @@ endd:
             ZAddtolog("GetDirectoryDevs: Error viewing directory for " & StartingOU & "." & ex.Message)
             RaiseEvent DEVError("GetDirectoryDevs: Error viewing directory for " & StartingOU & "." & ex.Message)
             Exit Sub
+        Finally
+            If Not CDev Is Nothing Then CDev.Dispose()
+            If Not MyDirOU Is Nothing Then MyDirOU.Dispose()
         End Try
     End Sub
 
@@ -650,8 +654,10 @@ dError:
         Dim ws As String
         Pcol = DirEnt.Properties
         ws = Pcol("operatingsystemversion").Value
+        DirEnt.Dispose()
         Return ws
 dError:
+        If Not DirEnt Is Nothing Then DirEnt.Dispose()
         Return "N/A"
     End Function
 
@@ -994,7 +1000,7 @@ dError:
             Return "AD"
 
         Catch ex As Exception
-
+            ZAddtolog("GetworkgroupType: Error " & ex.Message)
         End Try
 
     End Function
