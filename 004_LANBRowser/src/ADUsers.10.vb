@@ -21,8 +21,8 @@ Partial Public Class ADUsers
     ''' from a user with no groups.
     ''' </summary>
     Private Shared Function NewGroupsS(ByVal s As String, ByVal adspath As String) As String
+        Dim zCon1 As ADODB.Connection = New ADODB.Connection
         Try
-            Dim zCon1 As ADODB.Connection = New ADODB.Connection
             Dim zCom1 As ADODB.Command = New ADODB.Command
             Dim zGroups As String
             zGroups = String.Empty
@@ -120,8 +120,8 @@ Partial Public Class ADUsers
                     'get primarygroupid
                     ysANR2 = zRec2.Fields("primaryGroupToken")
                     ygroupstmp = zRec1.Fields("primaryGroupID")
-                    xx = ysANR2.value
                     Try
+                        xx = ysANR2.value
                         ' If primaryGroupID cannot be read as an integer, every row falls into the
                         ' Catch. The list then ends without a primary group.
                         yy = ygroupstmp.value
@@ -168,8 +168,8 @@ Partial Public Class ADUsers
 
                 End While
             End If
-            ' The connection is closed only on the success path. After an error, the exception is
-            ' logged instead.
+            ' The connection is closed here on success. After an error, the exception is logged and
+            ' the Catch closes the connection.
             zRec1.Close()
             zCon1.Close()
 
@@ -182,6 +182,7 @@ Partial Public Class ADUsers
         Catch ex As Exception
             ' The message text goes to the log. Callers only ever see "N/A".
             GLobals.ZAddtolog("Error " & ex.Message & " during group enumeration")
+            If (zCon1.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then zCon1.Close()
             Return "N/A"
         End Try
     End Function
@@ -191,8 +192,8 @@ Partial Public Class ADUsers
     ''' change to one does not reach the other.
     ''' </summary>
     Private Function NewGroups2(ByVal s As String, ByVal adspath As String) As String
+        Dim zCon1 As ADODB.Connection = New ADODB.Connection
         Try
-            Dim zCon1 As ADODB.Connection = New ADODB.Connection
             Dim zCom1 As ADODB.Command = New ADODB.Command
             Dim zGroups As String
             zGroups = String.Empty
@@ -285,8 +286,8 @@ Partial Public Class ADUsers
                     'get primarygroupid
                     ysANR2 = zRec2.Fields("primaryGroupToken")
                     ygroupstmp = zRec1.Fields("primaryGroupID")
-                    xx = ysANR2.value
                     Try
+                        xx = ysANR2.value
                         yy = ygroupstmp.value
                         If xx = yy Then
                             'get its group name
@@ -340,6 +341,7 @@ Partial Public Class ADUsers
             ' The failure is logged and returned as "N/A", distinct from the "" returned when no
             ' user is found.
             GLobals.ZAddtolog("Error " & ex.Message & " during group enumeration")
+            If (zCon1.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then zCon1.Close()
             Return "N/A"
         End Try
     End Function

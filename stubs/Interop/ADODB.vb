@@ -6,6 +6,11 @@
 
 Namespace ADODB
 
+    Public Enum ObjectStateEnum
+        adStateClosed = 0
+        adStateOpen = 1
+    End Enum
+
     ''' <summary>A connection to a data provider; here only the directory provider ADsDSOObject.</summary>
     <ProgId("ADODB.Connection")> _
     Public Class Connection
@@ -37,6 +42,12 @@ Namespace ADODB
         Public Sub Close()
             mOpen = False
         End Sub
+
+        Public ReadOnly Property State() As Integer
+            Get
+                Return If(mOpen, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)
+            End Get
+        End Property
 
         ''' <summary>Runs one directory query: "&lt;LDAP://base&gt;;filter;attributes;scope".</summary>
         Friend Function RunQuery(ByVal CommandText As String) As Recordset
@@ -260,6 +271,7 @@ Namespace ADODB
         Private ReadOnly mRows As List(Of Object())
         Private mPos As Integer
         Private ReadOnly mFields As Fields
+        Private mOpen As Boolean = True
 
         Friend Sub New(ByVal names() As String, ByVal rows As List(Of Object()))
             mNames = names
@@ -294,7 +306,14 @@ Namespace ADODB
         Public Sub Close()
             mRows.Clear()
             mPos = 0
+            mOpen = False
         End Sub
+
+        Public ReadOnly Property State() As Integer
+            Get
+                Return If(mOpen, ObjectStateEnum.adStateOpen, ObjectStateEnum.adStateClosed)
+            End Get
+        End Property
 
         Friend Function IndexOf(ByVal name As String) As Integer
             For i As Integer = 0 To mNames.Length - 1
