@@ -11,11 +11,12 @@ Partial Public Class ADUsers
     ''' disabled flag.
     ''' </summary>
     Private Sub GetADUsersSimple(ByVal TheUsername As String, ByVal TheDevOrDomain As String, ByVal thenumber As Integer)
+        Dim mde As System.DirectoryServices.DirectoryEntry = Nothing
+        Dim mde2 As System.DirectoryServices.DirectoryEntry = Nothing
+        Dim objSearcher As System.DirectoryServices.DirectorySearcher = Nothing
+        Dim objResults As System.DirectoryServices.SearchResultCollection = Nothing
         Try
 
-            Dim mde As System.DirectoryServices.DirectoryEntry
-            Dim mde2 As System.DirectoryServices.DirectoryEntry
-            Dim objSearcher As System.DirectoryServices.DirectorySearcher
             mde = New System.DirectoryServices.DirectoryEntry(TheUsername)
             mde2 = New System.DirectoryServices.DirectoryEntry(TheUsername)
             objSearcher = New System.DirectoryServices.DirectorySearcher(mde2)
@@ -36,8 +37,10 @@ Partial Public Class ADUsers
             Dim CertainFlag As Boolean, ugroup As Object
             Dim Primarygroupid As Integer
             Dim tmpcounter As Integer = 0
-            For Each Category2 In objSearcher.FindAll
+            objResults = objSearcher.FindAll
+            For Each Category2 In objResults
                 CategoryValues = Category2.Properties
+                tmpcounter = 0
                 ReDim CategoryValues1(CategoryValues.Count - 1)
                 ReDim CategoryValues2(CategoryValues.Count - 1)
                 For Each value2 In CategoryValues.PropertyNames
@@ -102,6 +105,11 @@ Partial Public Class ADUsers
             ' Failures go out through UserDetailWinNTb, not UserInfoz. Listeners recognise them by
             ' the "ERROR " prefix in the second argument, with the other 43 text slots empty.
             RaiseEvent UserDetailWinNTb(TheDevOrDomain, "ERROR " & ex.Message, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", thenumber)
+        Finally
+            If objResults IsNot Nothing Then objResults.Dispose()
+            If objSearcher IsNot Nothing Then objSearcher.Dispose()
+            If mde2 IsNot Nothing Then mde2.Dispose()
+            If mde IsNot Nothing Then mde.Dispose()
         End Try
 
 
@@ -111,11 +119,12 @@ Partial Public Class ADUsers
     ''' UserDetailWinNTb.
     ''' </summary>
     Private Sub GetUserDetails(ByVal TheUsername As String, ByVal TheDevOrDomain As String, ByVal thenumber As Integer)
+        Dim mde As System.DirectoryServices.DirectoryEntry = Nothing
+        Dim mde2 As System.DirectoryServices.DirectoryEntry = Nothing
+        Dim objSearcher As System.DirectoryServices.DirectorySearcher = Nothing
+        Dim objResults As System.DirectoryServices.SearchResultCollection = Nothing
         Try
 
-            Dim mde As System.DirectoryServices.DirectoryEntry
-            Dim mde2 As System.DirectoryServices.DirectoryEntry
-            Dim objSearcher As System.DirectoryServices.DirectorySearcher
             mde = New System.DirectoryServices.DirectoryEntry(TheUsername)
             mde2 = New System.DirectoryServices.DirectoryEntry(TheUsername)
             objSearcher = New System.DirectoryServices.DirectorySearcher(mde2)
@@ -135,8 +144,10 @@ Partial Public Class ADUsers
             Dim CertainFlag As Boolean, ugroup As Object
             Dim Primarygroupid As Integer
             Dim tmpcounter As Integer = 0
-            For Each Category2 In objSearcher.FindAll
+            objResults = objSearcher.FindAll
+            For Each Category2 In objResults
                 CategoryValues = Category2.Properties
+                tmpcounter = 0
                 ReDim CategoryValues1(CategoryValues.Count - 1)
                 ReDim CategoryValues2(CategoryValues.Count - 1)
                 For Each value2 In CategoryValues.PropertyNames
@@ -181,10 +192,6 @@ Partial Public Class ADUsers
                         UserList(5) = CategoryValues2(j)
                     Case "SN"
                         UserList(6) = CategoryValues2(j)
-                        ' Builds the full name from the givenName and initials read before sn in
-                        ' property order, e.g. "Ann", "B", "Lee" gives "Ann B Lee". Without
-                        ' initials it gives "Ann  Lee", with two spaces.
-                        UserList(5) = UserList(4) & " " & GromNull & " " & UserList(6)
                     Case "MIDDLENAME"
                         UserList(7) = CategoryValues2(j)
                     Case "USERACCOUNTCONTROL"
@@ -278,6 +285,10 @@ Partial Public Class ADUsers
 
                 End Select
             Next
+            ' Builds the full name from givenName, initials and sn once all properties are read,
+            ' e.g. "Ann", "B", "Lee" gives "Ann B Lee". Without initials it gives "Ann  Lee", with
+            ' two spaces.
+            If UserList(6) IsNot Nothing Then UserList(5) = UserList(4) & " " & GromNull & " " & UserList(6)
             ' Without memberOf, slot 44 holds the primary group name. A missing primaryGroupID
             ' leaves the RID at 0.
             If Not CertainFlag Then
@@ -308,6 +319,11 @@ Partial Public Class ADUsers
             End If
         Catch ex As Exception
             RaiseEvent UserDetailWinNTb(TheDevOrDomain, "ERROR " & ex.Message, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", thenumber)
+        Finally
+            If objResults IsNot Nothing Then objResults.Dispose()
+            If objSearcher IsNot Nothing Then objSearcher.Dispose()
+            If mde2 IsNot Nothing Then mde2.Dispose()
+            If mde IsNot Nothing Then mde.Dispose()
         End Try
 
 
@@ -453,11 +469,12 @@ Partial Public Class ADUsers
     ''' Same lookup as GetNameFromRidS, but DomName must already be a usable LDAP base.
     ''' </summary>
     Private Function GetNameFromRid(ByVal DomName As String, ByVal Rid As Integer) As String
+        Dim con As ADODB.Connection = Nothing
+        Dim objrs As ADODB.Recordset = Nothing
         Try
             Dim root As ActiveDs.IADs
-            Dim con As ADODB.Connection = New ADODB.ConnectionClass
+            con = New ADODB.ConnectionClass
             Dim conn As ADODB.Command = New ADODB.CommandClass
-            Dim objrs As ADODB.Recordset
             Dim objrs2 As ADODB.Recordset
             Dim Result As String = String.Empty
             Dim adpath As String
@@ -504,6 +521,9 @@ Partial Public Class ADUsers
         Catch ex As Exception
             ZAddtolog("Error determining primary Group " & ex.Message)
             Return ""
+        Finally
+            If objrs IsNot Nothing AndAlso objrs.State <> ADODB.ObjectStateEnum.adStateClosed Then objrs.Close()
+            If con IsNot Nothing AndAlso con.State <> ADODB.ObjectStateEnum.adStateClosed Then con.Close()
         End Try
 
     End Function
