@@ -18,7 +18,7 @@ Partial Public Class ADUsers
         Dim Number As Integer = 0
         Dim token As String
         Try
-            Dim objDirectoryEntry As DirectoryEntry = New DirectoryEntry("LDAP://" & container)
+            Using objDirectoryEntry As DirectoryEntry = New DirectoryEntry("LDAP://" & container)
             Dim objSearcher As DirectorySearcher = New DirectorySearcher(objDirectoryEntry)
             objSearcher.SearchRoot.Path = "LDAP://" & container
             ' Computer accounts also have objectClass user; the objectCategory=Person term keeps
@@ -34,7 +34,8 @@ Partial Public Class ADUsers
             Dim objItem As Object
             Dim numLocks As Integer = 0
             Dim objList As Object
-            For Each objSearchResult In objSearcher.FindAll
+            Using objResults As SearchResultCollection = objSearcher.FindAll
+            For Each objSearchResult In objResults
                 objPropertyCollection = objSearchResult.Properties
                 Dim userSamName As String = String.Empty
                 Dim userFullName As String = String.Empty
@@ -50,6 +51,7 @@ Partial Public Class ADUsers
                         userFullName = objItem
                     Next
                 End With
+                userFirstName = ""
                 Try
                     objCollection = objPropertyCollection.Item("givenName")
                     With objCollection
@@ -99,7 +101,9 @@ Partial Public Class ADUsers
                 token = userFullName & vbTab & container & vbTab & description & vbTab & userFirstName & vbTab & Locked
                 FileWriter.WriteLine(token)
             Next
+            End Using
             FileWriter.Close()
+            End Using
         Catch exp As Exception
             ' On failure the error text becomes the last line of the output file, after any rows
             ' already written.
@@ -114,8 +118,9 @@ Partial Public Class ADUsers
     ''' </summary>
     Public Sub LocalEnumerateAccountsSimple(ByVal Thedevordomain As String, ByVal outfile As String, ByVal TheNumber As Integer)
         Dim counter As Integer
+        Dim FileWriter As System.IO.StreamWriter = Nothing
         Try
-            Dim FileWriter As New System.IO.StreamWriter(outfile)
+            FileWriter = New System.IO.StreamWriter(outfile)
             counter = 0
             Dim oWinNTuser As ActiveDs.IADs
             Dim oWinNTContainer As ActiveDs.IADsContainer
@@ -189,6 +194,7 @@ Partial Public Class ADUsers
             Next
             FileWriter.Close()
         Catch exp As Exception
+            If FileWriter IsNot Nothing Then FileWriter.Close()
             MsgBox("ERROR enumerating users for " & Thedevordomain & ". " & exp.Message)
         End Try
     End Sub
