@@ -50,7 +50,7 @@ Dim DomainUser As ActiveDs.IADs
     ' such as FullName and MaxStorage, are also resolved at run time on an object typed only as
     ' IADs.
     DomainContainer = GetObject(ContainerPath)
-         DomainContainer.Filter = "array(user)"
+         DomainContainer.Filter = New Object() {"user"}
     For Each DomainUser In DomainContainer
       ' For each child object of the domain object.
       Dim TheClass As String
