@@ -21,7 +21,7 @@ Partial Public Class ADUsers
         Dim zone As TimeZone
         ' The parts are combined in Double arithmetic and then converted to Long: HighPart 1 with
         ' LowPart 5 gives 4294967301 ticks of 100 ns since 1601 UTC.
-        value = CType((o.HighPart * (2 ^ 32)) + (o.LowPart), Long)
+        value = CType((o.HighPart * (2 ^ 32)) + (o.LowPart And &HFFFFFFFFL), Long)
         theold = System.DateTime.FromFileTimeUtc(value)
         ' Every date from here is shown one day earlier than the stored UTC instant, then moved to
         ' the local zone.
@@ -38,7 +38,7 @@ Partial Public Class ADUsers
     ''' </summary>
     Private Sub GetUserDetails2O(ByVal s As String, ByVal TheDevOrDomain As String, ByVal thenumber As Integer)
         Dim thereturn As String
-        Dim Count As Integer = 0
+        Static Count As Integer = 0
         Dim iab As Boolean = False
         Dim PrimaryGroup As Integer
         thereturn = s
@@ -148,7 +148,7 @@ Partial Public Class ADUsers
                 If value = 0 Then
                     objProps(12) = "Never"
                 Else
-                    value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart) - MaxAge, Long)
+                    value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart), Long)
                     theold = System.DateTime.FromFileTimeUtc(value)
                     zone = System.TimeZone.CurrentTimeZone
                     theold = DateAdd(DateInterval.Day, -1, theold)
@@ -170,7 +170,7 @@ Partial Public Class ADUsers
             Try
                 Dim theobj As Object = obj.Properties("accountExpires").Value
                 objProps(15) = GetDatefromLarge(theobj)
-                If objProps(15) Is Nothing Then
+                If objProps(15) = "" Then
                     objProps(15) = "Never"
                 End If
             Catch ex As Exception
@@ -201,7 +201,7 @@ Partial Public Class ADUsers
                 valio = CType(obj.Properties("pwdLastSet").Value, ActiveDs.LargeInteger)
                 Dim blaah As Long = MaxAge
                 Dim bographer As Long = (valio.HighPart * (2 ^ 32)) + (valio.LowPart)
-                value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart) - MaxAge, Long)
+                value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart), Long)
                 theold = System.DateTime.FromFileTimeUtc(value)
                 zone = System.TimeZone.CurrentTimeZone
                 theold = DateAdd(DateInterval.Day, -1, theold)
@@ -270,7 +270,7 @@ Partial Public Class ADUsers
                 objProps(34) = ""
             End Try
             Try
-                objProps(35) = CStr(obj.Properties("thumbnailPhoto").Value)
+                objProps(35) = Convert.ToBase64String(CType(obj.Properties("thumbnailPhoto").Value, Byte()))
             Catch ex As Exception
                 objProps(35) = ""
             End Try
@@ -317,7 +317,7 @@ Partial Public Class ADUsers
             Try
                 ' This read only tests that memberOf exists. The group list itself comes from
                 ' NewGroupsS, looked up by account name.
-                objProps(44) = CStr(obj.Properties("memberOf").Value)
+                objProps(44) = CStr(obj.Properties("memberOf")(0))
                 iab = True
                 objProps(44) = NewGroupsS(objProps(0), TheDevOrDomain)
             Catch ex As Exception
@@ -349,14 +349,15 @@ Partial Public Class ADUsers
                     GLobals.AddTaskinfo(thenumber, "Processing:" & objProps(0) & "(" & Count.ToString & ")")
                     If GLobals.GetTaskStatus(thenumber) = GLobals.TaskStatuses.terminating Then
                         GLobals.ZAddtolog("Task " & GLobals.GetTaskTitle(thenumber) & " terminated")
-                        ' Exit Try leaves only this block. The method ends right after it in
-                        ' either case.
+                        ' Exit Try leaves only this block. The entry is released and the method
+                        ' ends right after it in either case.
                         Exit Try
                     End If
                 End If
             Catch ex As Exception
                 GLobals.ZAddtolog("Error " & ex.Message)
             End Try
+            obj.Dispose()
         Catch Ex As Exception
             ' The event carries the domain, the error text in the second field, blank strings for
             ' every detail and the task number.
