@@ -14,11 +14,11 @@ Partial Public Class ADUsers
         Dim s1 As String = s
         Dim x As Integer = 0
         Try
-            Dim z As New System.DirectoryServices.DirectoryEntry(s1)
+            Using z As New System.DirectoryServices.DirectoryEntry(s1)
             ' Holds 46 slots, indexes 0 to 45. Only some indexes reach the event; 11 and 13 are
             ' filled here but never raised.
             Dim Temparr(45) As String
-            Dim groups() As String
+            Dim groups() As String = New String() {}
             Dim add As Integer
             Dim g1 As String
             Dim myint As Integer
@@ -141,13 +141,12 @@ Partial Public Class ADUsers
                     Dim tz1 As System.TimeZone
                     Dim temptime As Date
                     ' Joins the two 32-bit halves into one file-time value. For example, HighPart
-                    ' 1 and LowPart 5 give 4294967296 + 5 = 4294967301, from which MaxAge is
-                    ' subtracted.
-                    tempage = (l.HighPart * 4294967296.0# + l.LowPart) - MaxAge
+                    ' 1 and LowPart 5 give 4294967296 + 5 = 4294967301.
+                    tempage = CLng(l.HighPart) * 4294967296L + (CLng(l.LowPart) And &HFFFFFFFFL)
                     timein = System.DateTime.FromFileTimeUtc(tempage)
                     tz1 = System.TimeZone.CurrentTimeZone
-                    ' The UTC time is moved back one day before converting to local time.
-                    temptime = CDate(DateAdd(DateInterval.Day, -1, CDate(timein)))
+                    ' The UTC time is then converted to local time.
+                    temptime = timein
                     timein = tz1.ToLocalTime(temptime)
                     ' Written as month/day/year-hour:minute:second with no zero padding, so nine
                     ' minutes shows as 9, not 09.
@@ -177,17 +176,16 @@ Partial Public Class ADUsers
                 Dim l As ActiveDs.LargeInteger
                 Dim pwdlast2 As Long
                 l = z.Properties("pwdLastSet").Value
-                pwdlast2 = (l.HighPart * 4294967296.0# + l.LowPart) - MaxAge
+                pwdlast2 = CLng(l.HighPart) * 4294967296L + (CLng(l.LowPart) And &HFFFFFFFFL)
                 Dim timein As Date
                 Dim tz1 As System.TimeZone
                 Dim temptime As Date
                 temptime = System.DateTime.FromFileTimeUtc(pwdlast2)
                 tz1 = System.TimeZone.CurrentTimeZone
-                temptime = CDate(DateAdd(DateInterval.Day, -1, CDate(temptime)))
                 timein = tz1.ToLocalTime(temptime)
-                Temparr(16) = timein.Month.ToString + "/" + timein.Day.ToString + "/" + timein.Year.ToString
+                Temparr(17) = timein.Month.ToString + "/" + timein.Day.ToString + "/" + timein.Year.ToString
             Catch e As Exception
-                Temparr(16) = ""
+                Temparr(17) = ""
             End Try
             ' PASSWORD EXPIRY
             Try
@@ -206,9 +204,9 @@ Partial Public Class ADUsers
                 tz1 = System.TimeZone.CurrentTimeZone
                 temptime = CDate(DateAdd(DateInterval.Day, -1, CDate(temptime)))
                 timein = tz1.ToLocalTime(temptime)
-                Temparr(17) = timein.Month.ToString + "/" + timein.Day.ToString + "/" + timein.Year.ToString
+                Temparr(16) = timein.Month.ToString + "/" + timein.Day.ToString + "/" + timein.Year.ToString
             Catch e As Exception
-                Temparr(17) = ""
+                Temparr(16) = ""
             End Try
             Try
                 Temparr(21) = z.Properties("homeDirectory").Value
@@ -352,9 +350,18 @@ Partial Public Class ADUsers
                                 myint = myint + 1
                             Next
                         Else
-                            ' A single value is stored whole, not cut down to its first name part.
+                            ' A single value is cut down to its first name part in the same way.
                             ReDim groups(0)
-                            groups(0) = CStr(getgrouplist)
+                            dummystring = CStr(getgrouplist)
+                            tempint = InStr(dummystring, "=")
+                            If tempint > 0 Then
+                                dummystring = Mid(dummystring, tempint + 1, dummystring.Length)
+                                tempint = InStr(dummystring, ",")
+                                If tempint > 0 Then
+                                    dummystring = Mid(dummystring, 1, tempint - 1)
+                                End If
+                            End If
+                            groups(0) = dummystring
                         End If
                         moregroups = False
                     Else
@@ -389,6 +396,9 @@ Partial Public Class ADUsers
                         tempvalue2 = z.Properties("primaryGroupID").Value
                         groupsid = Val(tempvalue2)
                         var = CachedGroupnamefromRidS(groupsid)
+                        If var Is Nothing Then
+                            var = String.Empty
+                        End If
 
                         If var.Length > 0 Then
                             Temparr(44) = var
@@ -438,6 +448,7 @@ Partial Public Class ADUsers
 
                 ZAddtolog("Error " + exc.Message)
             End Try
+            End Using
 
         Catch exc As Exception
 
