@@ -16,7 +16,8 @@ Partial Public Class ADUsers
             ' A non-zero PageSize turns on paged results, so domains with more accounts than the
             ' server's size limit are still listed in full.
             srch.PageSize = 1000
-            For Each SR As SearchResult In srch.FindAll
+            Using results As SearchResultCollection = srch.FindAll
+            For Each SR As SearchResult In results
                 Dim rpc As ResultPropertyCollection = SR.Properties
                 Dim propname As String = "adspath"
                 Dim tmp1 As String = ""
@@ -29,7 +30,7 @@ Partial Public Class ADUsers
                 Dim binUserDN As String = tmp1 'adspath
                 Dim isrid As Boolean = False
                 Try
-                    Dim userEntry As New DirectoryEntry(binUserDN)
+                    Using userEntry As New DirectoryEntry(binUserDN)
                     'create array for userdetail
                     Dim userDetailWinNT(45) As String
                     Dim userDetailWinNT2(45) As String
@@ -97,7 +98,7 @@ Partial Public Class ADUsers
                         Else
                             userDetailWinNTNew(8) = "No"
                         End If
-                        If i And 10 Then
+                        If (i And 16) Then
                             userDetailWinNTNew(9) = "Yes" 'Locked
                         Else
                             userDetailWinNTNew(9) = "No"
@@ -307,7 +308,7 @@ Partial Public Class ADUsers
                         userDetailWinNTNew(43) = ""
                     End Try
                     Try
-                        userDetailWinNTNew(44) = userEntry.Properties("memberOf").Value
+                        Dim memberOfValue As Object = userEntry.Properties("memberOf").Value
                         ' isrid is set only after the memberOf read succeeds. Any exception in
                         ' this block makes the next block fill slot 44 with the primary group name
                         ' instead.
@@ -356,6 +357,7 @@ Partial Public Class ADUsers
                     Catch ex As Exception
                         ZAddtolog("Error " + ex.Message)
                     End Try
+                    End Using
 
                 Catch ex As Exception
                     ' The arguments keep the event's positions: the domain goes in the name field,
@@ -365,6 +367,7 @@ Partial Public Class ADUsers
                 End Try
 
             Next
+            End Using
             ' Clearing the cache makes the next enumeration resolve primary group names again.
             CachedPrimaryGroups = Nothing
         Catch ex As Exception
@@ -378,7 +381,7 @@ Partial Public Class ADUsers
         passAge = domain.Properties("MaxPwdAge").Value
         ' This joins the two 32-bit halves into one 64-bit value. For example, HighPart 1 and
         ' LowPart 5 give 4294967296 + 5 = 4294967301.
-        MaxAge = passAge.HighPart * (CDbl(&H100000000)) + passAge.LowPart
+        MaxAge = passAge.HighPart * (CDbl(&H100000000)) + (CLng(passAge.LowPart) And &HFFFFFFFFL)
     End Sub
     Public Sub EnumerateAccountsDetailedRecurse(ByVal Thepath As String, ByVal TheNumber As Integer)
         Try
@@ -411,6 +414,7 @@ Partial Public Class ADUsers
                         ' Organizational units and containers are walked depth first with the same
                         ' task number.
                         EnumerateAccountsDetailedRecurse(adentry.Path, TheNumber)
+                        If GetTaskStatus(TheNumber) = TaskStatuses.terminating Then Exit For
                     Case "USER"
                         ' This holds when bits 4 and 16 are both set, for example at counts 20 to
                         ' 23 and 28 to 31, then again from 52.
@@ -421,8 +425,8 @@ Partial Public Class ADUsers
                             AddTaskinfo(TheNumber, "Processing:" + modsubnode)
                             If GetTaskStatus(TheNumber) = TaskStatuses.terminating Then
                                 ZAddtolog("Task " + GetTaskTitle(TheNumber) + " terminated")
-                                ' This leaves only the current container. A caller further up the
-                                ' recursion continues with its remaining children.
+                                ' This leaves the current container, and each caller further up the
+                                ' recursion then stops as well.
                                 Exit For
                             End If
                         End If
