@@ -60,7 +60,7 @@ Partial Public Class ADUsers
             ' Count stays 0, so the head of the work list is always processed next. Child
             ' containers are appended behind it, which gives a breadth-first walk that ends when
             ' the list is empty.
-            EnumersOnly(gList(Count), 0)
+            EnumersOnly(gList(Count), theNumber)
             ' The head path is captured before its children are queued so that exactly that entry
             ' is removed afterwards.
             procOU = gList(Count)
@@ -337,7 +337,9 @@ Partial Public Class ADUsers
             ' Computer accounts also have objectClass user; requiring objectCategory person keeps
             ' them out.
             Surusers.Filter = "(&(objectClass=user)(objectCategory=person))"
-            For Each SearchResult In Surusers.FindAll
+            Try
+            Using Results As SearchResultCollection = Surusers.FindAll
+            For Each SearchResult In Results
                 ResultPropColl = SearchResult.Properties
                 [cStr] = "adspath"
                 Xprop = ""
@@ -372,6 +374,10 @@ Partial Public Class ADUsers
                     Exit For
                 End If
             Next SearchResult
+            End Using
+            Finally
+                Surusers.Dispose()
+            End Try
 
 
         Catch ex As Exception
