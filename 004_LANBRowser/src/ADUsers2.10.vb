@@ -35,15 +35,15 @@ Partial Public Class ADUsers2
     ''' any error that reaches the outer Catch.
     ''' </summary>
     Private Shared Function NewGroupsS(ByVal s As String, ByVal adspath As String) As String
+        Dim tempcon As ADODB.Connection = Nothing
+        ' This variable will be used for the recordsets
+        Dim rsadmins As ADODB.Recordset = Nothing
+        Dim rsGroups As ADODB.Recordset = Nothing
         Try
             Dim lpos As Integer
             Dim tempcn As ADODB.Command
-            Dim tempcon As ADODB.Connection
             Dim tempobj As ActiveDs.IADs
             Dim mygroupstor As String
-            ' This variable will be used for the recordsets
-            Dim rsadmins As ADODB.Recordset
-            Dim rsGroups As ADODB.Recordset
 
             ' Create an active command object			
             tempcon = New ADODB.Connection
@@ -201,6 +201,7 @@ Partial Public Class ADUsers2
                 End While
             End If
 
+            If rsGroups IsNot Nothing Then rsGroups.Close()
             rsadmins.Close()
             tempcon.Close()
             rsadmins = Nothing
@@ -214,6 +215,7 @@ Partial Public Class ADUsers2
             ' Callers get the literal "N/A" instead of an exception. The message goes to the log
             ' only.
             GLobals.ZAddtolog("Error " & objException.Message & " during group enumeration")
+            CloseAdoObjects(rsadmins, rsGroups, tempcon)
             Return "N/A"
 
         End Try
@@ -230,18 +232,18 @@ Partial Public Class ADUsers2
     ''' the name list, empty when no user matches, or "N/A" on error.
     ''' </summary>
     Private Function NewGroups2(ByVal s As String, ByVal adspath As String) As String
+        Dim tempcon As ADODB.Connection = Nothing
+        ' This variable will be used for the recordsets
+        Dim rsadmins As ADODB.Recordset = Nothing
+        Dim rsGroups As ADODB.Recordset = Nothing
 
         Try
 
 
             Dim lpos As Integer
             Dim tempcn As ADODB.Command
-            Dim tempcon As ADODB.Connection
             Dim tempobj As ActiveDs.IADs
             Dim mygroupstor As String
-            ' This variable will be used for the recordsets
-            Dim rsadmins As ADODB.Recordset
-            Dim rsGroups As ADODB.Recordset
 
             ' Create an active command object			
             tempcon = New ADODB.Connection
@@ -378,6 +380,7 @@ Partial Public Class ADUsers2
                 End While
             End If
 
+            If rsGroups IsNot Nothing Then rsGroups.Close()
             rsadmins.Close()
             tempcon.Close()
             rsadmins = Nothing
@@ -389,6 +392,7 @@ Partial Public Class ADUsers2
 
         Catch objException As System.Exception
             GLobals.ZAddtolog("Error " & objException.Message & " during group enumeration")
+            CloseAdoObjects(rsadmins, rsGroups, tempcon)
             Return "N/A"
 
         End Try
@@ -404,5 +408,20 @@ Partial Public Class ADUsers2
         If value Is Nothing Then Return value
         Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ChrW(0), "\00")
     End Function
+
+    Private Shared Sub CloseAdoObjects(ByVal rsA As ADODB.Recordset, ByVal rsB As ADODB.Recordset, ByVal con As ADODB.Connection)
+        Try
+            If rsA IsNot Nothing AndAlso rsA.State <> ADODB.ObjectStateEnum.adStateClosed Then rsA.Close()
+        Catch
+        End Try
+        Try
+            If rsB IsNot Nothing AndAlso rsB.State <> ADODB.ObjectStateEnum.adStateClosed Then rsB.Close()
+        Catch
+        End Try
+        Try
+            If con IsNot Nothing AndAlso con.State <> ADODB.ObjectStateEnum.adStateClosed Then con.Close()
+        Catch
+        End Try
+    End Sub
 
 End Class
