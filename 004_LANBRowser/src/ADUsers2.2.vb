@@ -53,12 +53,13 @@ Partial Public Class ADUsers2
             Dim valpropertiesa() As String, valpropertiesb() As String
             Dim Aus() As String, usv As String
             Dim AUsernames() As String
-            Dim myEntry As New System.DirectoryServices.DirectoryEntry(TheUsername)
+            Using myEntry As New System.DirectoryServices.DirectoryEntry(TheUsername)
             Dim CachedGroupName As String
             Dim useraccountcontrol As Long
 
-            Dim indirectoryentry As New System.DirectoryServices.DirectoryEntry(TheUsername)
+            Using indirectoryentry As New System.DirectoryServices.DirectoryEntry(TheUsername)
             mysearcher = New System.DirectoryServices.DirectorySearcher(indirectoryentry)
+            Using mysearcher
 
             mysearcher.Filter = "(objectclass= user)"
 
@@ -73,7 +74,8 @@ Partial Public Class ADUsers2
 
             ReDim AUsernames(5)
 
-            For Each sr In mysearcher.FindAll
+            Using srResults As System.DirectoryServices.SearchResultCollection = mysearcher.FindAll
+            For Each sr In srResults
                 ff = sr.Properties
                 ReDim mProperties(ff.Count - 1)
                 ReDim valpropertiesa(ff.Count - 1)
@@ -102,6 +104,7 @@ Partial Public Class ADUsers2
                 Next
 
             Next
+            End Using
 
             MajorIdx = 0
             Dim initialpropertiesset As Boolean = False
@@ -143,6 +146,9 @@ Partial Public Class ADUsers2
                     Exit Sub
                 End If
             End If
+            End Using
+            End Using
+            End Using
 
         Catch ex As Exception
             ' This has the same shape as a detail row: the domain, then the error text, then empty
@@ -233,17 +239,12 @@ Partial Public Class ADUsers2
                         Aus(4) = valpropertiesa(idx)
                     Case "INITIALS"
 
-                        ' Held until SN is seen, because the full name is built at that point.
+                        ' Held until all properties are read, because the full name is built then.
                         fmid = valpropertiesa(idx)
                     Case "GIVENNAME"
                         Aus(5) = valpropertiesa(idx)
                     Case "SN"   'Surname
                         Aus(6) = valpropertiesa(idx)
-                        ' This uses whatever given name and initials were read before SN in
-                        ' property order. "John", "Q" and "Smith" give "John Q Smith". Missing
-                        ' initials leave a double space, and any given name read after SN is not
-                        ' included.
-                        Aus(5) = Aus(4) & " " & fmid & " " & Aus(6)
                     Case "MIDDLENAME"
                         Aus(7) = valpropertiesa(idx)
                     Case "USERACCOUNTCONTROL" ' (Aus(8) = enabledd, aus(9) = "lockedout", aus(19), pwd not req)
@@ -342,12 +343,18 @@ Partial Public Class ADUsers2
                     Case "WWWHOMEPAGE"
                         Aus(43) = valpropertiesa(idx)
                     Case "MEMBEROF"
+                        ' The group list is built after all properties are read, once NAME is known.
                         initialpropertiesset = True
-                        ' The group list is built from the name read so far. If NAME comes later
-                        ' in property order, Aus(0) is still empty here.
-                        Aus(44) = NewGroups2(Aus(0), TheDevOrDomain)
                 End Select
             Next
+            ' The full name uses given name, initials and surname, whatever their property order.
+            ' "John", "Q" and "Smith" give "John Q Smith". Missing initials leave a double space.
+            If Aus(6) IsNot Nothing Then
+                Aus(5) = Aus(4) & " " & fmid & " " & Aus(6)
+            End If
+            If initialpropertiesset Then
+                Aus(44) = NewGroups2(Aus(0), TheDevOrDomain)
+            End If
             ' The primary group is only resolved when memberOf was absent.
             If initialpropertiesset = False Then
                 'Thu, 25 Apr 2002 18:43:57 GMT
@@ -512,9 +519,9 @@ Partial Public Class ADUsers2
     Private Function GetNameFromRid(ByVal DomName As String, ByVal Rid As Integer) As String
         'Thu, 02 May 2002 07:21:42 GMT
         'get a primary group name given the domain name. Since this is performed for every single user in the domain(or machine), any  optimization is useful. 
+        Dim adoConnection As ADODB.Connection = Nothing
         Try
             Dim adoADSI As ActiveDs.IADs
-            Dim adoConnection As New ADODB.Connection
             Dim adoCommand As New ADODB.Command
             Dim adoRecordset1, r2 As ADODB.Recordset
             Dim path, fullpath As String
@@ -558,6 +565,7 @@ Partial Public Class ADUsers2
             Return GroupName
         Catch e3 As Exception
             ZAddtolog("Error determining primary Group " & e3.Message)
+            If adoConnection IsNot Nothing AndAlso (adoConnection.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then adoConnection.Close()
             Return ""
         End Try
     End Function
