@@ -15,7 +15,7 @@ Partial Public Class ADUsers2
 
         Dim mywriter As New StreamWriter(outfile)
 
-        Dim mydir As System.DirectoryServices.DirectorySearcher
+        Dim mydir As System.DirectoryServices.DirectorySearcher = Nothing
 
         Try
             Dim i As Integer
@@ -49,7 +49,8 @@ Partial Public Class ADUsers2
             ' than the server's per-query limit are still listed in full.
             mydir.PageSize = 1000
 
-            For Each S In mydir.FindAll
+            Using results As SearchResultCollection = mydir.FindAll
+            For Each S In results
                 Dim UserEntryProperties As System.DirectoryServices.ResultPropertyCollection
                 UserEntryProperties = S.Properties
 
@@ -125,7 +126,7 @@ Partial Public Class ADUsers2
                         ZAddtolog("Task " & GetTaskTitle(mytasknumber) & " terminated")
                         ' Leaves the loop at once; users not yet written are dropped from the
                         ' file.
-                        Exit Try
+                        Exit For
                     End If
 
                 End If
@@ -135,6 +136,7 @@ Partial Public Class ADUsers2
                 mywriter.WriteLine(commonstring)
 
             Next
+            End Using
 
             mywriter.Close()
 
@@ -147,6 +149,11 @@ Partial Public Class ADUsers2
             mywriter.Close()
             Exit Sub
 
+        Finally
+            If mydir IsNot Nothing Then
+                mydir.SearchRoot.Dispose()
+                mydir.Dispose()
+            End If
         End Try
 
 
@@ -163,8 +170,9 @@ Partial Public Class ADUsers2
         Dim TraverseDomainDevice As String
 
 
+        Dim mywriter As StreamWriter = Nothing
         Try
-            Dim mywriter As New StreamWriter(outfile)
+            mywriter = New StreamWriter(outfile)
             Dim allobjects As ActiveDs.IADs
             Dim mycontainer As ActiveDs.IADsContainer
 
@@ -257,7 +265,7 @@ Partial Public Class ADUsers2
                     If (mycounter And TaskAndValue) = TaskAndValue Then
                         If GetTaskStatus(TheNumber) = TaskStatuses.terminating Then
                             ZAddtolog("Task " & GetTaskTitle(TheNumber) & " terminated")
-                            Exit Try
+                            Exit For
 
                         End If
 
@@ -269,6 +277,7 @@ Partial Public Class ADUsers2
 
             mywriter.Close()
         Catch ex As Exception
+            If mywriter IsNot Nothing Then mywriter.Close()
             MsgBox("ERROR enumerating users for " & Thedevordomain & ". " & ex.Message)
 
         End Try
