@@ -23,7 +23,7 @@ Partial Public Class ADUsers2
             objUserContainer = GetObject(strADsPath)
             ' Only objects whose class reads "user", in any letter case, reach the handler. The
             ' class is checked again below as well.
-            objUserContainer.Filter = "array(user)"
+            objUserContainer.Filter = New Object() {"user"}
             For Each objUser In objUserContainer
                 strUserClass = objUser.Class
                 If UCase(objUser.Class) = "USER" Then
@@ -116,7 +116,7 @@ Partial Public Class ADUsers2
             Dim objUserPath As ActiveDs.IADsUser
 
             objUserContainer = GetObject(strADsPath)
-            objUserContainer.Filter = "array(user)"
+            objUserContainer.Filter = New Object() {"user"}
             For Each objUser In objUserContainer
                 strUserClass = objUser.Class
                 If UCase(objUser.Class) = "USER" Then
