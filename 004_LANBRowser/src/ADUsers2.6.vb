@@ -9,8 +9,9 @@ Partial Public Class ADUsers2
     Private Sub GetUserDetails2O(ByVal s As String, ByVal TheDevOrDomain As String, ByVal thenumber As Integer)
         Dim Count As Integer = 0
         Dim ok As Boolean = False
+        Dim Ds1 As System.DirectoryServices.DirectoryEntry = Nothing
         Try
-            Dim Ds1 As New System.DirectoryServices.DirectoryEntry(s)
+            Ds1 = New System.DirectoryServices.DirectoryEntry(s)
             ' There are 46 slots (0 to 45). Any slot not assigned below stays Nothing. Slot 1 is
             ' the domain, and slot 13 is always "N/A".
             Dim ss(45) As String
@@ -73,7 +74,7 @@ Partial Public Class ADUsers2
                 Else
                     ss(8) = "No"
                 End If
-                If (flags And LOCKOUT) Then
+                If (flags And &H10) Then
                     ss(9) = "Yes"
                 Else
                     ss(9) = "No"
@@ -331,6 +332,8 @@ Partial Public Class ADUsers2
             ' empty.
             RaiseEvent UserDetailWinNTbS(TheDevOrDomain, "ERROR " & ex.Message, "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", "", thenumber)
             ZAddtolog("Error EnumerateAccoutnsDetailed: " & ex.Message)
+        Finally
+            If Ds1 IsNot Nothing Then Ds1.Dispose()
         End Try
     End Sub
     ''' <summary>
@@ -349,7 +352,7 @@ Partial Public Class ADUsers2
         Else
             ' The high part counts units of 2^32: HighPart 1 and LowPart 5 give 4294967301 ticks
             ' of 100 ns.
-            Dim fti As Long = hlar.HighPart * 2L ^ 32 + hlar.LowPart
+            Dim fti As Long = hlar.HighPart * 2L ^ 32 + (CLng(hlar.LowPart) And &HFFFFFFFFL)
             Dim tid As Date = Date.FromFileTimeUtc(fti)
             ' The day is taken off before the local-time shift, and only the date part is
             ' returned.
