@@ -27,7 +27,7 @@ Partial Public Class ADUsers2
 
         Try
 
-            Dim de = New DirectoryEntry(adsPath)
+            Using de As New DirectoryEntry(adsPath)
 
             ' Binding happens here or on the first property read. A bad path or unreachable server
             ' lands in the outer Catch and becomes an error row.
@@ -148,7 +148,7 @@ Partial Public Class ADUsers2
                                 sn = String.Empty
                             End Try
 
-                            propvalues(i) = upns & " " & initials & " " & sn
+                            propvalues(i) = sn
                         Catch ex As Exception
                             propvalues(i) = String.Empty
                         End Try
@@ -221,13 +221,11 @@ Partial Public Class ADUsers2
                                 Dim tmp1 As Date
 
 
-                                tmp = (lastlo.HighPart * (2 ^ 32)) + lastlo.LowPart - MaxAge
+                                tmp = (lastlo.HighPart * (2 ^ 32)) + (lastlo.LowPart And &HFFFFFFFFL)
                                 tmp1 = Date.FromFileTimeUtc(tmp)
 
                                 Dim tz1 As TimeZone = TimeZone.CurrentTimeZone
 
-
-                                tmp1 = DateAdd(DateInterval.Day, -1, tmp1)
 
                                 Dim tmp2 As Date = tz1.ToLocalTime(tmp1)
 
@@ -272,7 +270,7 @@ Partial Public Class ADUsers2
                         Try
                             lastlo = de.Properties("pwdLastSet").Value
 
-                            tmp = (lastlo.HighPart * (2 ^ 32)) + lastlo.LowPart - MaxAge
+                            tmp = (lastlo.HighPart * (2 ^ 32)) + (lastlo.LowPart And &HFFFFFFFFL) - MaxAge
                             tmp1 = Date.FromFileTimeUtc(tmp)
 
                             Dim tz1 As TimeZone = TimeZone.CurrentTimeZone
@@ -302,13 +300,11 @@ Partial Public Class ADUsers2
 
                             Dim pwdlastset As Long = (lastlo.HighPart * (2 ^ 32)) + lastlo.LowPart
 
-                            tmp = (lastlo.HighPart * (2 ^ 32)) + lastlo.LowPart - MaxAge
+                            tmp = (lastlo.HighPart * (2 ^ 32)) + (lastlo.LowPart And &HFFFFFFFFL)
                             tmp1 = Date.FromFileTimeUtc(tmp)
 
                             Dim tz1 As TimeZone = TimeZone.CurrentTimeZone
 
-
-                            tmp1 = DateAdd(DateInterval.Day, -1, tmp1)
 
                             Dim tmp2 As Date = tz1.ToLocalTime(tmp1)
 
@@ -576,6 +572,7 @@ Partial Public Class ADUsers2
                             For j As Integer = 0 To propvalues.Length - 1
 
                                 RaiseEvent UserPropsData(name, DomainString, "User properties failed " & ex.Message, thenumber, False)
+                                Exit For
 
                             Next
 
@@ -617,6 +614,7 @@ Partial Public Class ADUsers2
                 RaiseEvent UserPropsData("ERROR", "ERROR", name & vbTab & DomainString & vbTab & ex.Message, thenumber, False)
 
             End Try
+            End Using
 
         Catch ex As Exception
 
