@@ -38,7 +38,7 @@ Partial Public Class ADUsers2
             ' If binding fails, control goes to the outer Catch and the failure is reported
             ' through the event rather than thrown to the caller.
             ComputerDep = GetObject(strCurrentComputer)
-            ComputerDep.Filter = "array(user)"
+            ComputerDep.Filter = New Object() {"user"}
 
             For Each CurrentComputer In ComputerDep
 
