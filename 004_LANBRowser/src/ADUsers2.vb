@@ -72,6 +72,7 @@ Partial Public Class ADUsers2
                 ' Container classes that can hold users are queued so the walk reaches nested
                 ' organizational units.
                 If cursor.SchemaClassName.ToUpper = "ORGANIZATIONALUNIT" Or cursor.SchemaClassName.ToUpper = "CONTAINER" Then Qcomp.Add(cursor.Path)
+                cursor.Dispose()
             Next
 
             ' A failed removal is only logged.
@@ -83,6 +84,7 @@ Partial Public Class ADUsers2
 
             End Try
         Loop Until Qcomp.Count <= 0
+        thecursor.Dispose()
     End Sub
 
     Sub EnumUserAccounts(ByVal Dirpath As String, ByVal tasknumber As Integer)
@@ -113,6 +115,7 @@ Partial Public Class ADUsers2
             For Each cursor In thecursor.Children
                 If UCase(cursor.SchemaClassName.ToUpper) = "ORGANIZATIONALUNIT" Then Qcomp.Add(cursor.Path)
                 If UCase(cursor.SchemaClassName.ToUpper) = "CONTAINER" Then Qcomp.Add(cursor.Path)
+                cursor.Dispose()
 
 
             Next
@@ -123,6 +126,7 @@ Partial Public Class ADUsers2
                 ZAddtolog("EnumUsers: " & ex.Message)
             End Try
         Loop Until Qcomp.Count <= 0
+        thecursor.Dispose()
     End Sub
 
     Private Sub EnumersOnly(ByVal Containerpath As String, Optional ByVal TheNumber As Integer = 0)
@@ -257,6 +261,7 @@ Partial Public Class ADUsers2
                                 If GetTaskStatus(TheNumber) = TaskStatuses.terminating Then
                                     ZAddtolog("Task " & GetTaskTitle(TheNumber) & " terminating")
                                     ' Leaving here skips the rest of this container's users.
+                                    cursor.Dispose()
                                     Exit Sub
                                 End If
                             End If
@@ -268,10 +273,13 @@ Partial Public Class ADUsers2
                     End Try
 
                 End If
+                cursor.Dispose()
             Next
 
         Catch ex As Exception
             MsgBox("Error During EnumOnl:" & ex.Message)
+        Finally
+            thecursor.Dispose()
         End Try
     End Sub
 
@@ -298,7 +306,7 @@ Partial Public Class ADUsers2
         Dim Acctentry As String = "WinNT://" & enumterm & ",domain"
         Users = GetObject(Acctentry)
         ' The filter limits enumeration to user objects. The class test below checks this again.
-        Users.Filter = "array(user)"
+        Users.Filter = New Object() {"user"}
         Dim Description As String
         Dim usclass As String
         Dim name As String
@@ -358,7 +366,7 @@ Partial Public Class ADUsers2
         ' The ",computer" binding lists the local accounts of a single machine.
         Dim Acctentry As String = "WinNT://" & enumterm & ",computer"
         Users = GetObject(Acctentry)
-        Users.Filter = "array(user)"
+        Users.Filter = New Object() {"user"}
         Dim Description As String
         Dim usclass As String
         Dim name As String
@@ -407,12 +415,13 @@ Partial Public Class ADUsers2
         Try
             Dim I As Integer = 0
             Dim domainagain As String = TheDevOrDomain
-            Dim entry As New DirectoryEntry("LDAP://" & TheDevOrDomain)
-            Dim searcher As New DirectorySearcher(entry)
+            Using entry As New DirectoryEntry("LDAP://" & TheDevOrDomain)
+            Using searcher As New DirectorySearcher(entry)
             ' Computer accounts are also of objectClass user, so objectCategory=person is needed
             ' to keep only people.
             searcher.Filter = "(&(objectClass=user)(objectCategory=person))"
-            For Each res As SearchResult In searcher.FindAll
+            Using results As SearchResultCollection = searcher.FindAll
+            For Each res As SearchResult In results
                 Dim props As ResultPropertyCollection = res.Properties
                 Dim col As String = "adspath"
                 Dim aa As String = ""
@@ -441,6 +450,9 @@ Partial Public Class ADUsers2
                     Exit For
                 End If
             Next
+            End Using
+            End Using
+            End Using
 
         Catch ex As Exception
             ' On failure, an error row is sent through UserInfoz with an "ERROR-" prefix, so the
