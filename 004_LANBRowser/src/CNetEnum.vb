@@ -264,7 +264,7 @@ Public Class CNetEnum
             Dim hdev As Machines
             Dim DevType As String
             Dim sdevicen As Integer
-            Dim sdevicename As Integer
+            Dim sdevicename As String
             Dim hoko As Integer
             Dim devcode As String
             Dim does_exist As Boolean
@@ -332,7 +332,7 @@ Public Class CNetEnum
                     pindex = lpSvInfo
                     For hg = 0 To entriesread - 1
                         ptr = New IntPtr(pindex)
-                        Marshal.PtrToStructure(ptr, psrvinfo)
+                        psrvinfo = CType(Marshal.PtrToStructure(ptr, GetType(SERVER_info_101)), SERVER_info_101)
                         hoko = 0
                         tmpstrb = psrvinfo.Name
                         tmppart = ""
@@ -421,6 +421,7 @@ Public Class CNetEnum
                         cdev.Domain = hdev.Domain
                         cdev.version = Str(psrvinfo.Version_Major) & "." & Trim(Str(psrvinfo.Version_Minor))
                         cdev.server_ndc = hdev.server_ndc
+                        DevType = Nothing
                         If is_wanted = 1 Then
                             If cdev.Workstation Then
                                 devcode = "wrk"
@@ -537,6 +538,7 @@ Public Class CNetEnum
                 If psrvinfo.Type And SV_Type_Domain_ctrl Then Hdevs.PrimaryDC = True
                 If psrvinfo.Type And SV_Type_Domain_bakctrl Then Hdevs.BackupDC = True
                 If psrvinfo.Type And SV_Type_timesource Then Hdevs.timesource = True
+                If psrvinfo.Type And SV_Type_novell Then Hdevs.novell = True
                 If psrvinfo.Type And SV_Type_afp Then Hdevs.afp = True
                 If psrvinfo.Type And SV_Type_domain_Server Then Hdevs.domServer = True
                 If psrvinfo.Type And SV_Type_print Then Hdevs.prints = True
@@ -922,7 +924,7 @@ Public Class CNetEnum
     Private Declare Function WNetOpenEnum Lib "mpr.dll" Alias "WNetOpenEnumA" (ByVal dwScope As Integer, ByVal dwType As Integer, ByVal dwUsage As Integer, ByRef lpNetResource As Integer, ByRef lphEnum As Integer) As Integer
     Private Declare Function NetWkstaUserGetInfo Lib "netapi32.dll" (ByVal Reserved As Integer, ByVal level As Integer, ByRef lpBuffer As Integer) As Integer
     Private Declare Function NetWkstaUserEnum Lib "netapi32.dll" (ByVal sname As Integer, ByVal level As Integer, ByRef lpBuffer As Integer, ByRef prefmaxlen As Integer, ByRef entriesread As Integer, ByRef totalentries As Integer, ByRef resume_handle As Integer) As Integer
-    Private Declare Function NetWkstaGetInfo Lib "netapi32.dll" (ByVal LPServer As String, ByVal level As Integer, ByRef lpBuffer As Integer) As Integer
+    Private Declare Function NetWkstaGetInfo Lib "netapi32.dll" (<MarshalAs(UnmanagedType.LPWStr)> ByVal LPServer As String, ByVal level As Integer, ByRef lpBuffer As Integer) As Integer
     Private CDevices() As Machines
     Private Structure WKSTA_USER_INFO_1
         Dim wkui1_pUserName As Integer
@@ -1107,7 +1109,7 @@ Public Class CNetEnum
     End Structure
     ''' <summary>
     ''' Returns 1 when the machine has the primary or backup domain controller bit and 0 when it has
-    ''' neither. After a failed NetServerGetInfo it returns Err.LastDllError instead. A leading "\\"
+    ''' neither. After a failed NetServerGetInfo it returns that call's status instead. A leading "\\"
     ''' is stripped, so "\\SRV1" is queried as "SRV1".
     ''' </summary>
     Public Function WhatDevtype(ByVal Servername As String) As Long
@@ -1126,7 +1128,7 @@ Public Class CNetEnum
         End If
         psvinfo = NetServerGetInfo(dclocalname, 101, pbuf)
         If psvinfo <> 0 Then
-            WhatDevtype = Microsoft.VisualBasic.Err.LastDllError
+            WhatDevtype = psvinfo
         Else
             Dim ptr As IntPtr = New IntPtr(pbuf)
             psrvinfo = CType(Marshal.PtrToStructure(ptr, GetType(SERVER_info_101)), SERVER_info_101)
@@ -1325,6 +1327,7 @@ Public Class CNetEnum
                     If psrvinfo.Type And SV_Type_Domain_ctrl Then Hdevs.PrimaryDC = True
                     If psrvinfo.Type And SV_Type_Domain_bakctrl Then Hdevs.BackupDC = True
                     If psrvinfo.Type And SV_Type_timesource Then Hdevs.timesource = True
+                    If psrvinfo.Type And SV_Type_novell Then Hdevs.novell = True
                     If psrvinfo.Type And SV_Type_afp Then Hdevs.afp = True
                     If psrvinfo.Type And SV_Type_domain_Server Then Hdevs.domServer = True
                     If psrvinfo.Type And SV_Type_print Then Hdevs.prints = True
@@ -1444,6 +1447,9 @@ Public Class CNetEnum
                         CDevices(GetDevicecount).dailin = Hdevs.dailin
                         CDevices(GetDevicecount).windows = Hdevs.windows
                         CDevices(GetDevicecount).wfw = Hdevs.wfw
+                        CDevices(GetDevicecount).nt = Hdevs.nt
+                        CDevices(GetDevicecount).mfpn = Hdevs.mfpn
+                        CDevices(GetDevicecount).novell = Hdevs.novell
                         CDevices(GetDevicecount).comment = Hdevs.comment
                         GetDevicecount = GetDevicecount + 1
                     End If
@@ -1487,12 +1493,13 @@ Public Class CNetEnum
             If lpbuf Then NetAPIBufferFree(lpbuf)
             Dim tdomain As String
             tdomain = pLogonDomain
-            kk = 0
+            kk = vbNullString
 
             RegotDC = NetGetDCName(kk, tdomain, pl)
 
             If RegotDC = 0 Then
                 DomCT = Marshal.PtrToStringAuto(pl)
+                NetAPIBufferFreeP(pl)
             Else
                 DomCT = ""
             End If
@@ -1515,6 +1522,7 @@ Public Class CNetEnum
         RegotDC = NetGetDCName(domDC, ss, pdcinfo)
         If RegotDC = 0 Then
             DomCT = Marshal.PtrToStringAuto(pdcinfo)
+            NetAPIBufferFreeP(pdcinfo)
         Else
             DomCT = ""
         End If
@@ -1541,14 +1549,14 @@ Public Class CNetEnum
         End If
         Dim p_temp_server_name As Integer
         CopyMemoryStrToPtr(dclocalname, p_temp_server_name)
-        r = NetWkstaGetInfo(p_temp_server_name, 100, bufptr)
+        r = NetWkstaGetInfo(dclocalname, 100, bufptr)
         If CBool(r) Then
             Return "Error " & Str(Microsoft.VisualBasic.Err.LastDllError)
         Else
             Dim ptr As IntPtr = New IntPtr(bufptr)
-            Marshal.PtrToStructure(ptr, infoo)
+            infoo = CType(Marshal.PtrToStructure(ptr, GetType(WKSTA_INFO_100)), WKSTA_INFO_100)
             ptr = New IntPtr(infoo.langroup)
-            nedcin = Marshal.PtrToStringAnsi(ptr)
+            nedcin = Marshal.PtrToStringUni(ptr)
             If bufptr Then NetAPIBufferFree(bufptr)
             Return nedcin
         End If
@@ -1589,13 +1597,13 @@ Public Class CNetEnum
             ' Convert the pointer back to a Structure
             Marshal.PtrToStructure(p_mem, Target)
 
-            ' Free the unmanaged memory.
-            Marshal.FreeHGlobal(p_mem)
-
         Catch e As System.OutOfMemoryException
             ShowExError(e, "CopyMemoryStrToPtr")
         Catch e As Exception
             ShowExError(e, "CopyMemoryStrToPtr")
+        Finally
+            ' Free the unmanaged memory.
+            Marshal.FreeHGlobal(p_mem)
         End Try
         W = Nothing
         Return Target
