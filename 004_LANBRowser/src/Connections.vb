@@ -232,6 +232,10 @@ Friend Class Connections
 			' ERROR_MORE_DATA loops for the next batch, and only NO_ERROR ends the loop.
 			If result = ERROR_MORE_DATA Then
 				limit = False
+				If pbufr > 0 Then
+					NetAPIBufferFree(pbufr)
+				End If
+				pbufr = 0
 			End If
 			If result = NO_ERROR Then
 				limit = True
