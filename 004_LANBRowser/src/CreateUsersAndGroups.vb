@@ -69,6 +69,7 @@ Public Class CreateUsersAndGroups
             usrname = "LDAP://" & usrname
         End If
         u = New System.DirectoryServices.DirectoryEntry(usrname)
+        Try
         'Get the NTSecurityDescriptor property for the AD object
         objSD = CType(u.Invoke("Get", New Object() {"ntSecurityDescriptor"}), ActiveDs.SecurityDescriptor)
 
@@ -114,6 +115,9 @@ Public Class CreateUsersAndGroups
         ' written back unchanged.
         u.Properties("ntSecurityDescriptor").Value = objSD
         u.CommitChanges()
+        Finally
+            u.Dispose()
+        End Try
 
     End Sub
     ''' <summary>
@@ -297,6 +301,7 @@ Public Class CreateUsersAndGroups
             End With
             RaiseEvent GroupData(Groupname, Location, DisplayName, GroupType)
             RaiseEvent GroupCreated(0, Groupname, Location, "Successfully created")
+            Return True
         Catch ex As Exception
             RaiseEvent GroupCreated(-1, Groupname, Location, "creation failed " & ex.Message)
         End Try
@@ -315,6 +320,7 @@ Public Class CreateUsersAndGroups
             End With
             RaiseEvent GroupData(Groupname, Location, DisplayName, "Local")
             RaiseEvent GroupCreated(0, Groupname, Location, "Successfully created")
+            Return True
         Catch ex As Exception
             RaiseEvent GroupCreated(-1, Groupname, Location, "creation failed " & ex.Message)
         End Try
@@ -396,12 +402,12 @@ Public Class CreateUsersAndGroups
             End If
             newuser.AccountDisabled = ((UAcctControl And 8) = 8)
             newuser.SetInfo()
-            If (UAcctControl And 1) = 1 Then DomUsermustchangePassword(newuser.ADsPath)
+            If (UAcctControl And 1) = 1 AndAlso Not DomUsermustchangePassword(newuser.ADsPath) Then Throw New InvalidOperationException("Could not set the password to change at next logon.")
             ' SetUserCannotChangePassword has no Try. If it fails, the Catch below reports -1 even
-            ' though the account was already created. The Boolean results of the other two helpers
-            ' are not checked.
+            ' though the account was already created. If either of the other two helpers returns
+            ' False, the Catch below also reports -1.
             If (UAcctControl And 2) = 2 Then SetUserCannotChangePassword(newuser.ADsPath, True)
-            If (UAcctControl And 4) = 4 Then DomUserpwdNeverExpires(newuser.ADsPath, True)
+            If (UAcctControl And 4) = 4 AndAlso Not DomUserpwdNeverExpires(newuser.ADsPath, True) Then Throw New InvalidOperationException("Could not set the password to never expire.")
             RaiseEvent UserData(Username, Location, Username, "Domain")
             RaiseEvent UserCreated(0, Username, Location, "User " & Username & " successfully created.")
             Return True
