@@ -117,6 +117,7 @@ Public Class DMGroupsManagedBy
         dwDCPointer)
         If (dwStatus = 0) Then
             DCDetails = CType(Runtime.InteropServices.Marshal.PtrToStructure(dwDCPointer, GetType(DOMAIN_CONTROLLER_INFO)), DOMAIN_CONTROLLER_INFO)
+            NetApiBufferFree(dwDCPointer)
             Return DCDetails.DomainControllerName
         Else
             Return ""
@@ -181,6 +182,7 @@ Public Class DMGroupsManagedBy
             Dim AdsPath As String
             Dim accountDN As String
             oDE = New DirectoryEntry("LDAP://" & ComboBox1.Text)
+            Using oDE
 
             ' Create DirectorySearcher with filter and search root
             '
@@ -193,7 +195,8 @@ Public Class DMGroupsManagedBy
             objDES.PageSize = 1000
 
             ' FindAll returns a collection of SearchResult objects
-            For Each oSR In objDES.FindAll()
+            Using oResults As SearchResultCollection = objDES.FindAll()
+            For Each oSR In oResults
                 SearchAttribute = oSR.Properties
                 sTemp = String.Empty
                 desc = String.Empty
@@ -236,6 +239,8 @@ Public Class DMGroupsManagedBy
                 ListView2.Items.Add(lvi)
 
             Next
+            End Using
+            End Using
         Catch ex As Exception
             ' Errors appear as a row in the visible list, ahead of anything copied over.
             ListView1.Items.Add("Error " & ex.Message)
@@ -294,9 +299,9 @@ Public Class DMGroupsManagedBy
 
     Private Function FixLDAPPath(ByVal s As String) As String
         s = Mid(s, 8, s.Length)
-        Dim bits As String() = s.Split(",")
+        Dim bits As String() = System.Text.RegularExpressions.Regex.Split(s, "(?<!\\),")
         Dim i As Integer
-        Dim domFromDN As String = Domname & "\"
+        Dim domFromDN As String = ComboBox1.Text & "\"
         Dim ou As String = String.Empty
         ' Starting at 1 skips the account's own RDN, and the check drops every DC part. Mid from 4
         ' strips the three-character prefix such as "OU=".
