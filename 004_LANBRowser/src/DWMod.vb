@@ -121,7 +121,7 @@ Module DWMod
             objComputer = GetObject("WinNT://" & MyMachineName & ",computer")
             ' The WinNT provider lists every child of the computer. The filter limits it to
             ' Service objects; the Class test below repeats that check.
-            objComputer.Filter = "Array(Service)"
+            objComputer.Filter = New Object() {"Service"}
             For Each objService In objComputer
                 If objService.Class = "Service" Then
                     sn = objService.displayname
@@ -369,7 +369,7 @@ Class dWProcess
             For Each proc In procs
                 ' The Cpupcnt argument carries privileged processor time, and MemUsg carries
                 ' private memory size in bytes.
-                RaiseEvent ProcessString(DevName, proc.ProcessName, proc.Id.ToString, proc.PrivilegedProcessorTime.ToString, proc.TotalProcessorTime.ToString, proc.PrivateMemorySize.ToString, "N/A", mytask)
+                RaiseEvent ProcessString(DevName, proc.ProcessName, proc.Id.ToString, ProcTime(proc, False), ProcTime(proc, True), proc.PrivateMemorySize.ToString, "N/A", mytask)
             Next
         Catch ex As Exception
 
@@ -386,12 +386,21 @@ Class dWProcess
         Try
             procs = Process.GetProcesses(DevName)
             For Each proc In procs
-                RaiseEvent ProcessString2(DevName, proc.ProcessName, proc.Id.ToString, proc.PrivilegedProcessorTime.ToString, proc.TotalProcessorTime.ToString, proc.PrivateMemorySize.ToString, "N/A", 0)
+                RaiseEvent ProcessString2(DevName, proc.ProcessName, proc.Id.ToString, ProcTime(proc, False), ProcTime(proc, True), proc.PrivateMemorySize.ToString, "N/A", 0)
             Next
         Catch ex As Exception
 
             ' Failures are raised on ProcessString with task 0, not on ProcessString2.
             RaiseEvent ProcessString(DevName, "ERROR", ex.Message, "", "", "", "", 0)
+        End Try
+    End Function
+
+    Private Shared Function ProcTime(ByVal p As System.Diagnostics.Process, ByVal total As Boolean) As String
+        Try
+            If total Then Return p.TotalProcessorTime.ToString
+            Return p.PrivilegedProcessorTime.ToString
+        Catch ex As Exception
+            Return "N/A"
         End Try
     End Function
 
@@ -470,33 +479,32 @@ Class DWServices
         Dim st As String
         Try
             objComp = GetObject("WinNT://" & serviceDevname & ",computer")
-            objComp.Filter = "Array(Service)"
+            objComp.Filter = New Object() {"Service"}
             For Each objserv In objComp
                 If objserv.Class = "Service" Then
                     mysservname = objserv.DisplayName
                     mypath = objserv.path
                     myact = objserv.serviceaccountname
-                    ' Codes listed below become text. Any other code stays as its numeric text,
-                    ' and 1 becomes an empty string.
+                    ' Codes listed below become text. Any other code stays as its numeric text.
                     mysstat = objserv.status
                     ss = Val(mysstat)
                     If ss = 0 Then
-                        mysstat = "Continue Pending"
+                        mysstat = "Unknown"
                     Else
                         If ss = 5 Then
-                            mysstat = "Paused"
+                            mysstat = "Continue Pending"
                         Else
                             If ss = 2 Then
-                                mysstat = "Pause Pending"
+                                mysstat = "Start Pending"
                             Else
                                 If ss = 3 Then
-                                    mysstat = "Start Pending"
+                                    mysstat = "Stop Pending"
                                 Else
                                     If ss = 4 Then
                                         mysstat = "Started"
                                     Else
                                         If ss = 1 Then
-                                            mysstat = ""
+                                            mysstat = "Stopped"
 
                                         End If
                                     End If
