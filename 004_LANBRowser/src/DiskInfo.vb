@@ -217,7 +217,7 @@ Class DiskInfo
 
                 Dim DiskPath(4) As String
                 DiskPath(0) = "\\"
-                DiskPath(1) = Trim(devname)
+                DiskPath(1) = Mid(zStrPath, 3, Len(zStrPath) - 3)
                 DiskPath(2) = "\"
                 driveindex = CShort(x)
                 DiskPath(3) = Trim(Mid(GetDriveName(driveindex), 1, 1))
@@ -235,9 +235,11 @@ Class DiskInfo
                 fsysname = New String(" "c, 255)
                 Dim retval As Integer
                 retval = GetVolumeINformation(ZstrName, volname, Len(volname), zlng, max_vol_Path, flags, fsysname, Len(fsysname))
+                Dim nv As Integer = InStr(volname, ControlChars.NullChar)
+                If nv > 0 Then volname = Mid(volname, 1, nv - 1)
                 ' 21 is ERROR_NOT_READY, for example a removable drive with no media. A VB Declare
                 ' records the last Win32 error, so it can be read here.
-                If System.Runtime.InteropServices.Marshal.GetLastWin32Error = 21 Then
+                If retval = 0 AndAlso System.Runtime.InteropServices.Marshal.GetLastWin32Error = 21 Then
                     VolInfo = "Drive Not Ready"
                 Else
                     ' When the label is empty, "N/A" replaces the file system name. Otherwise the
@@ -254,7 +256,7 @@ Class DiskInfo
                 Dim fbytes As Long
                 Dim tbytes As Long
                 Dim ftotal As Long
-                Dim ShareNameForLocalDiskSPace As String = "\\" & devname & "\" & Mid(teststr, 1, 1) & "$\"
+                Dim ShareNameForLocalDiskSPace As String = "\\" & DiskPath(1) & "\" & Mid(teststr, 1, 1) & "$\"
                 fbytes = RFreeAvail
                 tbytes = RbytesFree
                 ftotal = RtotalFree
@@ -386,6 +388,7 @@ Class DiskInfo
             SHA1 = Marshal.PtrToStructure(mybuffer, GetType(SHARE_INFO_1))
             Dim k As Integer
             k = SHA1.nType
+            GetShareType = k
         End If
         ' The buffer returned by NetShareGetInfo must be released with NetApiBufferFree, and only
         ' when it was allocated.
