@@ -213,6 +213,7 @@ Public Class DmGroupAdd
         res = DsGetDcName(ss, Domain, guidPtr, sss, DS_DIRECTORY_SERVICE_REQUIRED, ciPtr)
         If res = 0 Then
             dci = Marshal.PtrToStructure(ciPtr, GetType(DOMAIN_CONTROLLER_INFO))
+            NetApiBufferFree(ciPtr)
             Return dci.DomainControllerName
         Else
             Return ""
@@ -359,7 +360,8 @@ Public Class DmGroupAdd
                 ' Each of the three passes gets a third of MaxObjectsToDisplay. The division
                 ' yields a Double that is rounded to Integer, so 1000 gives 333 per pass.
                 ds.SizeLimit = GLobals.MaxObjectsToDisplay / 3
-                For Each sr In ds.FindAll
+                Using srs As SearchResultCollection = ds.FindAll
+                For Each sr In srs
                     prp = sr.Properties
                     ou = String.Empty
                     tou = String.Empty
@@ -399,6 +401,7 @@ Public Class DmGroupAdd
                     itm.ImageIndex = 5
                     ListView2.Items.Add(itm)
                 Next
+                End Using
             Catch ex As Exception
                 ' A message box appears only when the pass found nothing. Rows found before
                 ' the failure are kept, and the error is always logged.
@@ -435,7 +438,8 @@ Public Class DmGroupAdd
                 ' since they also have objectClass user.
                 dsr.Filter = "(&(objectClass=User)(objectCategory=Person))"
                 dsr.SizeLimit = GLobals.MaxObjectsToDisplay / 3
-                For Each dres In dsr.FindAll
+                Using dsrs As SearchResultCollection = dsr.FindAll
+                For Each dres In dsrs
                     dprp = dres.Properties
                     Dim dist As String
                     Dim user, ddesc, acc As String
@@ -486,6 +490,7 @@ Public Class DmGroupAdd
                     End If
 
                 Next
+                End Using
 
             Catch ex As Exception
                 If ListView2.Items.Count = 0 Then MsgBox("DI2: Warning " + ex.Message)
@@ -518,7 +523,8 @@ Public Class DmGroupAdd
             dsg.SearchRoot.Path = "LDAP://" & ComboBox1.Text
             dsg.Filter = "(objectcategory=group)"
             dsg.SizeLimit = GLobals.MaxObjectsToDisplay / 3
-            For Each drg In dsg.FindAll
+            Using dsgs As SearchResultCollection = dsg.FindAll
+            For Each drg In dsgs
                 gprp = drg.Properties
 
                 Dim compname, compdesc, cmptype, compdwgn, compdispname As Object
@@ -563,13 +569,13 @@ Public Class DmGroupAdd
                 Next
 
                 ' GrScope is the target's scope and group2 is the candidate's groupType.
-                If CheckGroupTypes(GrScope, group2, compadspath) Then
+                If CheckGroupTypes(GrScope, group2, CStr(compdwgn)) Then
                     dt(0) = compou
                     dt(1) = compadspath
                     itm = New ListViewItem(dt)
                     itm.Tag = compdwgn
 
-                    If InStr(cmptype.ToUpper, "LOCAL") > 0 Then
+                    If (group2 And ADS_GROUP_TYPE_DOMAIN_LOCAL_GROUP) <> 0 Then
                         itm.ImageIndex = 0
                     Else
                         If InStr(cmptype.ToUpper, "SECURITY") > 0 Then
@@ -582,6 +588,7 @@ Public Class DmGroupAdd
                     ListView2.Items.Add(itm)
                 End If
             Next
+            End Using
         Catch ex As Exception
             If ListView2.Items.Count = 0 Then MsgBox("DI2: Warning " + ex.Message)
             GLobals.ZAddtolog("DI2: Error " + ex.Message)
@@ -1031,7 +1038,7 @@ Public Class DmGroupAdd
                 cmp = ComboBox1.Items.Item(z)
                 If InStr(cmp, "\\") = 0 Then
                     dfound = verifyDomainUser1(cmp, Username)
-                    If dfound.Length > 0 Then Return dfound
+                    If dfound IsNot Nothing AndAlso dfound.Length > 0 Then Return dfound
                 End If
             Next
             Return String.Empty
@@ -1070,10 +1077,10 @@ Public Class DmGroupAdd
     ''' </summary>
     Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
         ' Searches AD for entries matching a criteria
+        Dim r1, r2 As SearchResultCollection
         Try
             Dim sr1, sr2 As DirectorySearcher
             Dim ldappath As String = thepath
-            Dim r1, r2 As SearchResultCollection
             Dim r2cnt As Integer = 0
             Dim r1cnt As Integer = 0
             Dim cnt As Integer = 0
@@ -1153,6 +1160,9 @@ Public Class DmGroupAdd
             ' After the message box the function ends without a Return, so it gives Nothing
             ' rather than "".
             MsgBox("Error during VerifyDomainUser:" + ex.Message)
+        Finally
+            If r1 IsNot Nothing Then r1.Dispose()
+            If r2 IsNot Nothing Then r2.Dispose()
         End Try
 
     End Function
