@@ -67,6 +67,7 @@ Public Class DmUserGroups
         lDomCtrl = DsGetDcName(Nothing, Domain, guid, Nothing, DS_DIRECTORY_SERVICE_REQUIRED, pdc)
         If lDomCtrl = 0 Then
             dc = Marshal.PtrToStructure(pdc, GetType(DOMAIN_CONTROLLER_INFO))
+            NetApiBufferFree(pdc)
             Return dc.DomainControllerName
         Else
             Return ""
@@ -309,7 +310,7 @@ Public Class DmUserGroups
         Dim currdomain As String
         ListView1.Items.Clear()
         Try
-            Dim dom As New DirectoryServices.DirectoryEntry("LDAP://" & ComboBox1.Text)
+            Using dom As New DirectoryServices.DirectoryEntry("LDAP://" & ComboBox1.Text)
             Dim search As DirectoryServices.DirectorySearcher
             search = New DirectoryServices.DirectorySearcher(dom)
             search.Filter = ("(objectClass=group)")
@@ -317,7 +318,8 @@ Public Class DmUserGroups
             ' server's size limit are still listed in full.
             search.PageSize = 1000
 
-            For Each sr As System.DirectoryServices.SearchResult In search.FindAll
+            Using results As SearchResultCollection = search.FindAll
+            For Each sr As System.DirectoryServices.SearchResult In results
                 catts = sr.Properties
                 defg = String.Empty
                 pdomain = String.Empty
@@ -383,6 +385,8 @@ Public Class DmUserGroups
                 ListView1.Items.Add(itm)
 
             Next
+            End Using
+            End Using
         Catch ex As Exception
             Me.ListView1.Items.Add("Error " & ex.Message)
         End Try
@@ -415,7 +419,7 @@ Public Class DmUserGroups
             NetApiBufferFree(ptrResult)
             Return dc.DomainName
         Else
-
+            Return String.Empty
         End If
     End Function
 
@@ -461,12 +465,15 @@ Public Class DmUserGroups
         Dim Gstring As String
         Dim itm As ListViewItem
         Dim sellist(1) As String
-        For Each sel In ListView1.SelectedIndices
+        Dim selitems(ListView1.SelectedItems.Count - 1) As ListViewItem
+        ListView1.SelectedItems.CopyTo(selitems, 0)
+        For Each selitm As ListViewItem In selitems
+            sel = selitm.Index
             newugrp = False
             Gstring = ListView1.Items(sel).Tag
 
             For ctr = 0 To ListView2.Items.Count - 1
-                If ListView2.Items(ctr).Text = Gstring Then
+                If ListView2.Items(ctr).Tag = Gstring Then
                     newugrp = True
                     Exit For
                 End If
@@ -506,7 +513,10 @@ Public Class DmUserGroups
         Dim Gstring As String
         Dim itm As ListViewItem
         Dim sellist(1) As String
-        For Each sel In ListView2.SelectedIndices
+        Dim selitems(ListView2.SelectedItems.Count - 1) As ListViewItem
+        ListView2.SelectedItems.CopyTo(selitems, 0)
+        For Each selitm As ListViewItem In selitems
+            sel = selitm.Index
             newugrp = False
             Gstring = ListView2.Items(sel).Tag
 
@@ -516,11 +526,13 @@ Public Class DmUserGroups
                     Exit For
                 End If
             Next
-            sellist(0) = ListView2.Items(sel).Text
-            sellist(1) = ListView2.Items(sel).SubItems(1).Text
-            itm = New ListViewItem(sellist)
-            itm.Tag = ListView2.Items(sel).Tag
-            ListView1.Items.Add(itm)
+            If Not newugrp Then
+                sellist(0) = ListView2.Items(sel).Text
+                sellist(1) = ListView2.Items(sel).SubItems(1).Text
+                itm = New ListViewItem(sellist)
+                itm.Tag = ListView2.Items(sel).Tag
+                ListView1.Items.Add(itm)
+            End If
             ListView2.Items.RemoveAt(sel)
 
         Next
