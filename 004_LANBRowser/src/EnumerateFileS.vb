@@ -156,11 +156,11 @@ Friend Class EnumerateFileS
                 If stopsearching Then
                     Exit Sub
                 End If
-                ' Skips "\\" + server + "\" (Len(server) + 3 characters), e.g. "\\PC1\docs\a"
+                ' Skips the "\\" + server + "\" prefix of TheDir, e.g. "\\PC1\docs\a"
                 ' becomes "docs\a", which becomes the share for the next level.
-                If NotInExclusions(Mid(subdir, Len(server) + 4, Len(subdir))) = True Then
+                If NotInExclusions(Mid(subdir, Len(TheDir) - Len(share) + 1, Len(subdir))) = True Then
 
-                    RaiseEvent SearchSubDir(server, Mid(subdir, Len(server) + 4, Len(subdir)), ntfsinfo, TaskNumber)
+                    RaiseEvent SearchSubDir(server, Mid(subdir, Len(TheDir) - Len(share) + 1, Len(subdir)), ntfsinfo, TaskNumber)
                 End If
             Next
             FossilRecord = 0
