@@ -142,6 +142,7 @@ Friend Class FileCompare
                 ZAddtolog("One of the source directories is empty")
                 Exit Sub
             End If
+            If dst Is Nothing Then dst = New String() {}
             For x = 0 To src.Length - 1
                 parsed2 = src(x).Split(ControlChars.Tab)
                 ' An entry aborts the whole comparison only when it lacks exactly two fields and
@@ -532,10 +533,9 @@ Friend Class FileCompare
                             dstsize = dstsize & "b"
                         End If
                         filename2 = String.Empty
-                        ' Val reads only the leading number of each formatted size, so differences
-                        ' lost in the rounding are not reported. For example, 1,200,000 and
-                        ' 1,400,000 bytes both give 1.
-                        If Val(srcsize) <> Val(dstsize) Then
+                        ' The byte counts from the listings are compared; the formatted sizes
+                        ' are only shown in the report.
+                        If Val(parsed1(2)) <> Val(parsed2(2)) Then
                             filename2 = parsed3(parsed3.Length - 1)
                             RaiseEvent FoundFile2(srcserver, dstserver, LastFound, FullRemoteFilePath, filename2, "FILE SIZE DIFFERENCE", "-", srcsize & "/" & dstsize, Me.MyNumber)
                             ' The loop exits only after a report. When the sizes agree, the scan
@@ -958,7 +958,7 @@ Friend Class FileCompare
                 If (win32 And 30) = 30 Then
 
                     If GetTaskStatus(TaskNumber) = TaskStatuses.terminating Then
-                        If GetTaskStatus(TaskNumber) = TaskStatuses.starting Then
+                        If GetTaskStatus(TaskNumber) = TaskStatuses.terminating Then
                             ZAddtolog("Task " & GLobals.GetTaskTitle(TaskNumber) & " terminating")
                             stopsearching = True
                         End If
@@ -994,7 +994,7 @@ Friend Class FileCompare
                 win32 = win32 + 1
                 If ((win32 And 30) = 30) Then
                     If (GetTaskStatus(TaskNumber) = TaskStatuses.terminating) Then
-                        If GetTaskStatus(TaskNumber) = TaskStatuses.starting Then
+                        If GetTaskStatus(TaskNumber) = TaskStatuses.terminating Then
                             ZAddtolog("Task " & GLobals.GetTaskTitle(TaskNumber) & " terminating")
                             stopsearching = True
                         End If
@@ -1030,9 +1030,8 @@ Friend Class FileCompare
             filedata = fstream.ReadLine
             Dim result As Integer
             Dim x As Integer
-            ' Reading stops at the first empty line as well as at end of file, because Nothing
-            ' compares equal to "".
-            Do Until filedata = Nothing
+            ' Reading stops at end of file, when ReadLine returns Nothing.
+            Do Until filedata Is Nothing
                 For x = 0 To srchd.Length - 1
                     If fpinfo.CaseSensitive = True Then
                         result = InStr(filedata, srchd(x))
