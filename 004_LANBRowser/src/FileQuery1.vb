@@ -63,6 +63,7 @@ Public Class FileQuery1
 
             Case Else
                 MsgBox("SetFileRegsetting:Error Unknown Procedure " & GLobals.DetailedQuery)
+                Exit Sub
         End Select
         If cbFileSec.Checked Then
             val = "1"
@@ -71,6 +72,8 @@ Public Class FileQuery1
         End If
         If tbQueryString.Text.Length > 0 Then
             PropName = tbQueryString.Text
+        Else
+            PropName = String.Empty
         End If
         If rbrecall.Checked Then
             ' "0" stands for recursing all subdirectories, and GetFileRegSetting reads a 0 back as
@@ -535,7 +538,7 @@ Public Class FileQuery1
             For LoopCounter = (iarray.Length - 1) To 0 Step -1
                 itemselected = False
                 For J = ListView2.Items.Count - 1 To 0 Step -1
-                    If iarray(LoopCounter) < ListView2.Items.Count Then
+                    If iarray(LoopCounter) < ListView1.Items.Count Then
                         If ListView2.Items(J).Text = ListView1.Items(iarray(LoopCounter)).Text Then
                             'end loop
                             itemselected = True
@@ -903,6 +906,8 @@ Public Class FileQuery1
 
                 Case "NON Windows"
                     Call Me.GetFromList("NON WINDOWS")
+                Case "Windows"
+                    Call Me.GetFromList("WINDOWS")
                 Case "Servers"
                     Call Me.GetFromList("Server")
 
@@ -1026,7 +1031,7 @@ Public Class FileQuery1
         ' and the mask is "*.*". An empty text gives an empty path.
         If InStr(1, Sar(UB), "*") > 0 Then
             TempPerms.DeviceMask = Sar(UB)
-            TempPerms.DevicePaths = Mid(where, 1, Len(where) - (Len(Sar(UB)) + 1))
+            TempPerms.DevicePaths = Mid(where, 1, Math.Max(0, Len(where) - (Len(Sar(UB)) + 1)))
         Else
             TempPerms.DevicePaths = where
             TempPerms.DeviceMask = "*.*"
@@ -1073,8 +1078,12 @@ Public Class FileQuery1
 
             Exit Sub
         End If
+        Dim Parms As GLobals.SearchParameters = GetSearchParms2()
+        If Parms.OtherParameters Is Nothing Then
+            Exit Sub
+        End If
         GetGlobalSelectionsDev(GLobals.DetailedQuery)
-        GLobals.SearchStuff = GetSearchParms2()
+        GLobals.SearchStuff = Parms
         SetFileRegSetting()
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
@@ -1145,7 +1154,7 @@ Public Class FileQuery1
         Dim TS() As String
         Dim TSParms As GLobals.SearchParameters
 
-        ' Any exception here ends the save without a message.
+        ' Any exception here ends the save with a failure message.
         Try
             Dim LBFav As New LBFavs
 
@@ -1203,11 +1212,11 @@ Public Class FileQuery1
                         Case "NTFSPERMS"
                             If Not LBFav.SaveFavorites(GLobals.DetailedQuery, TS, TSParms, N, TSParms.OtherParameters, TrimFLoc) Then MsgBox("Save Favorites Failed")
 
-                        Case "FILEPROPS"
+                        Case "FILEPROPS", "FILEPROPERTIES"
 
                             If Not LBFav.SaveFavorites(GLobals.DetailedQuery, TS, TSParms, N, ds, TrimFLoc) Then MsgBox("Save Favorites Failed")
 
-                        Case "FILECONTENTS"
+                        Case "FILECONTENTS", "FILECONTENT"
 
                             If Not LBFav.SaveFavorites(GLobals.DetailedQuery, TS, TSParms, N, ds, TrimFLoc) Then MsgBox("Save Favorites Failed")
 
@@ -1218,7 +1227,7 @@ Public Class FileQuery1
                 End If
             End If
         Catch ex As Exception
-
+            MsgBox("Save Favorites Failed")
         End Try
 
 
