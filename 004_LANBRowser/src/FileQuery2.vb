@@ -343,7 +343,7 @@ Public Class FileQuery2
             For j = srt.Length - 1 To 0 Step -1
                 found = False
                 For i = ListView2.Items.Count - 1 To 0 Step -1
-                    If srt(j) < ListView2.Items.Count Then
+                    If srt(j) < ListView1.Items.Count Then
                         If ListView2.Items(i).Text = ListView1.Items(srt(j)).Text Then
                             found = True
                             Exit For
@@ -661,8 +661,10 @@ Public Class FileQuery2
                     GetFromList("BackupDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
-                Case "NON Windows"
+                Case "NON Windows", "NON NT based Windows Devices"
                     GetFromList("NON WINDOWS")
+                Case "Windows"
+                    GetFromList("WINDOWS")
                 Case "Servers"
                     GetFromList("Server")
             End Select
@@ -754,10 +756,12 @@ Public Class FileQuery2
             MsgBox("No devices selected.  Click Cancel or modify your search criterea")
             Exit Sub
         End If
+        Dim OkParms As SearchParameters = GetSearchParms2()
+        If OkParms.OtherParameters Is Nothing Then Exit Sub
         SetFileRegSetting()
         GetGlobalSelectionsDev(DetailedQuery)
 
-        SearchStuff = GetSearchParms2()
+        SearchStuff = OkParms
 
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
@@ -784,9 +788,9 @@ Public Class FileQuery2
         GLobals.FileSelPath = ""
 
         If ListView1.SelectedIndices.Count > 0 Then
-            GLobals.FileStartDev = ListView1.Items(0).Text
+            GLobals.FileStartDev = ListView1.SelectedItems(0).Text
         ElseIf ListView2.SelectedIndices.Count > 0 Then
-            GLobals.FileStartDev = ListView2.Items(0).Text
+            GLobals.FileStartDev = ListView2.SelectedItems(0).Text
         Else
             MsgBox("You have to click on a device to browse")
             Exit Sub
@@ -841,7 +845,7 @@ Public Class FileQuery2
         End If
         favoritepath = name
         favoritepath = Mid(favoritepath, n + 11, favoritepath.Length)
-        favoritepath = Mid(favoritepath, 1, favoritepath.Length - (str(str.Length - 1).Length + 1))
+        favoritepath = Mid(favoritepath, 1, Math.Max(0, favoritepath.Length - (str(str.Length - 1).Length + 1)))
 
         name = (str(str.Length - 1))
         Dim otherparms As Object()
@@ -1114,6 +1118,7 @@ Public Class FileQuery2
                 Increcurse = "FileContentrecurse"
             Case Else
                 MsgBox("SetFileRegSetting:Error Unknown Procedure " & DetailedQuery)
+                Exit Sub
         End Select
 
 
@@ -1247,11 +1252,11 @@ leave:
 
     Private Sub bnHelp_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnHelp.Click
         Select Case DetailedQuery.ToUpper
-            Case "FILE CONTENTS"
+            Case "FILE CONTENTS", "FILECONTENT", "FILECONTENTS"
                 Help.ShowHelp(Me, GLobals.Helpfile, "FileCont.htm")
             Case "FILEPROPS"
                 Help.ShowHelp(Me, GLobals.Helpfile, "FileProps.htm")
-            Case "FILE SECURITY"
+            Case "FILE SECURITY", "NTFSPERMS"
                 Help.ShowHelp(Me, GLobals.Helpfile, "NTFSPerms.htm")
             Case Else
                 Help.ShowHelp(Me, GLobals.Helpfile, "lbfeatures.htm")
