@@ -23,13 +23,13 @@ Public Class FileQuery3
     End Sub
 
     ''' <summary>
-    ''' GetFileRegSetting restores the saved path and depth, and rbrecall is then set to checked
-    ''' after it.
+    ''' rbrecall is set to checked first, and GetFileRegSetting then restores the saved path and
+    ''' depth over it.
     ''' </summary>
     Private Sub FileQuery3_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
+        rbrecall.Checked = True
         GetFileRegSetting()
         Me.Text = GLobals.DetailedQuery
-        rbrecall.Checked = True
     End Sub
     ''' <summary>
     ''' "All" is added first in both boxes because SelectionChanged treats index 0 and the text
@@ -344,7 +344,7 @@ Public Class FileQuery3
                 Found = False
 
                 For K = Me.ListView2.Items.Count - 1 To 0 Step -1
-                    If ThisEntry(J) < ListView2.Items.Count Then
+                    If ThisEntry(J) < ListView1.Items.Count Then
                         If Me.ListView2.Items(K).Text = Me.ListView1.Items(ThisEntry(J)).Text Then
                             Found = True
                             Exit For
@@ -594,8 +594,10 @@ Public Class FileQuery3
                     GetFromList("BackupDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
-                Case "NON Windows"
+                Case "NON Windows", "NON NT based Windows Devices"
                     GetFromList("NON WINDOWS")
+                Case "Windows"
+                    GetFromList("Windows")
                 Case "Servers"
                     GetFromList("Server")
             End Select
@@ -687,7 +689,7 @@ Public Class FileQuery3
         If InStr(1, F(j), "*") > 0 Then
             GLobals.TempFileContents.DeviceMask = F(j) 'the mask is at the end
             'get the path now
-            GLobals.TempFileContents.DevicePaths = Mid(Temp, 1, Len(Temp) - (Len(F(j)) + 1)) ' and the path is in front
+            GLobals.TempFileContents.DevicePaths = Mid(Temp, 1, Math.Max(0, Len(Temp) - (Len(F(j)) + 1))) ' and the path is in front
         Else
             GLobals.TempFileContents.DevicePaths = Temp 'he is all path
             GLobals.TempFileContents.DeviceMask = "*.*" 'with a default mask
@@ -708,6 +710,8 @@ Public Class FileQuery3
             GLobals.TempFileContents.reccount = Val(Me.tbreccount.Text)
             If GLobals.TempFileContents.reccount = 0 Then
                 MsgBox("The recursive count must be at least 1")
+                GLobals.GlobalCollection.Clear()
+                GLobals.GlobalInUse = False
                 Exit Sub
             End If
         End If
@@ -743,6 +747,7 @@ Public Class FileQuery3
         End If
         SetFileRegSetting()
         GetGlobalSelectionsDev(GLobals.DetailedQuery)
+        If Not Me.rbrecall.Checked AndAlso GLobals.TempFileContents.reccount = 0 Then Exit Sub
         Me.DialogResult = DialogResult.OK
 
 
@@ -769,9 +774,9 @@ Public Class FileQuery3
 
         GLobals.FileSelPath = ""
         If Me.ListView1.SelectedIndices.Count > 0 Then
-            GLobals.FileStartDev = Me.ListView1.Items(0).Text
+            GLobals.FileStartDev = Me.ListView1.SelectedItems(0).Text
         ElseIf Me.ListView2.SelectedIndices.Count > 0 Then
-            GLobals.FileStartDev = Me.ListView2.Items(0).Text
+            GLobals.FileStartDev = Me.ListView2.SelectedItems(0).Text
         Else
             MsgBox("You have to click on a device to browse")
             Exit Sub
@@ -1012,7 +1017,7 @@ Public Class FileQuery3
         Else
             somepath = g
             somepath = Mid(somepath, stpath + 11, somepath.Length)
-            somepath = Mid(somepath, 1, somepath.Length - (somename(somename.Length - 1).Length + 1))
+            somepath = Mid(somepath, 1, Math.Max(0, somepath.Length - (somename(somename.Length - 1).Length + 1)))
 
             g = somename(somename.Length - 1)
             ReDim somedevs(Me.ListView2.Items.Count - 1)
@@ -1162,7 +1167,7 @@ Public Class FileQuery3
         Select Case GLobals.DetailedQuery.ToUpper
             Case "FILECONTENTS"
                 Help.ShowHelp(Me, GLobals.Helpfile, "FileCont.htm")
-            Case "FILE PROPERTIES"
+            Case "FILE PROPERTIES", "FILEPROPS"
                 Help.ShowHelp(Me, GLobals.Helpfile, "FileProps.htm")
             Case "FILE SECURITY", "NTFSPERMS"
                 Help.ShowHelp(Me, GLobals.Helpfile, "NTFSPerms.htm")
