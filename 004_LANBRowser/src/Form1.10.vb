@@ -61,6 +61,7 @@ Partial Public Class Form1
             ctr = InStr(Line, "=")
             If ctr = 0 Then
                 ZAddtolog("RestartTask: " & refreshfilename & " is corrupt or invalid")
+                REFIL.Close()
                 Exit Sub
             End If
             Name = Mid(Line, 1, ctr - 1)
@@ -270,11 +271,11 @@ Partial Public Class Form1
         If istitle = False Then
             If GetTaskSearchParms(Mynumber, sp) = True Then
                 Dim tmpstrs1 As String() = propinfo.Split(vbTab)
-                Dim cusername(tmpstrs1.Length - 2) As String
+                Dim cusername(tmpstrs1.Length - 1) As String
                 cusername(0) = Username
                 cusername(1) = domain
                 For j = 2 To tmpstrs1.Length - 1
-                    cusername(j - 2) = tmpstrs1(j)
+                    cusername(j) = tmpstrs1(j)
                 Next
                 ' Rows whose user name is "ERROR" bypass the filter so failures still reach the
                 ' log.
