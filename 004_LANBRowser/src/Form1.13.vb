@@ -23,7 +23,8 @@ Partial Public Class Form1
     Private WithEvents SearchApp As W32InstApps
     Private WithEvents OPF As W32OpenFiles
     ''' <summary>
-    ''' LocalGroupInfoThread1 and GroupInfoThread1 both assign grinfo.
+    ''' LocalGroupInfoThread1 and GroupInfoThread1 join their own W32Groups to its handler with
+    ''' AddHandler instead, so overlapping tasks neither replace nor clear each other's instance.
     ''' </summary>
     Private WithEvents grinfo As W32Groups
 
@@ -103,6 +104,7 @@ Partial Public Class Form1
         Dim item As String
         Dim x As Integer
         Dim l() As String
+        Dim sa As W32InstApps = Nothing
         Try
             ' With an empty GlobalCollection this makes a zero-length array. The task is still
             ' registered, runs no targets, and is marked finished at once.
@@ -137,13 +139,14 @@ Partial Public Class Form1
             CreateRefreshFile(tnum, "APPLICATIONSEARCH", l, cpar)
             SetTaskStatus(tnum, TaskStatuses.running)
             l = Nothing
-            SearchApp = New W32InstApps
+            sa = New W32InstApps
+            AddHandler sa.ShowData, AddressOf searchapp_ShowData
             ' The queue is only walked, not dequeued, so targets run in the order they were
             ' collected.
             For Each item In mq
                 targ1 = item
                 AddTaskinfo(tnum, "Starting for " & targ1)
-                SearchApp.SearchForApp(targ1, other, tnum)
+                sa.SearchForApp(targ1, other, tnum)
                 AddTaskinfo(tnum, "Finished " & targ1)
                 ' Termination is checked only between targets. A target already being queried
                 ' finishes before the loop stops.
@@ -155,7 +158,6 @@ Partial Public Class Form1
             ' An exception from any target ends the whole loop. Later targets are not queried.
             ZAddtolog("Error running application search query. " & ex.Message)
         End Try
-        SearchApp = Nothing
         ' The task reaches finished even after an error or early termination. If the error came
         ' before the task was registered, tnum is still 0 here.
         SetTaskStatus(tnum, TaskStatuses.finished)
@@ -456,7 +458,8 @@ Partial Public Class Form1
         CreateRefreshFile(tnum, "LOCALGROUPS", l, cpar)
         SetTaskStatus(tnum, TaskStatuses.running)
         l = Nothing
-        grinfo = New W32Groups
+        Dim lgr As New W32Groups
+        AddHandler lgr.Groupinfo, AddressOf Grinfo_groupinfo
         For Each item In mq
             targ1 = item
             ' Both "PC1" and "\\PC1" end up passed as "\\PC1". Mid from position 3 drops the two
@@ -465,7 +468,7 @@ Partial Public Class Form1
                 targ1 = Mid(targ1, 3, targ1.Length)
             End If
             AddTaskinfo(tnum, "Starting for " & targ1)
-            grinfo.GetGroups("\\" & targ1, tnum)
+            lgr.GetGroups("\\" & targ1, tnum)
             AddTaskinfo(tnum, "Finished " & targ1)
             If GetTaskStatus(tnum) = TaskStatuses.terminating Then
                 Exit For
@@ -639,14 +642,14 @@ Partial Public Class Form1
         For Each item In mq
             ' A fresh W32Groups is created for each target and dropped afterwards, so no instance
             ' carries over from one target to the next.
-            grinfo = New W32Groups
+            Dim gr As New W32Groups
+            AddHandler gr.Groupinfo, AddressOf Grinfo_groupinfo
             targ1 = item
             AddTaskinfo(tnum, "Starting for " & targ1)
             ' Unlike LocalGroupInfoThread1, the target name is passed without adding a "\\"
             ' prefix.
-            grinfo.GetGroups(targ1, tnum)
+            gr.GetGroups(targ1, tnum)
             AddTaskinfo(tnum, "Finished " & targ1)
-            grinfo = Nothing
             If GetTaskStatus(tnum) = TaskStatuses.terminating Then
                 Exit For
             End If
