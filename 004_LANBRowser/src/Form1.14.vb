@@ -191,10 +191,10 @@ Partial Public Class Form1
         owner = ntfsinf.GetFileOwner(servername & "\" & filename)
         SA = {servername, filename, "FOLDER", perm, owner}
 
-        ' Returning here also skips the SearchDrive call below, so nothing under a rejected folder
-        ' is scanned.
+        ' A rejected folder is not written, but the folders under it are still scanned.
         If GetTaskSearchParms(mytasknumber, Tdata) Then
             If SearchOk(Tdata, sa) = False Then
+                shares.SearchDrive(servername, filename, ntinfo, mytasknumber)
                 Exit Sub
             End If
         End If
@@ -455,13 +455,13 @@ Partial Public Class Form1
             ' Each tab-separated search string is turned into a separate line ending in a carriage
             ' return.
             .Searchstrings = c.OtherParameters(1).Replace(vbTab, vbCr)
+            .reccount = Val(inf1(4))
             ' Only one of recall and reconly is assigned. The other keeps the value copied from
             ' TempFileContents.
-            If Val(inf1(1)) = 1 Then
+            If CBool(inf1(2)) Then
                 .recall = True
             Else
                 .reconly = True
-                .reccount = Val(inf1(4))
             End If
             ' Any positive value turns the option on; zero or text that is not a number turns it
             ' off.
