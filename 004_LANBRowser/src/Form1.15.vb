@@ -51,7 +51,8 @@ Partial Public Class Form1
 
         ' OtherParameters(0) holds tab-separated fields read by position: 0 primary device, 1
         ' paths, 2 mask, 3 recall flag, 5 record count, 6 compare flags. Too few fields throws
-        ' here, and the catch returns before any task is created or GlobalCollection is cleared.
+        ' here, and the catch clears GlobalCollection, releases GLobalInUse and returns before
+        ' any task is created.
         Dim m As String() = SearchStuff1.OtherParameters(0).Split(vbTab)
         Dim FCS As GLobals.FileCompStruct
         Try
@@ -85,6 +86,8 @@ Partial Public Class Form1
             End If
         Catch ex As Exception
             MsgBox("Error parsing File comparison parameters")
+            GlobalCollection.Clear()
+            GLobalInUse = False
             Return
         End Try
         ' Order matters: the task is added, the shared collection is emptied, search parameters
@@ -249,10 +252,11 @@ Partial Public Class Form1
         Dim outputs() As String = pp1.Split(vbTab)
         Dim ub As Integer = outputs.Length - 1
         If outputs.Length < NumberOfProps - 1 Then
-            ReDim outputs(NumberOfProps - 1)
-            For SS As Integer = ub To NumberOfProps - 1
+            ReDim Preserve outputs(NumberOfProps - 1)
+            For SS As Integer = ub + 1 To NumberOfProps - 1
                 outputs(SS) = " "
             Next
+            mystring = String.Empty
             For x = 0 To outputs.Length - 1
                 mystring &= outputs(x)
                 If x < outputs.Length - 1 Then
