@@ -261,6 +261,9 @@ Partial Public Class Form1
         End If
     End Sub
     Private Sub mnNewshare_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnNewshare.Click
+        If ListView1.SelectedItems.Count = 0 Then
+            Exit Sub
+        End If
         Dim fns As New frmNewShare
         fns.DeviceName = ListView1.SelectedItems(0).Text
         Dim rv As DialogResult
@@ -547,7 +550,7 @@ Partial Public Class Form1
             MsgBox("Nothing to save!")
             Exit Sub
         End If
-        If ListView1.SelectedItems Is Nothing Then
+        If ListView1.SelectedItems.Count = 0 Then
             MsgBox("Please select items on this display first.")
             Exit Sub
         End If
