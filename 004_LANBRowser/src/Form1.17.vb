@@ -172,6 +172,7 @@ Partial Public Class Form1
             Next
             oSw.Close()
         Catch ex
+            oSw.Close()
             MsgBox("Unable to create Temporary File " & tfname & ".  " & ex.Message)
             Exit Sub
         End Try
@@ -329,6 +330,7 @@ Partial Public Class Form1
 
             istr.Close()
         Catch ex
+            If Not istr Is Nothing Then istr.Close()
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             GLobals.ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
         End Try
@@ -418,6 +420,7 @@ Partial Public Class Form1
 
             istr.Close()
         Catch ex
+            If Not istr Is Nothing Then istr.Close()
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             GLobals.ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
         End Try
@@ -506,6 +509,7 @@ Partial Public Class Form1
 
             istr.Close()
         Catch ex
+            If Not istr Is Nothing Then istr.Close()
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             GLobals.ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
         End Try
