@@ -75,11 +75,11 @@ Partial Public Class Form1
         Dim k As Integer
         i = 0
         mydirect = GLobals.DefDir & "Mydomains.ini"
+        Dim strm As System.IO.StreamReader = Nothing
         Try
             If System.IO.File.Exists(mydirect) = False Then
                 Return False
             End If
-            Dim strm As System.IO.StreamReader
             strm = New System.IO.StreamReader(mydirect)
             sline = strm.ReadLine
             Dim SA() As String
@@ -138,6 +138,7 @@ Partial Public Class Form1
             strm.Close()
             Return False
         Catch ex As Exception
+            If strm IsNot Nothing Then strm.Close()
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             GLobals.ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
         End Try
@@ -154,11 +155,11 @@ Partial Public Class Form1
         Dim k As Integer
         i = 0
         mydirect = GLobals.DefDir & "MyLogins.ini"
+        Dim strm As System.IO.StreamReader = Nothing
         Try
             If System.IO.File.Exists(mydirect) = False Then
                 Return False
             End If
-            Dim strm As System.IO.StreamReader
             strm = New System.IO.StreamReader(mydirect)
             sline = strm.ReadLine
             Dim SA() As String
@@ -208,6 +209,7 @@ Partial Public Class Form1
             strm.Close()
             Return False
         Catch ex As Exception
+            If strm IsNot Nothing Then strm.Close()
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             GLobals.ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
         End Try
