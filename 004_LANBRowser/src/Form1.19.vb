@@ -609,6 +609,11 @@ Partial Public Class Form1
 
         End While
         fileReader.Close()
+        Try
+            File.Delete(temp)
+        Catch ex As Exception
+
+        End Try
 
         Try
             pdoc = New TextDocument(printReady)   ' here I obtain the Document object
@@ -679,7 +684,11 @@ Partial Public Class Form1
             e.HasMorePages = False
             ' Reset printer offset for the next document
             theDocument.offset = 0
+            theDocument.Pagenumber = 0
         End If
+        actualFont.Dispose()
+        strFormat.Dispose()
+        pen.Dispose()
     End Sub
 
 
