@@ -10,6 +10,7 @@ Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
     Private WithEvents zsysup As W32Sysup
+    Private ReadOnly zsysupLock As New Object
     Private WithEvents fComply As frmCompliance
 
     Private Sub Compliance_Top_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Compliance_Top.Click
@@ -88,19 +89,21 @@ Partial Public Class Form1
         GLobals.CreateRefreshFile(tasknumber, GLobals.DetailedQuery, D1, sparms)
         GLobals.SetTaskStatus(tasknumber, GLobals.TaskStatuses.running)
         D1 = Nothing
-        zsysup = New W32Sysup
-        ' iterate thru the devices
-        For Each zitem1 In D
-            Dim xdev As String
-            xdev = zitem1
+        SyncLock zsysupLock
+            zsysup = New W32Sysup
+            ' iterate thru the devices
+            For Each zitem1 In D
+                Dim xdev As String
+                xdev = zitem1
 
-            GLobals.AddTaskinfo(tasknumber, "Starting for " & xdev)
-            zsysup.GetUpTime(xdev, tasknumber)
-            GLobals.AddTaskinfo(tasknumber, "Finished " & xdev)
-            If GLobals.GetTaskStatus(tasknumber) = GLobals.TaskStatuses.terminating Then
-                Exit For
-            End If
-        Next
+                GLobals.AddTaskinfo(tasknumber, "Starting for " & xdev)
+                zsysup.GetUpTime(xdev, tasknumber)
+                GLobals.AddTaskinfo(tasknumber, "Finished " & xdev)
+                If GLobals.GetTaskStatus(tasknumber) = GLobals.TaskStatuses.terminating Then
+                    Exit For
+                End If
+            Next
+        End SyncLock
         GLobals.SetTaskStatus(tasknumber, GLobals.TaskStatuses.finished)
         If GLobals.Debugging Then GLobals.ZAddtolog("task " & tasknumber & " finished.")
     End Sub
