@@ -376,7 +376,7 @@ Partial Public Class Form1
                     Dim ind As Integer = Me.ListView1.Items.Count
                     ' Icons are matched on upper-cased type. A type not listed keeps the default
                     ' image index.
-                    Select Case it(1).ToUpper
+                    Select Case UCase(it(1))
                         Case "PRIMARYDC", "DC"
                             Listitem.ImageIndex = 0 ' "DC"
                         Case "BACKUPDC"
