@@ -20,9 +20,13 @@ Partial Public Class Form1
             O = Mid(O, 8, O.Length)
         End If
 
-        ' An unresolvable name throws here, before any row is added. Only the first address is
+        ' An unresolvable name leaves the IP column empty. Only the first address is
         ' kept.
-        Dim hostip As String = Dns.GetHostByName(D).AddressList(0).ToString()
+        Dim hostip As String = ""
+        Try
+            hostip = Dns.GetHostByName(D).AddressList(0).ToString()
+        Catch ex As Exception
+        End Try
         ' Column order is name, type, fixed name, v, IP, raw name. TraceRoute reads the IP from
         ' column 4.
         Dim dev_s() As String = New String() {D, T, GLobals.FixName(O), v, hostip, O}
@@ -653,7 +657,7 @@ Partial Public Class Form1
                 itms = s_s
                 ' Column 6 is left empty in s_s and filled afterwards with the NTFS permission
                 ' text for the share.
-                itms(6) = GetNTFSPerms(devname, itms(1))
+                itms(6) = GetNTFSPerms(thedevice, itms(1))
                 ' Here a share row is written only when the task has search parameters and the row
                 ' passes SearchOk.
                 If GetTaskSearchParms(tasknumber, Search) = True Then
