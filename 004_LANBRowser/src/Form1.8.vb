@@ -12,6 +12,7 @@ Partial Public Class Form1
     ''' </summary>
     Private WithEvents DUsers As ADUsers
     Private WithEvents Z1 As W32Netinfo
+    Private ReadOnly NetinfoLock As New Object
     Private WithEvents evl As W32Eventlogs
     Private WithEvents ADU As ADUsers
     Private WithEvents DCOMP As CompSysInfo
@@ -598,10 +599,11 @@ Partial Public Class Form1
         GLobals.CreateRefreshFile(j, "NETWORKINFORMATION", MyQuerySpecs, searchparms)
         GLobals.SetTaskStatus(j, GLobals.TaskStatuses.running)
         MyQuerySpecs = Nothing
-        Z1 = New W32Netinfo
 
         Dim name As String
         Dim sl2 As String
+        SyncLock NetinfoLock
+        Z1 = New W32Netinfo
         For Each sl2 In l1
             name = sl2.ToString
             ' WMI is tried first. Getinfob is used only when GetinfoWMI returns False for that
@@ -613,6 +615,7 @@ Partial Public Class Form1
                 Exit For
             End If
         Next
+        End SyncLock
         ' name holds the last machine visited, which is the one where a termination request
         ' stopped the loop.
         GLobals.AddTaskinfo(j, "Finished " & name)
