@@ -107,7 +107,7 @@ Partial Public Class Form1
             ' not polled.
             If ldev.Length = 0 Then
                 GLobals.ZAddtolog("Connections report Error: Device name is nothing")
-                Exit Sub
+                Exit For
             End If
 
             Dim numconnects As Long
@@ -299,7 +299,7 @@ Partial Public Class Form1
         ' first selected item.
         If g > 1 Then
             DoShutDown()
-        Else
+        ElseIf g = 1 Then
 
             Dim fshutdown As New frmshutdown
 
@@ -341,8 +341,11 @@ Partial Public Class Form1
         GLobals.DetailedQuery = "Scheduled Jobs"
 
         If ListView1.SelectedItems.Count = 1 Then
-            ' The shared queue is claimed here without waiting on GlobalInUse. Names get the "\\"
+            ' The shared queue is claimed here once GlobalInUse is released. Names get the "\\"
             ' prefix that marks a single machine.
+            While GLobals.GlobalInUse = True
+                Application.DoEvents()
+            End While
             GLobals.GlobalInUse = True
             For Each mideviceType As Integer In ListView1.SelectedIndices
                 GLobals.GlobalCollection.Enqueue("\\" + ListView1.Items(mideviceType).Text)
@@ -418,7 +421,7 @@ Partial Public Class Form1
 
                 Dim lname As String = Prutchet.FileName
 
-                Dim sw As New StreamWriter(lname)
+                Using sw As New StreamWriter(lname)
 
                 Dim i As Integer
                 Dim j As Integer
@@ -447,6 +450,7 @@ Partial Public Class Form1
                 Next
 
                 sw.Close()
+                End Using
             End If
         Catch ex As Exception
             MsgBox("Error saving file " & ex.Message)
@@ -699,6 +703,7 @@ Partial Public Class Form1
             ipstring = ListView1.Items(j).SubItems(4).Text
 
             Dim baloney() As String = ipstring.Split(".")
+            If baloney.Length < 3 Then Continue For
             ipstring = baloney(0) & "." & baloney(1) & "." & baloney(2)
             Dim i As Integer
             Dim abc As Integer = 0
@@ -707,7 +712,7 @@ Partial Public Class Form1
             For i = 0 To ListView2.Items.Count - 1
                 tststr = ListView2.Items(i).Text
 
-                If InStr(tststr, ipstring & "(") > 0 Then
+                If InStr(tststr, ipstring & "(") = 1 Then
                     Ghela = True
                     abc = 0
                     ' Val reads digits after "(" and stops at ")". For example, "192.168.1(3)"
