@@ -539,8 +539,10 @@ Public Class FrmCreateUsers
                         End If
 
                     End With
+                    SubDirEntry.Dispose()
                 Next
             End With
+            de.Dispose()
         Catch tcatch As Exception
             MsgBox("Error " & tcatch.ToString)
         End Try
@@ -561,6 +563,7 @@ Public Class FrmCreateUsers
     End Function
     Private Sub Addit()
         If tv.Visible = True Then
+            If tv.SelectedNode Is Nothing Then Exit Sub
             ' The Tag, not the display text, is stored as the location. For directory domains that
             ' is the FQDN or the DN path later passed to CreateDomUser.
             If Isdupe(tv.SelectedNode.Tag) = False Then
