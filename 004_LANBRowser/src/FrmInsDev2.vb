@@ -502,7 +502,7 @@ Public Class frmInsDev2
             Case 1, 4
                 bndevinfo.Enabled = False
             Case Else
-                bndevinfo.Enabled = True
+                CHeckButton()
         End Select
 
     End Sub
