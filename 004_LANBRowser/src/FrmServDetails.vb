@@ -27,6 +27,7 @@ Public Class FrmServDetails
     Public ServProp As System.ServiceProcess.ServiceController
 
     Private haschanged As Boolean = False
+    Private writeComplete As Boolean = False
     ''' <summary>
     ''' Snapshot of the values as last loaded or written; WriteSettings compares the controls
     ''' against these.
@@ -65,6 +66,7 @@ Public Class FrmServDetails
         Dim objItem As IADs
         Dim clsObject, ServiceName As String
         Dim exit_sub As Boolean
+        writeComplete = False
         Try
             For Each objItem In objMachine
                 If objItem.Class.ToUpper = "SERVICE" Then
@@ -84,7 +86,7 @@ Public Class FrmServDetails
                     objService.DisplayName = tbDisplayName.Text
                     objService.SetInfo()
                 Catch myEx As Exception
-                    MsgBox("Unable to set display name " & myEx.Message)
+                    Throw New Exception("Unable to set display name " & myEx.Message)
                 End Try
             End If
 
@@ -131,12 +133,17 @@ Public Class FrmServDetails
                 End If
             Else
 
-                ' This branch writes account and password on every save, not only when they
-                ' changed. Only the first password box is read.
+                ' This branch writes account and password only when the account changed or a
+                ' password was typed. Both password boxes must match.
                 Dim pwd As String = Me.tbpwd1.Text
                 Dim accnt As String = Me.tbaccount.Text
-                If Not SeTServiceUserAndPassword(ServProp.MachineName, ServProp.ServiceName, accnt, pwd) Then
-                    Throw New Exception("WriteSettings: Unable to set the user and password")
+                If pwd <> Me.tbpwd2.Text Then
+                    Throw New Exception("WriteSettings: The passwords do not match")
+                End If
+                If accnt.ToUpper <> SVLogonAs.ToUpper Or pwd.Length > 0 Then
+                    If Not SeTServiceUserAndPassword(ServProp.MachineName, ServProp.ServiceName, accnt, pwd) Then
+                        Throw New Exception("WriteSettings: Unable to set the user and password")
+                    End If
                 End If
             End If
             changed = False
@@ -249,6 +256,7 @@ Public Class FrmServDetails
         ' Reached only when every write succeeded. After a failure the old snapshot stays, and the
         ' next Apply compares against it again.
         SaveServiceSettings()
+        writeComplete = True
     End Sub
     ''' <summary>
     ''' Copies the controls into the snapshot that WriteSettings compares against.
@@ -270,10 +278,9 @@ Public Class FrmServDetails
         SVRecovery1 = Me.ff.SelectedIndex
         SVRecovery2 = Me.sf.SelectedIndex
         SVRecovery3 = Me.ssf.SelectedIndex
-        ' These two convert the text directly rather than through Val, so non-numeric text throws
-        ' here instead of becoming 0.
-        SVResetFailCountDays = Me.rsetFailCount.Text
-        SVResetFailCountMinutes = Me.sDelay.Text
+        ' These two convert the text through Val, so empty or non-numeric text becomes 0.
+        SVResetFailCountDays = Val(Me.rsetFailCount.Text)
+        SVResetFailCountMinutes = Val(Me.sDelay.Text)
         SVRunProgram = tbprogram.Text
         SVCommandLineParameters = clp.Text
         SVAppendFailCount = Me.afc.Checked
@@ -488,6 +495,7 @@ Public Class FrmServDetails
     ''' overwrites the one from GetServiceStatus, e.g. Running is shown as Started.
     ''' </summary>
     Private Sub SetServiceButtons()
+        TheServ.Refresh()
         Dim bCanStop As Boolean = TheServ.CanStop
         Dim bCanStop2 As Boolean = TheServ.CanStop
         Dim bCanPause As Boolean = TheServ.CanPauseAndContinue
@@ -655,13 +663,13 @@ Public Class FrmServDetails
         Dim sdesc As String
         Dim result As Integer
 
+        Dim hmem As IntPtr = New IntPtr(0)
         Try
             scmhandle = ServicesMod.OpenSCManager(UNCDevname, Nothing, ServicesMod.ServiceControlManagerType.SC_MANAGER_ALL_ACCESS)
             ' A zero handle means the open failed.
             If scmhandle < 1 Then Throw New Exception("Unable to open the Services Manager.")
             svhandle = ServicesMod.OpenService(scmhandle, ServiceName, ServicesMod.ACCESS_TYPE.SERVICE_ALL_ACCESS)
             If svhandle < 1 Then Throw New Exception("Unable to open the Service for modification.")
-            Dim hmem As IntPtr
             hmem = New IntPtr(0)
             Dim cbbuf As Integer
             Dim bytesneeded As Integer
@@ -678,6 +686,7 @@ Public Class FrmServDetails
 
             If bResult = False And cbbuf > 0 Then
                 Marshal.FreeHGlobal(hmem)
+                hmem = New IntPtr(0)
                 System.GC.Collect()
 
                 cbbuf = cbbuf
@@ -698,17 +707,16 @@ Public Class FrmServDetails
 
             Catch ex As Exception
                 MsgBox("Unable to Get service information " & ex.Message)
+                Marshal.FreeHGlobal(hmem)
+                If svhandle > 0 Then SvClosed = ServicesMod.CloseServiceHandle(svhandle)
                 If scmhandle > 0 Then bScClosed = ServicesMod.CloseServiceHandle(scmhandle)
 
                 Exit Function
             End Try
             resetafter = sfa.dwResetPeriod
-            ' Seconds become days only when the period is at least a day. 172800 becomes 2, and
-            ' 129600 (1.5 days) rounds to 2 on assignment to Integer. Periods under a day are
-            ' shown as raw seconds.
-            If resetafter >= 86400 Then
-                resetafter = resetafter / 86400
-            End If
+            ' Seconds become days. 172800 becomes 2, and 129600 (1.5 days) rounds to 2 on
+            ' assignment to Integer. Shorter periods may round to 0.
+            resetafter = resetafter / 86400
             Me.rsetFailCount.Text = resetafter
             actAddr = sfa.lpsaActions
             cmd = String.Empty
@@ -835,6 +843,9 @@ Public Class FrmServDetails
             Return myReturnValue
 
         Catch ee As Exception
+            If Not hmem.Equals(IntPtr.Zero) Then Marshal.FreeHGlobal(hmem)
+            If svhandle > 0 Then SvClosed = ServicesMod.CloseServiceHandle(svhandle)
+            If scmhandle > 0 Then bScClosed = ServicesMod.CloseServiceHandle(scmhandle)
             Throw ee
         End Try
 
@@ -869,10 +880,11 @@ Public Class FrmServDetails
 
     ''' <summary>
     ''' An exception from WriteSettings leaves the dialog open. A normal return closes it with OK,
-    ''' and that includes the early return when no program is entered.
+    ''' except the early return when no program is entered, which also leaves it open.
     ''' </summary>
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button2.Click
         WriteSettings()
+        If Not writeComplete Then Exit Sub
         DialogResult = DialogResult.OK
     End Sub
     ''' <summary>
