@@ -283,7 +283,7 @@ Public Class FrmSettings
         ' OldSys is the baseline SaveSettings compares against to decide whether to create a new
         ' system log.
         OldSys = tbsyslog.Text
-        OldCh = CStr(tbchlog.Enabled)
+        OldCh = tbchlog.Text
 
         Try
             ' A value outside 0 to 2 leaves every option unchecked, and a later save stores 0.
@@ -304,7 +304,7 @@ Public Class FrmSettings
         Dim L As Integer
         If AutoLoadChanged Then
             If AutoLoad = 1 Then
-                L = Len(AutoLoadFile)
+                L = Len(TextBox1.Text)
                 If L = 0 Then
                     ' This only warns; nothing stops the form from closing.
                     MsgBox("You must Enter a FileName to AutoLoad")
