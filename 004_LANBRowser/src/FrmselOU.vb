@@ -84,8 +84,15 @@ Public Class FrmselOU
 
     End Sub
 
+    Private Sub tv_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles tv.AfterCollapse
+        If e.Node.ImageIndex = 2 Then
+            e.Node.ImageIndex = 1
+            e.Node.SelectedImageIndex = 1
+        End If
+    End Sub
+
     Private Sub GetSubFolders(ByVal nod As TreeNode)
-        Dim deSub As DirectoryEntry
+        Dim deSub As DirectoryEntry = Nothing
         Dim CurNode As String
         Dim ctnr As Boolean = True
         Dim de As DirectoryEntry
@@ -160,12 +167,17 @@ Public Class FrmselOU
                     End Select
                     nn = Nothing
                 End If
+                de.Dispose()
 
             Next
         Catch ea As Exception
             ' Nodes added before the error stay in the tree.
             MsgBox("FrmSelou:GetSubFolders error " & ea.ToString)
 
+        Finally
+            If deSub IsNot Nothing Then
+                deSub.Dispose()
+            End If
         End Try
 
 
@@ -178,6 +190,9 @@ Public Class FrmselOU
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
         ' The label holds the Tag of the last selected node, so this is empty if nothing was
         ' selected.
+        If Label1.Text.StartsWith("GTDFQDN01") Then
+            Exit Sub
+        End If
         Browsetarget = Label1.Text
         DialogResult = DialogResult.OK
     End Sub
