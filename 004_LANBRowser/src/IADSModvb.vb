@@ -97,11 +97,13 @@ Module IADSModvb
             mysearcher.Filter = "(&(name=" & EscapeLdapFilterValue(uname) & ")(objectCategory=group))"
             ' Only the first match is returned; if several groups share the name, the search order
             ' decides which one.
-            For Each resultz As System.DirectoryServices.SearchResult In mysearcher.FindAll
-                Dim path As String = resultz.Path
-                path = Mid(path, 8, path.Length)
-                Return path
-            Next
+            Using groupresults As System.DirectoryServices.SearchResultCollection = mysearcher.FindAll
+                For Each resultz As System.DirectoryServices.SearchResult In groupresults
+                    Dim path As String = resultz.Path
+                    path = Mid(path, 8, path.Length)
+                    Return path
+                Next
+            End Using
             Return String.Empty
         Catch ex As Exception
             Return String.Empty
@@ -142,11 +144,13 @@ Module IADSModvb
             Dim mysearcher As System.DirectoryServices.DirectorySearcher = New System.DirectoryServices.DirectorySearcher(Entry)
             ' Only the first person with this name is returned.
             mysearcher.Filter = "(&(name=" & EscapeLdapFilterValue(uname) & ")(objectCategory=person))"
-            For Each resultz As System.DirectoryServices.SearchResult In mysearcher.FindAll
-                Dim path As String = resultz.Path
-                path = Mid(path, 8, path.Length)
-                Return path
-            Next
+            Using userresults As System.DirectoryServices.SearchResultCollection = mysearcher.FindAll
+                For Each resultz As System.DirectoryServices.SearchResult In userresults
+                    Dim path As String = resultz.Path
+                    path = Mid(path, 8, path.Length)
+                    Return path
+                Next
+            End Using
             Return String.Empty
         Catch ex As Exception
             Return String.Empty
@@ -362,6 +366,7 @@ End Module
                     RaiseEvent DeviceAvailable(Devname, Location, Showpw, Tnum, False)
                 End If
             Catch ex As Exception
+                RaiseEvent DeviceAvailable(Devname, Location, Showpw, Tnum, False)
             End Try
 
         End Sub
