@@ -194,6 +194,7 @@ Friend Class LBFavs
                                  ByVal PathToLoad As String) As Boolean
         ' This routine finds the requested file and loads it into sp
         Dim FavPath As String
+        Dim sw As StreamReader = Nothing
 
         If PathToLoad.Length = 0 Then
             FavPath = GLobals.DefDir & "Favorites\" & Section & "\"
@@ -214,7 +215,7 @@ Friend Class LBFavs
             Dim optionCount As Integer = 0
             Dim OtherParmsCount As Integer = 0
 
-            Dim sw As StreamReader = New StreamReader(fav)
+            sw = New StreamReader(fav)
 
             favDevices = Nothing
             Dim rw As String = sw.ReadLine
@@ -267,10 +268,12 @@ Friend Class LBFavs
             Loop
 
             sw.Close()
-
+            If devcount > 0 Then favDevices = CType(devs.Clone(), String())
             Return True
         Catch ex As Exception
             Return False
+        Finally
+            If sw IsNot Nothing Then sw.Close()
         End Try
 
 
