@@ -1,10 +1,9 @@
 Public Class LaunchShareProps
     ''' <summary>
-    ''' These fields are Shared, so constructing another instance replaces the device and share for
-    ''' every instance.
+    ''' These fields hold the device and share for this instance only.
     ''' </summary>
-    Shared TheDevice As String
-    Shared TheShare As String
+    Private TheDevice As String
+    Private TheShare As String
     Public Sub New(ByVal Devname As String, ByVal ShareName As String)
         TheDevice = Devname
         TheShare = ShareName
