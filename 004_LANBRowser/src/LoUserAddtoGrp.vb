@@ -119,6 +119,7 @@ Public Class LoUserAddtoGrp
         retval = DsGetDcName(Nothing, Domain, domainguid, sitename, 16, infoPtr)
         If retval = 0 Then
             dcinfo = CType(Marshal.PtrToStructure(infoPtr, GetType(DOMAIN_CONTROLLER_INFO)), DOMAIN_CONTROLLER_INFO)
+            NetApiBufferFree(infoPtr)
             Return dcinfo.DomainControllerName
         Else
             Return ""
@@ -270,7 +271,8 @@ Public Class LoUserAddtoGrp
             Dim lt As String
             Dim cn As String
             Dim ee, val As Object
-            For Each ObjResult In deSearch.FindAll
+            resCollection = deSearch.FindAll
+            For Each ObjResult In resCollection
 
                 pCollection = ObjResult.Properties
                 adspath = String.Empty
@@ -296,6 +298,9 @@ Public Class LoUserAddtoGrp
                 litem.ImageIndex = 4
                 ListView1.Items.Add(litem)
             Next
+            resCollection.Dispose()
+            deSearch.Dispose()
+            domEntry.Dispose()
         Catch ex As Exception
             ListView1.Items.Add("Error " & ex.Message)
         End Try
@@ -325,7 +330,8 @@ Public Class LoUserAddtoGrp
             Dim val As Object
             Dim Comment As String
             Dim grpType, itmGroupType As Integer
-            For Each ObjResult In deSearch.FindAll
+            resCollection = deSearch.FindAll
+            For Each ObjResult In resCollection
                 pCollection = ObjResult.Properties
                 adspath = String.Empty
                 fname = String.Empty
@@ -359,6 +365,9 @@ Public Class LoUserAddtoGrp
                     ListView2.Items.Add(litem)
                 End If
             Next
+            resCollection.Dispose()
+            deSearch.Dispose()
+            domEntry.Dispose()
         Catch ex As Exception
             ListView1.Items.Add("Error " & ex.Message)
         End Try
@@ -504,6 +513,7 @@ Public Class LoUserAddtoGrp
             x1.SearchRoot = m
             x1.SearchFor = Username
             If x1.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then SearchCancelled = True
+            x1.Dispose()
             Return SearchResponse
         Else
             ' Otherwise each domain entry is searched directly, and the first non-empty answer
@@ -542,14 +552,16 @@ Public Class LoUserAddtoGrp
         Return value.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
     End Function
     Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
+        Dim cresults As DirectoryServices.SearchResultCollection = Nothing
+        Dim gresults As DirectoryServices.SearchResultCollection = Nothing
+        Dim usearch As DirectoryServices.DirectorySearcher = Nothing
+        Dim gsearch As DirectoryServices.DirectorySearcher = Nothing
         Try
             Dim tpath As String = thepath
             Dim Cusr, Cgrp As Integer
             Dim [CAll] As Integer = 0
             If InStr(tpath.ToUpper, "LDAP://") = 0 Then tpath = "LDAP://" & tpath
-            Dim cresults As DirectoryServices.SearchResultCollection
-            Dim gresults As DirectoryServices.SearchResultCollection
-            Dim usearch As New DirectoryServices.DirectorySearcher(tpath)
+            usearch = New DirectoryServices.DirectorySearcher(tpath)
             usearch.PageSize = 1000
             ' Prefix match: every user whose name starts with the typed text. Groups are counted
             ' separately below.
@@ -560,7 +572,7 @@ Public Class LoUserAddtoGrp
 
             Cusr = cresults.Count
             [CAll] = [CAll] + cresults.Count
-            Dim gsearch As New DirectoryServices.DirectorySearcher(tpath)
+            gsearch = New DirectoryServices.DirectorySearcher(tpath)
             gsearch.PageSize = 1000
             gsearch.Filter = "(&(objectCategory=group)(name=" & EscapeLdapFilterValue(SearchMask) & "*))"
             gsearch.SearchRoot.Path = tpath
@@ -575,6 +587,7 @@ Public Class LoUserAddtoGrp
                 x1.SearchRoot = thepath
                 x1.SearchFor = SearchMask
                 If x1.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then SearchCancelled = True
+                x1.Dispose()
                 Return SearchResponse
             Else
                 If Cusr = 1 Then
@@ -588,6 +601,7 @@ Public Class LoUserAddtoGrp
                         If InStr(Tresults(0).ToUpper, "CN=") = 1 Then Tresults(0) = Mid(Tresults(0), 4, Tresults(0).Length)
                         Tresults(1) = thepath
                         Tresults(2) = CStr(de.Properties("description").Value)
+                        de.Dispose()
                         Return thepath & "\" & Tresults(0)
                     Next
                 Else
@@ -600,6 +614,7 @@ Public Class LoUserAddtoGrp
                             If InStr(Tresults(0).ToUpper, "CN=") = 1 Then Tresults(0) = Mid(Tresults(0), 4, Tresults(0).Length)
                             Tresults(1) = thepath
                             Tresults(2) = CStr(de.Properties("description").Value)
+                            de.Dispose()
                             Return thepath & "\" & Tresults(0)
                         Next
                     End If
@@ -609,6 +624,11 @@ Public Class LoUserAddtoGrp
         Catch ex As System.Exception
             MsgBox("Error during VerifyDomainUser:" & ex.Message)
             Return String.Empty
+        Finally
+            If Not cresults Is Nothing Then cresults.Dispose()
+            If Not gresults Is Nothing Then gresults.Dispose()
+            If Not usearch Is Nothing Then usearch.Dispose()
+            If Not gsearch Is Nothing Then gsearch.Dispose()
         End Try
     End Function
 
@@ -688,6 +708,7 @@ Public Class LoUserAddtoGrp
         SearchCancelled = False
         For i = 0 To users.Length - 1
             t = users(i)
+            If t.Length = 0 Then Continue For
             Try
                 Dim x As String = t
                 FixedUserName = False
@@ -702,6 +723,7 @@ Public Class LoUserAddtoGrp
                             ' An empty flcresponse (Remove) blanks the entry, and the join below
                             ' then drops it.
                             If flc.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then users(i) = flcresponse
+                            flc.Dispose()
                         End If
                     Else
                         users(i) = t
