@@ -494,4 +494,70 @@ Public Class AppTests
             CloseConsole(f)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub Remove_AfterSortingTheList_RemovesTheEntryOfTheSelectedRow()
+        Dim f As Form1 = OpenConsole(NewDir(), Entry("host1", "PING", "30"), Entry("host2", "PING", "20"), Entry("host3", "PING", "10"))
+        Try
+            ' A click on the Param1 column puts host3 (entry 2) on the first row.
+            GetType(ListView).GetMethod("OnColumnClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f.ListView1, {New ColumnClickEventArgs(4)})
+            SelectRows(f, 0)
+            Click(f, "Remove_Devices")
+            Assert.Equal({"host1", "host2"}, DWMain.Entries.Select(Function(x) x.node).ToArray())
+            Assert.Equal({"host2|1", "host1|0"}, f.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & CStr(i.Tag)).ToArray())
+        Finally
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub New_WithEntriesListedAndAnEmptyLog_AsksBeforeClearingThem()
+        Dim f As Form1 = OpenConsole(NewDir(), Entry("host1", "PING", "30"))
+        Dim asked As Boolean = False
+        Dim t As New System.Windows.Forms.Timer()
+        t.Interval = 150
+        AddHandler t.Tick, Sub()
+                               For Each o As Form In Application.OpenForms
+                                   If TypeOf o Is Form1 OrElse Not o.Modal Then Continue For
+                                   For Each c As Control In o.Controls
+                                       If TypeOf c Is Button AndAlso c.Text.Replace("&", "").ToUpper = "NO" Then
+                                           asked = True
+                                           CType(c, Button).PerformClick()
+                                           Exit Sub
+                                       End If
+                                   Next
+                               Next
+                           End Sub
+        Try
+            f.ListBox1.Items.Clear()
+            t.Start()
+            Click(f, "new_file")
+            t.Stop()
+            Assert.True(asked)
+            Assert.Equal(1, f.ListView1.Items.Count)
+            Assert.Equal({"host1"}, DWMain.Entries.Select(Function(x) x.node).ToArray())
+        Finally
+            t.Dispose()
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub AlertWindow_ShowsEachAlertOnce_AndTheAlertsRaisedWhileItIsOpen()
+        Dim f As Form1 = OpenConsole(NewDir(), Entry("127.0.0.1", "PORTSCANTCP", "18921"), Entry("127.0.0.1", "PORTSCANTCP", "18922"))
+        Try
+            SelectRows(f, 0)
+            Click(f, "runselectedEntries_devices")
+            Click(f, "alerts_view")
+            Dim fa As frmAlerts = Application.OpenForms.OfType(Of frmAlerts).First()
+            Assert.Equal(1, fa.lvAlerts.Items.Count)
+            SelectRows(f, 1)
+            Click(f, "runselectedEntries_devices")
+            Assert.Equal(2, f.lvAlerts.Items.Count)
+            Assert.Equal(f.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(4).Text).ToArray(), fa.lvAlerts.Items.Cast(Of ListViewItem).Select(Function(i) i.SubItems(4).Text).ToArray())
+            fa.Close()
+        Finally
+            CloseConsole(f)
+        End Try
+    End Sub
 End Class
