@@ -320,6 +320,7 @@ Partial Public Class Form1
             Loop
             tempData.Close()
         Catch e
+            If Not tempData Is Nothing Then tempData.Close()
             MsgBox("An error occurred reading DWTools.ini.  " & e.Message)
             DWGMod.Zaddtolog("An error occurred reading DWTools.ini.  " & e.Message)
         End Try
