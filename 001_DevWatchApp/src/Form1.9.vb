@@ -360,6 +360,7 @@ Partial Public Class Form1
                 Next
                 c.Close()
             Catch ex As Exception
+                If Not c Is Nothing Then c.Close()
                 Listener.SendData("ERROR: sending Events " + ex.Message + Chr(27))
                 Exit Sub
             End Try
@@ -380,6 +381,7 @@ Partial Public Class Form1
                 Next
                 c.Close()
             Catch ex As Exception
+                If Not c Is Nothing Then c.Close()
                 Listener.SendData("ERROR: sending alarms " + ex.Message + Chr(27))
                 Zaddtolog("ERROR: sending alarms " + ex.Message)
                 Exit Sub
