@@ -226,6 +226,13 @@ Partial Public Class Form1
                 Exit For
             End If
         Next
+        For s = 0 To ListView1.Items.Count - 1
+            If ListView1.Items(s).Tag > index Then
+                ListView1.Items(s).Tag = ListView1.Items(s).Tag - 1
+                i = GetColIndexof("ARRAYINDEX")
+                If i >= 0 Then ListView1.Items(s).SubItems(i).Text = ListView1.Items(s).Tag
+            End If
+        Next
         Zaddtolog("Entry removed")
         If WasInTimer Then Intimer = False
         UpdateStatusCount()
