@@ -133,13 +133,9 @@ Partial Public Class Form1
                     End If
                     If DWE.mailuser.Length > 1 Then
                         emSend = New EmailSend
-                        EmailSend.emailbody = Date.Now.ToString & " " & DWE.node & " " & msg
-                        EmailSend.emailfrom = MailStuff._mEmailAccount
-                        EmailSend.emailsubj = Date.Now.ToString & " " & DWE.node & " " & msg
-                        EmailSend.emailto = DWE.mailuser
-                        EmailSend.SMTPServer = MailStuff._mMailServer
-                        Dim se As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                        se.Start()
+                        Dim mailParts() As String = New String() {Date.Now.ToString & " " & DWE.node & " " & msg, MailStuff._mEmailAccount, Date.Now.ToString & " " & DWE.node & " " & msg, DWE.mailuser, MailStuff._mMailServer}
+                        Dim se As New Threading.Thread(AddressOf SendMailSerialized)
+                        se.Start(mailParts)
                         Zaddtolog("Sending email notification to " & DWE.mailuser & " for node " & DWE.node)
                     End If
                 End If
