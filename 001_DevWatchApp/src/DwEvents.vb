@@ -73,7 +73,7 @@ Public Class DwEvents
         saveFile1.Filter = "Comma separated(*.csv)|*.csv|All files(*.*)|*.*"
         If (saveFile1.ShowDialog(Me) = DialogResult.OK) Then
             Try
-                Dim strm As New IO.StreamWriter(saveFile1.FileName)
+                Using strm As New IO.StreamWriter(saveFile1.FileName)
                 For i As Integer = 0 To lvEvents.Items.Count - 1
                     Dim fields(lvEvents.Items(i).SubItems.Count - 1) As String
                     For c As Integer = 0 To fields.Length - 1
@@ -81,7 +81,7 @@ Public Class DwEvents
                     Next
                     strm.WriteLine(String.Join(",", fields))
                 Next
-                strm.Close()
+                End Using
             Catch ex As Exception
                 MsgBox("Error saving file " & ex.Message)
             End Try
