@@ -17,7 +17,7 @@ Module ErrorTextMod
         Dim vlRetval As Integer
         Dim vlBuffer As String
 
-        If IsNothing(vlmessageid) Then
+        If vlmessageid = 0 Then
             vlmessageid = GetLastError()
         End If
 
