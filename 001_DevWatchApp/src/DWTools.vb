@@ -89,7 +89,7 @@ Public Class frmMyTools
         Dim outp As String
         Try
             ' The file is overwritten, so an empty list leaves an empty file.
-            Dim MyWriter As New StreamWriter(strFilename)
+            Using MyWriter As New StreamWriter(strFilename)
             For rc = 0 To ListView1.Items.Count - 1
                 ' Must stay in the format Loadit parses, so a tab inside a name or command would
                 ' split it into another column on reload.
@@ -98,7 +98,7 @@ Public Class frmMyTools
                 MyWriter.WriteLine(outp)
                 outp = String.Empty
             Next
-            MyWriter.Close()
+            End Using
         Catch ex As Exception
             MsgBox("Error saving " & strFilename & ".  " & ex.Message)
         End Try
