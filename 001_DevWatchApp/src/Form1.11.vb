@@ -475,6 +475,7 @@ Partial Public Class Form1
                 Next
                 WR.Close()
             Catch e2
+                If Not WR Is Nothing Then WR.Close()
                 MsgBox("Error saving file " & e2.Message)
                 Exit Sub
             End Try
