@@ -560,4 +560,16 @@ Public Class AppTests
             CloseConsole(f)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub RemoveEntryCommand_KeepsEachRowOnItsOwnEntry()
+        Dim f As Form1 = OpenConsole(NewDir(), Entry("host1", "PING", "30"), Entry("host2", "PING", "30"), Entry("host3", "PING", "30"))
+        Try
+            WaitForServer()
+            Assert.Equal("REMOVEENTRY: 0 removed." & Chr(27), Send("REMOVEENTRY:" & vbTab & "0"))
+            Assert.Equal({"host2", "host3"}, f.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) DWMain.Entries(CInt(Val(i.Tag))).node).ToArray())
+        Finally
+            CloseConsole(f)
+        End Try
+    End Sub
 End Class
