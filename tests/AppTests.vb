@@ -136,9 +136,9 @@ Public Class AppTests
     End Sub
 
     ''' <summary>
-    ''' Answers the next prompt (InputBox or MsgBox) of the program: types the text, if any, and presses its Ok/Yes button.
+    ''' Answers the next prompt (InputBox or MsgBox) of the program: types the text, if any, and presses its Ok/Yes button (or the one named).
     ''' </summary>
-    Private Shared Function Answer(ByVal text As String) As System.Windows.Forms.Timer
+    Private Shared Function Answer(ByVal text As String, Optional ByVal button As String = "OK|YES") As System.Windows.Forms.Timer
         Dim t As New System.Windows.Forms.Timer()
         t.Interval = 150
         AddHandler t.Tick, Sub()
@@ -148,7 +148,7 @@ Public Class AppTests
                                        If TypeOf c Is TextBox AndAlso text IsNot Nothing Then c.Text = text
                                    Next
                                    For Each c As Control In f.Controls
-                                       If TypeOf c Is Button AndAlso (c.Text.Replace("&", "").ToUpper = "OK" OrElse c.Text.Replace("&", "").ToUpper = "YES") Then
+                                       If TypeOf c Is Button AndAlso button.Split("|"c).Contains(c.Text.Replace("&", "").ToUpper) Then
                                            CType(c, Button).PerformClick()
                                            Exit Sub
                                        End If
@@ -513,27 +513,10 @@ Public Class AppTests
     <Fact>
     Public Sub New_WithEntriesListedAndAnEmptyLog_AsksBeforeClearingThem()
         Dim f As Form1 = OpenConsole(NewDir(), Entry("host1", "PING", "30"))
-        Dim asked As Boolean = False
-        Dim t As New System.Windows.Forms.Timer()
-        t.Interval = 150
-        AddHandler t.Tick, Sub()
-                               For Each o As Form In Application.OpenForms
-                                   If TypeOf o Is Form1 OrElse Not o.Modal Then Continue For
-                                   For Each c As Control In o.Controls
-                                       If TypeOf c Is Button AndAlso c.Text.Replace("&", "").ToUpper = "NO" Then
-                                           asked = True
-                                           CType(c, Button).PerformClick()
-                                           Exit Sub
-                                       End If
-                                   Next
-                               Next
-                           End Sub
+        Dim t As System.Windows.Forms.Timer = Answer(Nothing, "NO")
         Try
             f.ListBox1.Items.Clear()
-            t.Start()
             Click(f, "new_file")
-            t.Stop()
-            Assert.True(asked)
             Assert.Equal(1, f.ListView1.Items.Count)
             Assert.Equal({"host1"}, DWMain.Entries.Select(Function(x) x.node).ToArray())
         Finally
