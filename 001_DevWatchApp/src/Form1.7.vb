@@ -60,17 +60,18 @@ Partial Public Class Form1
                 End If
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    ' These fields are assigned through the class name, so they are shared by all
-                    ' sends. The thread started below reads whatever they hold when it runs.
-                    EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " is not responding to ping"
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " is not responding to ping"
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
+                    Dim mailParts(4) As String
+                    ' The mail fields are set on the mail thread under a lock, together with the
+                    ' send, since EmailSend's fields are shared by all sends.
+                    mailParts(0) = Date.Now.ToString & " " & dw.node & " is not responding to ping"
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & " is not responding to ping"
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
                     ' Sending on its own thread keeps the form's thread from waiting on the mail
                     ' server.
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 ' The follow-up action runs after all notifications have been started, whether or
                 ' not any of them were enabled.
@@ -101,19 +102,20 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
+                    Dim mailParts(4) As String
                     If optionalinfo Is Nothing Then
-                        EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " has new open files"
+                        mailParts(0) = Date.Now.ToString & " " & dw.node & " has new open files"
                     Else
-                        EmailSend.emailbody = Date.Now.ToString & " " & optionalinfo(0)
+                        mailParts(0) = Date.Now.ToString & " " & optionalinfo(0)
                     End If
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
                     ' The node name appears twice in this subject, before and after the fixed
                     ' text.
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " Open files alert for " & dw.node
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & " Open files alert for " & dw.node
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
             Case "DISKMONITOR"
@@ -174,20 +176,21 @@ Partial Public Class Form1
                     ' Email
                     If dw.mailuser.Length > 1 Then
                         emSend = New EmailSend
+                        Dim mailParts(4) As String
                         If Not optionalinfo Is Nothing Then
-                            EmailSend.emailbody = Date.Now.ToString & " " & optionalinfo(0)
+                            mailParts(0) = Date.Now.ToString & " " & optionalinfo(0)
                         Else
-                            EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " has new alerts"
+                            mailParts(0) = Date.Now.ToString & " " & dw.node & " has new alerts"
                         End If
 
-                        EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
+                        mailParts(1) = DWGMod.MailStuff._mEmailAccount
                         ' When optionalinfo is given, the body carries the caller's text, but the
                         ' subject always uses the generic wording.
-                        EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & "  " & dw.service & " has added alerts detected for " & dw.node
-                        EmailSend.emailto = dw.mailuser
-                        EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                        Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                        thr.Start()
+                        mailParts(2) = Date.Now.ToString & " " & dw.node & "  " & dw.service & " has added alerts detected for " & dw.node
+                        mailParts(3) = dw.mailuser
+                        mailParts(4) = DWGMod.MailStuff._mMailServer
+                        Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                        thr.Start(mailParts)
                     End If
                     RunAction(dw)
                 End With
@@ -230,14 +233,15 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
+                    Dim mailParts(4) As String
                     ' The body repeats the node before msg, which already names it.
-                    EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
 
@@ -277,13 +281,14 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " " & msg
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    Dim mailParts(4) As String
+                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & msg
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
 
@@ -322,13 +327,14 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    Dim mailParts(4) As String
+                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
             Case "CPU UTILIZATION"
@@ -371,15 +377,16 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
+                    Dim mailParts(4) As String
+                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
                     ' This subject joins the date and the node with "-", unlike the single space
                     ' used in the other branches.
-                    EmailSend.emailsubj = Date.Now.ToString & "-" & dw.node & " " & msg
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    mailParts(2) = Date.Now.ToString & "-" & dw.node & " " & msg
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
             Case "PROCESSMONITOR"
@@ -416,13 +423,14 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    EmailSend.emailbody = Date.Now.ToString & " " & dw.node & " " & msg
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    Dim mailParts(4) As String
+                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
             ' This branch covers every service value not listed above, including any that are
@@ -482,20 +490,21 @@ Partial Public Class Form1
                 ' Email
                 If Not dw.mailuser Is Nothing AndAlso dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
+                    Dim mailParts(4) As String
                     If Not optionalinfo Is Nothing Then
-                        EmailSend.emailbody = Date.Now.ToString & " " & dw.service & " " & optionalinfo(0) & " " & dw.node
+                        mailParts(0) = Date.Now.ToString & " " & dw.service & " " & optionalinfo(0) & " " & dw.node
                     Else
-                        EmailSend.emailbody = Date.Now.ToString & " " & dw.service & " has added alerts detected for " & dw.node
+                        mailParts(0) = Date.Now.ToString & " " & dw.service & " has added alerts detected for " & dw.node
                     End If
 
-                    EmailSend.emailfrom = DWGMod.MailStuff._mEmailAccount
+                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
                     ' The node and the service are joined with no space here. For example, node
                     ' "db1" and service "X" give "db1X has added…".
-                    EmailSend.emailsubj = Date.Now.ToString & " " & dw.node & dw.service & " has added alerts detected for " & dw.node
-                    EmailSend.emailto = dw.mailuser
-                    EmailSend.SMTPServer = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf EmailSend.SendStuff)
-                    thr.Start()
+                    mailParts(2) = Date.Now.ToString & " " & dw.node & dw.service & " has added alerts detected for " & dw.node
+                    mailParts(3) = dw.mailuser
+                    mailParts(4) = DWGMod.MailStuff._mMailServer
+                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
+                    thr.Start(mailParts)
                 End If
                 RunAction(dw)
         End Select
