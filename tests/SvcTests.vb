@@ -196,6 +196,20 @@ Public Class SvcTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub AShortLineOfTheListAddsNoEntry()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "svct6_" & Guid.NewGuid.ToString("N"))
+        Dim pid As Integer = StartService(dir, EntryLine("localhost", "PORTSCANTCP", "1", "-", "000100") & vbCrLf & "localhost" & vbTab & "PING" & vbCrLf & EntryLine("localhost", "PORTSCANTCP", "2", "-", "000100") & vbCrLf)
+        Try
+            Dim r As String = Send("REQUESTENTRIES:")(0)
+            Dim listed() As String = File.ReadAllLines(Mid(r, 16).Replace("\", "/"))
+            Assert.Equal(2, listed.Length)
+            Assert.All(listed, Sub(l) Assert.StartsWith("localhost" & vbTab & "PORTSCANTCP" & vbTab, l))
+        Finally
+            StopService(pid)
+        End Try
+    End Sub
+
     ''' <summary>
     ''' A one-message SMTP server: answers each command and keeps what the client sent. A listener
     ''' stopped before any mail, or a client gone mid-session, ends it quietly (it runs on a thread of its own).
