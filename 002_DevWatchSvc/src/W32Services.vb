@@ -121,7 +121,7 @@ Class W32Services
 			Dim xx(4) As String
 			objc = GetObject("WinNT://" & serviceDevname & ",computer")
 
-			objc.Filter = "Array(Service)"
+			objc.Filter = New Object() {"Service"}
 
 			For Each obji In objc
 				If obji.Class = "Service" Then
