@@ -28,7 +28,7 @@ Public Class W32Services
             ' Late-bound ADSI calls. Members read below are resolved at run time, so one that
             ' fails throws into the error report.
             WSH = GetObject("WinNT://" & serviceDevname & ",computer")
-            WSH.Filter = "Array(Service)"
+            WSH.Filter = New Object() {"Service"}
 
             Dim controller As System.ServiceProcess.ServiceController()
             ' Status is taken from this list, matched to the ADSI entries by display name.
