@@ -80,7 +80,7 @@ Public Class frmServices
             ' ADSI's WinNT provider supplies display name, path, account and start type.
             ' ServiceController supplies the live status, and the two are joined on DisplayName.
             CompMngt = GetObject("WinNT://" & ServiceDevName & ",computer")
-            CompMngt.Filter = "Array(Service)"
+            CompMngt.Filter = New Object() {"Service"}
             thecomponent = ServiceProcess.ServiceController.GetServices(ServiceDevName)
 
 
