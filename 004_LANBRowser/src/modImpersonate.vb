@@ -149,6 +149,8 @@ Module modImpersonate
                     returnValue = False
                 End If
             End If
+            If Not dupeTokenHandle.Equals(IntPtr.Zero) Then CloseHandle(dupeTokenHandle.ToInt32)
+            If Not tokenHandle.Equals(IntPtr.Zero) Then CloseHandle(tokenHandle.ToInt32)
         Catch ex As Exception
             Throw New Exception("Error Occured in ImpersonateUser() : " & ex.ToString)
         End Try
