@@ -270,9 +270,9 @@ Friend Class DBICMP
                 End If
                 Rep = vbicmpsendecho2(Addr, Zi, MAXWAIT, 8)
                 RaiseEvent TraceRoute(Rep)
-                ' The trace ends once a reply's text contains the target string. The target must
+                ' The trace ends once the reply comes from the target itself. The target must
                 ' therefore be the dotted address, not a host name.
-                If InStr(Rep, Addr) > 0 Then ' Had Input and respond
+                If InStr(Rep, "from " & Addr & " ") > 0 Then ' Had Input and respond
                     Exit For
                 End If
             Next
@@ -303,7 +303,7 @@ Friend Class DBICMP
                 End If
                 Rep = vbicmpsendecho2(Addr, Zi, MAXWAIT, 8)
                 RaiseEvent TraceRoute(Rep)
-                If InStr(Rep, Addr) > 0 Then ' Had Input and respond
+                If InStr(Rep, "from " & Addr & " ") > 0 Then ' Had Input and respond
                     Exit For
                 End If
             Next
@@ -356,6 +356,7 @@ Friend Class DBICMP
         If hFile.Equals(IntPtr.Zero) Then ' Open handle
             Return "ICMP Error, unable to open handle!" 'If we fail to open an ICMP filehandle, exit 
         End If
+        Try
         addr2 = convert(paddress)
         tip = addr2
         ' Lets the form handle pending messages, such as a CancelTR click, before the blocking
@@ -393,12 +394,14 @@ Friend Class DBICMP
             ' 1.
             Done = True
         End If
+        Finally
         ' The handle is opened and closed on every call. A failed close replaces whatever result
         ' was built.
         bret = IcmpCloseHandle2(hFile)
         If Not bret Then
             result = "Error closing ICMP handle."
         End If
+        End Try
         Return result
     End Function
     Function CResolveit2(ByVal hostipaddress As String) As String
