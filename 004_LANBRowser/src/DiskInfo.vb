@@ -481,7 +481,10 @@ Class DiskInfo
                 Next
                 RaiseEvent DiskData(Devicename, CName, CVolumeName, GetDriveType(CDriveType), CFileSystem, Totalspace(sVolumename), Availablespace(sVolumename, Cfreespace), PcntFree(sVolumename, Cfreespace), PcntUsed(sVolumename, Cfreespace), taskid)
                 myindex = myindex + 1
+                CimInstance.Dispose()
             Next
+            cimcollection.Dispose()
+            CIMClass.Dispose()
             Return 0
         Catch ex As Exception
             GLobals.ZAddtolog("Attempt to use WMI to retrieve drive information for " & Devicename & " returned " & ex.Message & " for task " & taskid.ToString)
