@@ -437,8 +437,8 @@ Friend Class DiskInfo
 
     End Function
     ''' <summary>
-    ''' Reads the share at level 1 and writes its type to the debug output. An empty SharePath
-    ''' returns "0" at once.
+    ''' Reads the share at level 1 and returns its type, also written to the debug output. An empty
+    ''' SharePath returns "0" at once.
     ''' </summary>
     Public Function GetShareType(ByVal Devname As String, ByVal SharePath As String) As String
 
@@ -475,6 +475,7 @@ Friend Class DiskInfo
             lstruct = CType(System.Runtime.InteropServices.Marshal.PtrToStructure(ptr1, GetType(SHARE_INFO_1)), SHARE_INFO_1)
             Dim sharetype As Integer = lstruct.nType
             Debug.WriteLine("Share Type for " & DevPtr & " is " & sharetype.ToString)
+            GetShareType = sharetype
         End If
         ' NetShareGetInfo allocates this buffer, and it is released here whenever a pointer came
         ' back, success or not.
