@@ -454,6 +454,7 @@ Friend Class dWDiskInfo
             shinfo1 = Marshal.PtrToStructure(New IntPtr(bufptr), GetType(SHARE_INFO_1))
             response = shinfo1.nType
             Debug.WriteLine("Share Type for " & shname & " is " & response.ToString)
+            GetShareType = response
         End If
         If bufptr <> 0 Then NetAPIBufferFree(bufptr)
     End Function
