@@ -41,4 +41,19 @@ Public Class ClassesTests
         Assert.True(File.Exists(marker))
         Directory.Delete(d, True)
     End Sub
+    <Fact>
+    Public Sub Favourite_WithABlankLineIsLeftFreeToRewrite()
+        Dim d As String = NewDir("classes_fav")
+        Dim fav As String = Path.Combine(d, "servers")
+        File.WriteAllText(fav, "Section=Ping" & vbCrLf & "DEVICE=pc1" & vbCrLf & vbCrLf & "QTYPE=Ping" & vbCrLf)
+        Dim sp As GLobals.SearchParameters
+        Dim devs() As String = Nothing
+        Dim loaded As Boolean = True
+        Dim msgs As System.Collections.Generic.List(Of String) = LicTests.Messages(Sub() loaded = New LBFavs().GetFavorites("Ping", "servers", sp, devs, d & "/"))
+        Assert.False(loaded)
+        Assert.Single(msgs)
+        ' Writing it again (as Save to Favorites writes it) finds it free.
+        File.WriteAllText(fav, "Section=Ping" & vbCrLf & "DEVICE=pc1" & vbCrLf & "QTYPE=Ping" & vbCrLf)
+        Directory.Delete(d, True)
+    End Sub
 End Class
