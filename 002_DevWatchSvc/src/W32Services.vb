@@ -132,20 +132,20 @@ Class W32Services
 					ss3 = CStr(obji.serviceaccountname)
 					ss4 = CStr(obji.status)
 					' Val turns non-numeric text into 0. Codes not listed here keep their
-					' numeric text, and code 1 becomes an empty string.
+					' numeric text.
 					Select Case CDbl(Val(ss4))
 						Case 0
-							ss4 = "Continue Pending"
+							ss4 = "Unknown"
 						Case 5
-							ss4 = "Paused"
+							ss4 = "Continue Pending"
 						Case 2
-							ss4 = "Pause Pending"
-						Case 3
 							ss4 = "Start Pending"
+						Case 3
+							ss4 = "Stop Pending"
 						Case 4
 							ss4 = "Started"
 						Case 1
-							ss4 = ""
+							ss4 = "Stopped"
 					End Select
 
 					ss5 = CStr(obji.starttype)
