@@ -148,7 +148,7 @@ Partial Public Class ADUsers
                 If value = 0 Then
                     objProps(12) = "Never"
                 Else
-                    value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart), Long)
+                    value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart And &HFFFFFFFFL), Long)
                     theold = System.DateTime.FromFileTimeUtc(value)
                     zone = System.TimeZone.CurrentTimeZone
                     theold = DateAdd(DateInterval.Day, -1, theold)
@@ -183,7 +183,7 @@ Partial Public Class ADUsers
                 Dim thedate As Date
                 Dim zone As TimeZone
                 valio = CType(obj.Properties("pwdLastSet").Value, ActiveDs.LargeInteger)
-                value = CType(valio.HighPart * (2 ^ 32) + valio.LowPart - MaxAge, Long)
+                value = CType(valio.HighPart * (2 ^ 32) + (valio.LowPart And &HFFFFFFFFL) - MaxAge, Long)
                 theold = System.DateTime.FromFileTimeUtc(value)
                 zone = System.TimeZone.CurrentTimeZone
                 theold = DateAdd(DateInterval.Day, -1, theold)
@@ -201,7 +201,7 @@ Partial Public Class ADUsers
                 valio = CType(obj.Properties("pwdLastSet").Value, ActiveDs.LargeInteger)
                 Dim blaah As Long = MaxAge
                 Dim bographer As Long = (valio.HighPart * (2 ^ 32)) + (valio.LowPart)
-                value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart), Long)
+                value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart And &HFFFFFFFFL), Long)
                 theold = System.DateTime.FromFileTimeUtc(value)
                 zone = System.TimeZone.CurrentTimeZone
                 theold = DateAdd(DateInterval.Day, -1, theold)
