@@ -196,7 +196,7 @@ Partial Public Class ADUsers
                 l = z.Properties("pwdLastSet").Value
                 maxage2 = MaxAge
                 pwdlast = (l.HighPart * 4294967296.0# + l.LowPart)
-                pwdlast2 = (l.HighPart * 4294967296.0# + l.LowPart) - MaxAge
+                pwdlast2 = (l.HighPart * 4294967296.0# + (CLng(l.LowPart) And &HFFFFFFFFL)) - MaxAge
                 Dim timein As Date
                 Dim tz1 As System.TimeZone
                 Dim temptime As Date
