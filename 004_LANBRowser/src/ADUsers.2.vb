@@ -398,11 +398,12 @@ Partial Public Class ADUsers
     ''' no group matches, and also returns "" after logging any error.
     ''' </summary>
     Private Shared Function GetNameFromRidS(ByVal DomName As String, ByVal Rid As Integer) As String
+        Dim con As ADODB.Connection = Nothing
+        Dim objrs As ADODB.Recordset = Nothing
         Try
             Dim root As ActiveDs.IADs
-            Dim con As ADODB.Connection = New ADODB.ConnectionClass
+            con = New ADODB.ConnectionClass
             Dim conn As ADODB.Command = New ADODB.CommandClass
-            Dim objrs As ADODB.Recordset
             Dim objrs2 As ADODB.Recordset
             Dim Result As String = String.Empty
             Dim adpath As String
@@ -462,6 +463,9 @@ Partial Public Class ADUsers
         Catch ex As Exception
             ZAddtolog("Error determining primary Group " & ex.Message)
             Return ""
+        Finally
+            If objrs IsNot Nothing AndAlso objrs.State <> ADODB.ObjectStateEnum.adStateClosed Then objrs.Close()
+            If con IsNot Nothing AndAlso con.State <> ADODB.ObjectStateEnum.adStateClosed Then con.Close()
         End Try
 
     End Function
