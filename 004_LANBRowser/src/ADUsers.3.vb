@@ -139,7 +139,7 @@ Partial Public Class ADUsers
             oWinNTContainer = GetObject(TheDef)
             ' The filter limits enumeration to users, and the class is still checked below before
             ' each bind.
-            oWinNTContainer.Filter = "array(user)"
+            oWinNTContainer.Filter = New Object() {"user"}
             Dim [myclass] As String
             Dim oWinNTuser2 As ActiveDs.IADs
             Dim i As Integer
@@ -219,7 +219,7 @@ Partial Public Class ADUsers
             Dim oWinNTuser As ActiveDs.IADs
             Dim oWinNTContainer As ActiveDs.IADsContainer
             oWinNTContainer = GetObject(TheDef)
-            oWinNTContainer.Filter = "array(user)"
+            oWinNTContainer.Filter = New Object() {"user"}
             Dim [myclass] As String
             Dim oWinNTuser2 As ActiveDs.IADs
             For Each oWinNTuser In oWinNTContainer
@@ -279,7 +279,7 @@ Partial Public Class ADUsers
             Dim oWinNTuser As ActiveDs.IADs
             Dim oWinNTContainer As ActiveDs.IADsContainer
             oWinNTContainer = GetObject(TheDef)
-            oWinNTContainer.Filter = "array(user)"
+            oWinNTContainer.Filter = New Object() {"user"}
             Dim [myclass] As String
             Dim WinNTUser As ActiveDs.IADsUser
             For Each oWinNTuser In oWinNTContainer

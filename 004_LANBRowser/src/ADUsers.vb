@@ -417,7 +417,7 @@ Partial Public Class ADUsers
         ' Binding with ",computer" lists the machine's local accounts, not domain accounts.
         st = "WinNT://" & sPath & ",computer"
         objcont = GetObject(st)
-        objcont.Filter = "array(user)"
+        objcont.Filter = New Object() {"user"}
         For Each theuser In objcont
             st = theuser.Class
             ' Only entries whose class is user are reported, whatever the container returns.
@@ -481,7 +481,7 @@ Partial Public Class ADUsers
         ' Binding with ",domain" lists the domain's accounts through the WinNT provider.
         st = "WinNT://" & sPath & ",domain"
         objcont = GetObject(st)
-        objcont.Filter = "array(user)"
+        objcont.Filter = New Object() {"user"}
         For Each theuser In objcont
             st = theuser.Class
             If UCase(theuser.Class) = "USER" Then
