@@ -91,7 +91,7 @@ Partial Public Class ADUsers
         ' container; anything else, such as a bare computer or domain name, goes to
         ' EnumerateAccountsDetailedB.
         If InStr(UCase(Dirpath), "=") > 0 Then
-            EnumUsers(Dirpath)
+            EnumUsers(Dirpath, tasknumber)
 
         Else
             EnumerateAccountsDetailedB(Dirpath, tasknumber)
@@ -102,7 +102,7 @@ Partial Public Class ADUsers
     ''' <summary>
     ''' Same tree walk as EnumUsersB, used when EnumUserAccounts receives a distinguished name.
     ''' </summary>
-    Private Sub EnumUsers(ByVal Userpath As String)
+    Private Sub EnumUsers(ByVal Userpath As String, ByVal theNumber As Integer)
         Dim GUser As DirectoryEntry
         Dim X As String = Userpath
         Dim GdirEntry = New DirectoryEntry(X)
@@ -112,7 +112,7 @@ Partial Public Class ADUsers
         gList.Add(GdirEntry.Path)
         Do
 
-            EnumersOnly(gList(Count), 0)
+            EnumersOnly(gList(Count), theNumber)
             procOU = gList(Count)
             GdirEntry.Path = procOU
 
