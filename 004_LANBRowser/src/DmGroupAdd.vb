@@ -1028,6 +1028,7 @@ Public Class DmGroupAdd
             ' The dialog reports its picks through x1_showdata, which builds SearchResponse.
             ' Cancel also sets SearchCancelled for the caller.
             If x1.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then SearchCancelled = True
+            x1.Dispose()
             Return SearchResponse
         Else
 
@@ -1115,6 +1116,7 @@ Public Class DmGroupAdd
                 x1.SearchRoot = thepath
                 x1.SearchFor = SearchMask
                 If x1.ShowDialog(Me) = Windows.Forms.DialogResult.Cancel Then SearchCancelled = True
+                x1.Dispose()
                 Return SearchResponse
             End If
             ' Reached only with at most one hit in total. A single user is returned here;
@@ -1230,6 +1232,7 @@ Public Class DmGroupAdd
                             ' empty, which drops the entry when the box is rebuilt.
                             things(z) = flcresponse
                         End If
+                        flc.Dispose()
                     End If
 
                 Else
