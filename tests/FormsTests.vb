@@ -146,4 +146,34 @@ Public Class FormsTests
         Assert.Equal("kept", GLobals.AllowPermPWD)
     End Sub
 
+    <Fact>
+    Public Sub UserGroups_MovesEverySelectedGroupBothWays()
+        Dim ug As New DmUserGroups
+        ' Selections hold only on lists that have their windows; the form itself is not loaded.
+        Dim h As IntPtr = ug.ListView1.Handle
+        h = ug.ListView2.Handle
+        Dim n As String
+        For Each n In {"G1", "G2", "G3"}
+            Dim li As New ListViewItem({n, ""})
+            li.Tag = "CN=" & n & ",DC=corp,DC=local"
+            ug.ListView1.Items.Add(li)
+        Next
+        ug.ListView1.Items(0).Selected = True
+        ug.ListView1.Items(2).Selected = True
+        Dim click As System.Reflection.MethodInfo = GetType(Button).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance)
+        click.Invoke(ug.Button3, {EventArgs.Empty})
+        Dim left As String = String.Join(",", ug.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        Dim right As String = String.Join(",", ug.ListView2.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        ug.ListView2.Items(0).Selected = True
+        ug.ListView2.Items(1).Selected = True
+        click.Invoke(ug.Button4, {EventArgs.Empty})
+        Dim back As String = String.Join(",", ug.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        Dim count2 As Integer = ug.ListView2.Items.Count
+        ug.Dispose()
+        Assert.Equal("G2", left)
+        Assert.Equal("G1,G3", right)
+        Assert.Equal("G1,G2,G3", back)
+        Assert.Equal(0, count2)
+    End Sub
+
 End Class
