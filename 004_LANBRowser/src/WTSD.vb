@@ -229,6 +229,7 @@ Public Class WTSD
         If iret = 0 Then
             dc = DirectCast(Marshal.PtrToStructure(buffer, _
                                                GetType(DOMAIN_CONTROLLER_INFO)), DOMAIN_CONTROLLER_INFO)
+            NetApiBufferFree(buffer)
             Return dc.DomainControllerName
         Else
             Return ""

@@ -200,6 +200,7 @@ Public Class frmAddToGroup
         If Ret = 0 Then
             Info = Marshal.PtrToStructure(ptrInfo, _
                                           GetType(DOMAIN_CONTROLLER_INFO))
+            NetApiBufferFree(ptrInfo)
             GetDCName = Info.DomainControllerName
 
 

@@ -160,6 +160,7 @@ Public Class frmRemfromGroup
 		result = DsGetDcName(S, Domain, s1, s2, DS_DIRECTORY_SERVICE_REQUIRED, buf)
 		If result = 0 Then
 			dcinfo = Marshal.PtrToStructure(buf, GetType(DOMAIN_CONTROLLER_INFO))
+			NetApiBufferFree(buf)
 			Return dcinfo.DomainControllerName
 		Else
 			Return ""

@@ -156,6 +156,7 @@ Public Structure DOMAIN_CONTROLLER_INFO
         Dim dwRtn As Int32 = DsGetDcName(S, Domain, DomGuid, sname, DS_DIRECTORY_SERVICE_REQUIRED, pDCI)
         If dwRtn = 0 Then
             DCI = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(pDCI, GetType(DOMAIN_CONTROLLER_INFO)), DOMAIN_CONTROLLER_INFO)
+            NetApiBufferFree(pDCI)
             Return DCI.DomainControllerName
         Else
             Return ""

@@ -256,6 +256,7 @@ Public Class frmshareAddUsers
         Dim result As Integer = DsGetDcName(lpSystemName, Domain, DomainGuid, lpSiteName, DS_DIRECTORY_SERVICE_REQUIRED, DomainControl)
         If result = 0 Then
             MyDomControl = Marshal.PtrToStructure(DomainControl, GetType(DOMAIN_CONTROLLER_INFO))
+            NetApiBufferFree(DomainControl)
             Return MyDomControl.DomainControllerName
         End If
         Return ""
