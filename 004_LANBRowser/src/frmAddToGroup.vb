@@ -733,6 +733,7 @@ Public Class frmAddToGroup
                             j(i) = flcresponse
 
                         End If
+                        flc.Dispose()
 
                     End If
 
@@ -836,6 +837,7 @@ Public Class frmAddToGroup
             If x1.ShowDialog(Me) = DialogResult.Cancel Then
                 SearchCancelled = True
             End If
+            x1.Dispose()
             Return SearchResponse
 
         Else
@@ -963,6 +965,7 @@ Public Class frmAddToGroup
                 If x1.ShowDialog(Me) = DialogResult.Cancel Then
                     SearchCancelled = True
                 End If
+                x1.Dispose()
                 Return SearchResponse
 
             End If

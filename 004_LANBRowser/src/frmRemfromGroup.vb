@@ -677,6 +677,7 @@ Dim lpszNetBIOSDomainName As String
 						If flc.ShowDialog(Me) = DialogResult.OK Then
 							zpath(X) = flcresponse
 						End If
+						flc.Dispose()
 					End If
 				Else
 					zpath(X) = zpath2
@@ -749,6 +750,7 @@ Dim lpszNetBIOSDomainName As String
 			x1.SearchRoot = thestring
 			x1.SearchFor = Username
 			If x1.ShowDialog(Me) = DialogResult.Cancel Then SearchCancelled = True
+			x1.Dispose()
 			Return SearchResponse
 		Else
 			For I = 0 To cbdomains.Items.Count - 1
@@ -825,6 +827,7 @@ Dim lpszNetBIOSDomainName As String
                 x1.SearchRoot = thepath
                 x1.SearchFor = SearchMask
                 If x1.ShowDialog(Me) = DialogResult.Cancel Then SearchCancelled = True
+                x1.Dispose()
                 Return SearchResponse
             End If
             If uindex = 1 Then

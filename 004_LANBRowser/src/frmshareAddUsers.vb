@@ -685,8 +685,10 @@ Public Class frmshareAddUsers
             x1.SearchFor = searchmask
             If x1.ShowDialog(Me) = DialogResult.Cancel Then
                 SearchCancelled = True
+                x1.Dispose()
                 Exit Function
             End If
+            x1.Dispose()
         Else
             Dim BB As String = ComboBox1.Text
             ' lets check if BB is a dns name
@@ -700,8 +702,10 @@ Public Class frmshareAddUsers
             x1.SearchFor = searchmask
             If x1.ShowDialog(Me) = DialogResult.Cancel Then
                 SearchCancelled = True
+                x1.Dispose()
                 Exit Function
             End If
+            x1.Dispose()
         End If
     End Function
     Private Sub x1_showdata(ByVal name As String, ByVal loc As String, ByVal otype As String, ByVal rdata As String) Handles x1.Showdata
@@ -789,6 +793,7 @@ Public Class frmshareAddUsers
                 If x1.ShowDialog(Me) = DialogResult.Cancel Then
                     SearchCancelled = True
                 End If
+                x1.Dispose()
                 Return SearchResponse
             ElseIf myusercount = 1 Then
                 'a domain user
@@ -881,6 +886,7 @@ Public Class frmshareAddUsers
             If x1.ShowDialog(Me) = DialogResult.Cancel Then
                 SearchCancelled = True
             End If
+            x1.Dispose()
             Return SearchResponse
         End If
         ' Otherwise each domain entry is searched in list order, and the first hit wins.
@@ -945,6 +951,7 @@ Public Class frmshareAddUsers
                                 ' then dropped when the text is rebuilt below.
                                 t(i) = flcresponse
                             End If
+                            flc.Dispose()
                         End If
                     Else
                         t(i) = m
