@@ -103,6 +103,7 @@ Partial Public Class ReportFormB
                     If eqpos = 0 Then
 
                         GLobals.ZAddtolog("RestartTask: " & myfilename & " is corrupt or invalid")
+                        rdr.Close()
                         Exit Sub
 
                     End If
