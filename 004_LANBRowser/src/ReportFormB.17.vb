@@ -412,13 +412,14 @@ Partial Public Class ReportFormB
         Dim Pos As Integer
         Dim vartmp As String
         Dim AddToolIII As Boolean
+        Dim SR As System.IO.StreamReader = Nothing
         Try
             If (System.IO.File.Exists(MyToolsDB)) Then
             Else
                 Exit Sub
             End If
 
-            Dim SR As New System.IO.StreamReader(MyToolsDB)
+            SR = New System.IO.StreamReader(MyToolsDB)
 
             ReadL = SR.ReadLine
             While Not ReadL Is Nothing
@@ -469,6 +470,7 @@ Partial Public Class ReportFormB
             SR.Close()
 
         Catch ex As Exception
+            If SR IsNot Nothing Then SR.Close()
             ' The error is both shown to the user and written to the log with the same text.
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)

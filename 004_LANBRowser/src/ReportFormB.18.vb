@@ -123,7 +123,7 @@ Partial Public Class ReportFormB
 
         Dim ndx As Integer
         Dim DefaultMyTools As String
-        Dim ReadTools As System.IO.StreamReader
+        Dim ReadTools As System.IO.StreamReader = Nothing
         Dim s As String
         Dim arr As String()
         Dim i As Integer
@@ -174,6 +174,7 @@ Partial Public Class ReportFormB
             ReadTools.Close()
 
         Catch ex As Exception
+            If ReadTools IsNot Nothing Then ReadTools.Close()
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             GLobals.ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
         End Try

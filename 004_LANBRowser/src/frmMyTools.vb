@@ -31,11 +31,12 @@ Public Class frmMyTools
         Dim Errmsg As String
         Dim rj As Integer = 0
         Dim F As String = DefDir & "MyTools.ini"
+        Dim ts As System.IO.StreamReader = Nothing
         Try
             If Not System.IO.File.Exists(F) Then
                 Exit Sub
             End If
-            Dim ts As New System.IO.StreamReader(F)
+            ts = New System.IO.StreamReader(F)
             Dim z As String = ts.ReadLine()
             Dim it As Integer
             While Not z Is Nothing
@@ -78,6 +79,7 @@ Public Class frmMyTools
             ts.Close()
 
         Catch ex As Exception
+            If ts IsNot Nothing Then ts.Close()
             ' Rows read before the error stay in the list.
             MsgBox("An error occurred reading MyTools.ini.  " & ex.Message)
             ZAddtolog("An error occurred reading MyTools.ini.  " & ex.Message)
