@@ -485,4 +485,54 @@ Public Class JoinsTests
         Assert.True(q.cbwarning.Checked)
     End Sub
 
+    ''' <summary>A user properties row passes a filter on its user name column (column 0).</summary>
+    <Fact>
+    Public Sub UserProps_FilterOnTheUserNameKeepsTheMatchingRow()
+        Dim f As Form1 = NewForm()
+        Dim task As Integer = GLobals.AddtoTaskList("ADU2 filter", "JOINS", "NORMAL")
+        Dim sp As GLobals.SearchParameters
+        sp.Options = {New GLobals.AndOrOptions With {.Field1 = "0", .op1 = "EQUALS", .field2 = "bob"}}
+        GLobals.SetTaskSearchParms(task, sp)
+        Dim worker As New ADUsers2
+        Assign(f, "ADU2", worker)
+        Try
+            Raise(worker, "UserPropsData", New Object() {"bob", "CORP", "bob" & vbTab & "CORP" & vbTab & "Bob B", task, False})
+        Finally
+            Assign(f, "ADU2", Nothing)
+        End Try
+        Assert.Equal({"bob" & vbTab & "CORP" & vbTab & "Bob B"}, Rows(task))
+    End Sub
+
+    ''' <summary>
+    ''' File compare parameters with too few fields: after the error message the shared targets are
+    ''' cleared and released, so the next job does not wait for them forever.
+    ''' </summary>
+    <Fact>
+    Public Sub FileCompare_TooFewParametersReleaseTheSharedTargets()
+        Dim f As Form1 = NewForm()
+        GLobals.GlobalInUse = True
+        GLobals.GlobalCollection.Clear()
+        GLobals.GlobalCollection.Enqueue("PC1")
+        Dim sp As GLobals.SearchParameters
+        sp.OtherParameters = New String() {"PC1" & vbTab & "C$\data"}
+        GLobals.SearchStuff = sp
+        Try
+            Assert.Equal({"Error parsing File comparison parameters"}, LicTests.Messages(Sub() CallForm(f, "FileCompThread1")))
+            Assert.False(GLobals.GlobalInUse)
+            Assert.Equal(0, GLobals.GlobalCollection.Count)
+        Finally
+            GLobals.GlobalInUse = False
+            GLobals.GlobalCollection.Clear()
+        End Try
+    End Sub
+
+    ''' <summary>New share with no device selected does nothing instead of failing.</summary>
+    <Fact>
+    Public Sub NewShare_WithNothingSelectedDoesNothing()
+        Dim f As Form1 = NewForm()
+        f.ListView1.Items.Add("PC1")
+        CallForm(f, "mnNewshare_Click", f, EventArgs.Empty)
+        Assert.Empty(Application.OpenForms.OfType(Of frmNewShare)())
+    End Sub
+
 End Class
