@@ -266,12 +266,10 @@ Friend Class DWDeviceList
                     Entry.DaysOfWeek = strarray(14)
                     Entry.intervalCtr = 0
                     Entry.CurrentlyAlerted = False
+                    RaiseEvent ShowDevices(Entry)
                 Else
                     Zaddtolog("Record is Empty")
                 End If
-                ' Raised for every line read, including lines without 15 fields, whose Entry is
-                ' not filled from the file.
-                RaiseEvent ShowDevices(Entry)
                 Entry = ClearEntry()
                 line = sr.ReadLine
             End While
@@ -346,10 +344,10 @@ Friend Class DWDeviceList
                     Entry.DaysOfWeek = strarray(14)
                     Entry.intervalCtr = 0
                     Entry.CurrentlyAlerted = False
+                    RaiseEvent ShowDevices(Entry)
                 Else
                     Zaddtolog("Record is Empty")
                 End If
-                RaiseEvent ShowDevices(Entry)
                 Entry = ClearEntry()
                 line = sr.ReadLine
             End While
