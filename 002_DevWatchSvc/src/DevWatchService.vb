@@ -860,8 +860,10 @@ againX:
             End If
             p = InStr(p + 1, line, vbTab)
             line = Mid(line, p + 1, line.Length)
-            ModEntry(line, Val(X(1)))
-            Listener.SendData("MODENTRY: Ok" + Chr(27))
+            Dim r As String = ModEntry(line, Val(X(1)))
+            If r Is Nothing Then r = "MODENTRY: Invalid record"
+            If r = "MODENTRY:Ok" Then r = "MODENTRY: Ok"
+            Listener.SendData(r + Chr(27))
         ElseIf cmd = "GETENTRYSTATUS:" Then
             Dim index As Integer = Val(X(1))
             Dim line As String = EntryToString(index)
@@ -911,7 +913,8 @@ againX:
                 Next
                 c.Close()
             Catch ex As Exception
-                Listener.SendData("ERROR: sending Events " + ex.Message)
+                If Not c Is Nothing Then c.Close()
+                Listener.SendData("ERROR: sending Events " + ex.Message + Chr(27))
                 Exit Sub
             End Try
             Listener.SendData("SENDEVENTS: " + fname + Chr(27))
@@ -926,8 +929,10 @@ againX:
                 Next
                 c.Close()
             Catch ex As Exception
+                If Not c Is Nothing Then c.Close()
                 Listener.SendData("ERROR: sending alarms " + ex.Message + Chr(27))
                 Zaddtolog("ERROR: sending alarms " + ex.Message)
+                Exit Sub
             End Try
             Listener.SendData("SENDALARMS: " + fname + Chr(27))
             Listener.SendData("SENDALARMS Ok " + Alerts.Count.ToString + " sent." + Chr(27))
@@ -947,6 +952,7 @@ againX:
                 c.Close()
                 Listener.SendData("REQUESTENTRIES:" + fname + Chr(27))
             Catch ex As Exception
+                If Not c Is Nothing Then c.Close()
                 Listener.SendData("ERROR: sending entries " + ex.Message + Chr(27))
             End Try
         Else
