@@ -162,7 +162,8 @@ Public Class AppTests
     <Fact>
     Public Sub EntryList_IsLoadedAtStartAndSavedBack()
         Dim d As String = NewDir()
-        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"), Entry("host2", "PORTSCANTCP", "8080"))
+        ' The short line between the two entries is no record: it adds no row.
+        Dim f As Form1 = OpenConsole(d, Entry("host1", "PING", "30"), "host3" & vbTab & "PING", Entry("host2", "PORTSCANTCP", "8080"))
         Try
             Assert.Equal(2, f.ListView1.Items.Count)
             Assert.Equal("host2", f.ListView1.Items(1).Text)
