@@ -178,14 +178,15 @@ Partial Public Class ADUsers2
             Dim MajorIdx, ActualMajorIdx, minoridx, PrimGrid As Integer
             Dim valpropertiesa() As String, valpropertiesb() As String
             Dim Aus() As String, usv As String
-            Dim myEntry As New System.DirectoryServices.DirectoryEntry(TheUsername)
+            Using myEntry As New System.DirectoryServices.DirectoryEntry(TheUsername)
             Dim CachedGroupName As String
             Dim fmid As string
             Dim useraccountcontrol As Long
             Dim initialpropertiesset As Boolean
 
-            Dim indirectoryentry As New System.DirectoryServices.DirectoryEntry(TheUsername)
+            Using indirectoryentry As New System.DirectoryServices.DirectoryEntry(TheUsername)
             mysearcher = New System.DirectoryServices.DirectorySearcher(indirectoryentry)
+            Using mysearcher
 
             mysearcher.Filter = "(objectclass= user)"
             Dim ff As System.DirectoryServices.ResultPropertyCollection
@@ -196,7 +197,8 @@ Partial Public Class ADUsers2
             minoridx = 0
 
 
-            For Each sr In mysearcher.FindAll
+            Using srResults As System.DirectoryServices.SearchResultCollection = mysearcher.FindAll
+            For Each sr In srResults
                 ff = sr.Properties
                 ReDim mProperties(ff.Count - 1)
                 ReDim valpropertiesa(ff.Count - 1)
@@ -219,6 +221,7 @@ Partial Public Class ADUsers2
                 Next
 
             Next
+            End Using
 
             'Note: Aus array can handle as many elements as we like from the beginning without changing the array bounds as was
             'required by VB6
@@ -388,6 +391,9 @@ Partial Public Class ADUsers2
                     Exit Sub
                 End If
             End If
+            End Using
+            End Using
+            End Using
 
         Catch ex As Exception
 
@@ -461,9 +467,9 @@ Partial Public Class ADUsers2
     ''' nothing matches or on any error, and errors are logged.
     ''' </summary>
     Private Shared Function GetNameFromRidS(ByVal DomName As String, ByVal Rid As Integer) As String
+        Dim adoConnection As ADODB.Connection = Nothing
         Try
             Dim adoADSI As ActiveDs.IADs
-            Dim adoConnection As New ADODB.Connection
             Dim adoCommand As New ADODB.Command
             Dim adoRecordset1, r2 As ADODB.Recordset
             Dim path, fullpath As String
@@ -508,6 +514,7 @@ Partial Public Class ADUsers2
             Return GroupName
         Catch e3 As Exception
             ZAddtolog("Error determining primary Group " & e3.Message)
+            If adoConnection IsNot Nothing AndAlso (adoConnection.State And ADODB.ObjectStateEnum.adStateOpen) <> 0 Then adoConnection.Close()
             Return ""
         End Try
     End Function
