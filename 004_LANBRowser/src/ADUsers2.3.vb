@@ -203,7 +203,7 @@ Partial Public Class ADUsers2
             ' than resolve the name as a domain.
             pstrADsPath = "WinNT://" & TraverseDomainDevice & ",computer"
             mycontainer = GetObject(pstrADsPath)
-            mycontainer.Filter = "array(user)"
+            mycontainer.Filter = New Object() {"user"}
 
             For Each allobjects In mycontainer
 
@@ -316,7 +316,7 @@ Partial Public Class ADUsers2
 
             Dim MyImportantPeopleParent As ActiveDs.IADsContainer
             MyImportantPeopleParent = GetObject(myobjects)
-            MyImportantPeopleParent.Filter = "array(user)"
+            MyImportantPeopleParent.Filter = New Object() {"user"}
 
             For Each allobjects As ActiveDs.IADs In MyImportantPeopleParent
 
@@ -408,7 +408,7 @@ Partial Public Class ADUsers2
 
             Dim MyImportantPeopleParent As ActiveDs.IADsContainer
             MyImportantPeopleParent = GetObject(myobjects)
-            MyImportantPeopleParent.Filter = "array(user)"
+            MyImportantPeopleParent.Filter = New Object() {"user"}
 
             For Each allobjects As ActiveDs.IADs In MyImportantPeopleParent
 
