@@ -35,7 +35,7 @@ Partial Public Class ADUsers2
             ' A failed bind or enumeration ends up in the outer Catch, which raises a single error
             ' event in place of any account events.
             XChildren = GetObject(StringtoProcess)
-            XChildren.Filter = "array(user)"
+            XChildren.Filter = New Object() {"user"}
 
             For Each BoxChild In XChildren
 
