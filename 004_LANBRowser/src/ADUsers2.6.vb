@@ -114,12 +114,10 @@ Partial Public Class ADUsers2
                 If Large3 = 0 Then
                     ss(12) = "Never"
                 Else
-                    ' The same combining and one-day shift as GetDatefromLarge, but the time of
-                    ' day is kept and MaxAge is subtracted.
-                    Dim ft As Long = Tx01.HighPart * 2 ^ 32 + Tx01.LowPart - MaxAge
+                    ' The same combining as GetDatefromLarge, but the time of day is kept.
+                    Dim ft As Long = Tx01.HighPart * 2 ^ 32 + (CLng(Tx01.LowPart) And &HFFFFFFFFL)
                     Dim temp As Date = Date.FromFileTimeUtc(ft)
                     Dim zone As TimeZone = TimeZone.CurrentTimeZone
-                    temp = DateAdd(DateInterval.Day, -1, temp)
                     dte = zone.ToLocalTime(temp)
                     ss(12) = dte.Month.ToString & "/" & dte.Day.ToString & "/" & dte.Year & "-" & dte.Hour.ToString & ":" & dte.Minute.ToString & ":" & dte.Second.ToString
                 End If
@@ -144,9 +142,9 @@ Partial Public Class ADUsers2
             Dim dte2 As Date
             Try
                 Tx05 = DirectCast(Ds1.Properties("pwdLastSet").Value, ActiveDs.LargeInteger)
-                ' This reads the same pwdLastSet as slot 17 but subtracts MaxAge, so slots 16 and
-                ' 17 differ only by that offset. When MaxAge is 0 they are equal.
-                Dim ft2 As Long = Tx05.HighPart * 2 ^ 32 + Tx05.LowPart - MaxAge
+                ' This reads the same pwdLastSet as slot 17 but subtracts MaxAge and a day, so
+                ' slots 16 and 17 differ only by those offsets.
+                Dim ft2 As Long = Tx05.HighPart * 2 ^ 32 + (CLng(Tx05.LowPart) And &HFFFFFFFFL) - MaxAge
                 Dim temp As Date = Date.FromFileTimeUtc(ft2)
                 Dim zone As TimeZone = TimeZone.CurrentTimeZone
                 temp = DateAdd(DateInterval.Day, -1, temp)
@@ -162,10 +160,9 @@ Partial Public Class ADUsers2
             Try
                 Tx06 = DirectCast(Ds1.Properties("pwdLastSet").Value, ActiveDs.LargeInteger)
                 Dim dwVal = MaxAge
-                Dim ft3 As Long = Tx06.HighPart * 2 ^ 32 + Tx06.LowPart
+                Dim ft3 As Long = Tx06.HighPart * 2 ^ 32 + (CLng(Tx06.LowPart) And &HFFFFFFFFL)
                 Dim temp As Date = Date.FromFileTimeUtc(ft3)
                 Dim zone As TimeZone = TimeZone.CurrentTimeZone
-                temp = DateAdd(DateInterval.Day, -1, temp)
                 dte3 = zone.ToLocalTime(temp)
                 ss(17) = dte3.Month.ToString & "/" & dte3.Day.ToString & "/" & dte3.Year
             Catch ex As Exception
