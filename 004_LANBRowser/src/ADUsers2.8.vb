@@ -434,7 +434,7 @@ Partial Public Class ADUsers2
 
         ' The 64-bit value is rebuilt from its two 32-bit halves, e.g. HighPart 1 and LowPart 5
         ' give 4294967301. The result is kept in the shared MaxAge, and each call overwrites it.
-        MaxAge = CLng(MaxpwdAge.HighPart * (2 ^ 32) + MaxpwdAge.LowPart)
+        MaxAge = CLng(MaxpwdAge.HighPart * (2 ^ 32) + (CLng(MaxpwdAge.LowPart) And &HFFFFFFFFL))
 
 
     End Sub
