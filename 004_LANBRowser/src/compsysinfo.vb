@@ -253,10 +253,10 @@ Public Class CompSysInfo
             ' pwdLastSet arrives as two 32-bit halves; high * 2^32 + low rebuilds the 64-bit count
             ' of 100-nanosecond intervals since 1601 UTC, e.g. HighPart 1 and LowPart 5 give
             ' 4294967301. Zero means the password was never set and is reported as "Never".
-            mya = maxPwdAge.HighPart * 4294967296 + maxPwdAge.LowPart
+            mya = maxPwdAge.HighPart * 4294967296 + (maxPwdAge.LowPart And &HFFFFFFFFL)
             If mya = 0 Then Return "Never"
             Dim myl As Long
-            myl = maxPwdAge.HighPart * 4294967296 + maxPwdAge.LowPart
+            myl = maxPwdAge.HighPart * 4294967296 + (maxPwdAge.LowPart And &HFFFFFFFFL)
             Dim t1 As DateTime
             t1 = DateTime.FromFileTimeUtc(myl)
             Dim t2 As TimeZone = TimeZone.CurrentTimeZone
