@@ -556,7 +556,7 @@ Partial Public Class frmDomUser
 
                 tt = DirectEntry.Invoke("Get", New Object() {"lockoutTime"})
 
-                largeint = tt.HighPart * (2 ^ 32) + tt.LowPart
+                largeint = tt.HighPart * (2 ^ 32) + (tt.LowPart And &HFFFFFFFFL)
 
 
                 ' A nonzero lockoutTime means the account is locked. The box is enabled only while
@@ -592,7 +592,7 @@ Partial Public Class frmDomUser
                 Else
                     rbExpireson.Checked = True
 
-                    Ltint3 = largeInt3.HighPart * (2 ^ 32) + largeInt3.LowPart
+                    Ltint3 = largeInt3.HighPart * (2 ^ 32) + (largeInt3.LowPart And &HFFFFFFFFL)
 
                     Dim timedt As Date
                     Dim timedt3 As Date
