@@ -41,6 +41,7 @@ Public Class ClassesTests
         Assert.True(File.Exists(marker))
         Directory.Delete(d, True)
     End Sub
+
     <Fact>
     Public Sub Favourite_WithABlankLineIsLeftFreeToRewrite()
         Dim d As String = NewDir("classes_fav")
@@ -55,5 +56,17 @@ Public Class ClassesTests
         ' Writing it again (as Save to Favorites writes it) finds it free.
         File.WriteAllText(fav, "Section=Ping" & vbCrLf & "DEVICE=pc1" & vbCrLf & "QTYPE=Ping" & vbCrLf)
         Directory.Delete(d, True)
+    End Sub
+
+    <Fact>
+    Public Sub UserDates_LowPartWithTopBitSet_GiveTheDayItHolds()
+        ' Just after local midnight, with bit 31 of the file time set: a signed low part would put
+        ' it 2^32 ticks (about 7 minutes) earlier, on the day before.
+        Dim ft As Long = New DateTime(2020, 6, 15, 0, 2, 0, DateTimeKind.Local).ToFileTimeUtc() Or &H80000000L
+        Dim li As New ActiveDs.LargeInteger
+        li.HighPart = CInt(ft >> 32)
+        li.LowPart = BitConverter.ToInt32(BitConverter.GetBytes(ft), 0)
+        ' The day taken off is GetDatefromLarge's own (accountExpires names the day after).
+        Assert.Equal("6/14/2020", ADUsers2.GetDatefromLarge(li))
     End Sub
 End Class
