@@ -535,4 +535,15 @@ Public Class JoinsTests
         Assert.Empty(Application.OpenForms.OfType(Of frmNewShare)())
     End Sub
 
+    <Fact>
+    Public Sub CreateUsers_AddWithNoDirectoryNodeSelected_AddsNothing()
+        LANBmain.MainForm = NewForm()
+        Dim cu As New FrmCreateUsers
+        cu.Show()
+        cu.ComboBox1.SelectedIndex = 1
+        Assert.True(cu.tv.Visible)
+        cu.Button4.PerformClick()
+        Assert.Equal(0, cu.ListView1.Items.Count)
+    End Sub
+
 End Class
