@@ -19,9 +19,8 @@ Partial Public Class ADUsers2
             Dim strpath As String
             strpath = TheDevOrDomain
 
-            Dim tmpNode As DirectoryEntry
-            tmpNode = New DirectoryEntry("LDAP://" & TheDevOrDomain)
-            Dim mySearcher As New DirectorySearcher(tmpNode)
+            Using tmpNode As New DirectoryEntry("LDAP://" & TheDevOrDomain)
+            Using mySearcher As New DirectorySearcher(tmpNode)
             ' Computer objects also have objectClass user, so objectCategory=Person is what limits
             ' the results to people.
             mySearcher.Filter = "(&(objectClass=User)(objectCategory=Person))"
@@ -29,7 +28,7 @@ Partial Public Class ADUsers2
             ' users than the server's size limit are still fully listed.
             mySearcher.PageSize = 1000
             Dim result As SearchResult
-            Dim resCol As SearchResultCollection = mySearcher.FindAll()
+            Using resCol As SearchResultCollection = mySearcher.FindAll()
             For Each result In resCol
                 Dim resulttxt As String
                 Dim PropsCol As ResultPropertyCollection = result.Properties
@@ -47,10 +46,9 @@ Partial Public Class ADUsers2
 
                 Try
 
-                    Dim mydomain As DirectoryEntry
                     ' Each user is bound again by its own ADsPath, so every attribute below is
                     ' read from the live entry rather than from the search result.
-                    mydomain = New DirectoryEntry(strpath)
+                    Using mydomain As New DirectoryEntry(strpath)
                     Dim theProps(45) As String 'MaxDefinedPosition
                     Dim whatProps(45) As String
                     ' TheInfo has 46 slots (0 to 45) and each field has a fixed index. The event
@@ -399,6 +397,7 @@ Partial Public Class ADUsers2
                     Catch ex As Exception
                         GLobals.ZAddtolog("Error " & ex.Message)
                     End Try
+                    End Using
                 Catch ex As Exception
                     ' The domain goes in the first argument and the error text in the second, and
                     ' all other fields are blank.
@@ -414,6 +413,9 @@ Partial Public Class ADUsers2
 
                 End Try
             Next
+            End Using
+            End Using
+            End Using
 
 
             ' Clearing the cache makes the next enumeration resolve group names again. This line
@@ -435,6 +437,7 @@ Partial Public Class ADUsers2
         ' The 64-bit value is rebuilt from its two 32-bit halves, e.g. HighPart 1 and LowPart 5
         ' give 4294967301. The result is kept in the shared MaxAge, and each call overwrites it.
         MaxAge = CLng(MaxpwdAge.HighPart * (2 ^ 32) + (CLng(MaxpwdAge.LowPart) And &HFFFFFFFFL))
+        tmpN.Dispose()
 
 
     End Sub
@@ -503,8 +506,10 @@ Partial Public Class ADUsers2
                         GetUserProps(CompEntry.Path, DomPath, theProps, TheNumber, isfirst)
                         isfirst = False
                 End Select
+                CompEntry.Dispose()
 
             Next
+            newEntry.Dispose()
 
             ' This also runs at the end of every nested call, so the cache does not last across
             ' containers.
