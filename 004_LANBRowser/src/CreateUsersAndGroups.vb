@@ -209,10 +209,11 @@ Public Class CreateUsersAndGroups
     End Sub
     Private Function DomUsermustchangePassword(ByVal Username As String) As Boolean
         Try
-            Dim oUser As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry(Username)
+            Using oUser As New System.DirectoryServices.DirectoryEntry(Username)
             ' A pwdLastSet of 0 makes the user change the password at next logon.
             oUser.Properties("pwdLastSet").Value = 0 'Expire password
             oUser.CommitChanges()
+            End Using
             Return True
         Catch ex As Exception
             Return False
@@ -224,9 +225,8 @@ Public Class CreateUsersAndGroups
     ''' </summary>
     Private Function DomUserisDisabled(ByVal Username As String, ByVal IsDisabled As Boolean) As Boolean
         Dim ADSI_Var As Integer
-        Dim oUser As System.DirectoryServices.DirectoryEntry
         Try
-            oUser = New System.DirectoryServices.DirectoryEntry(Username)
+            Using oUser As New System.DirectoryServices.DirectoryEntry(Username)
             ADSI_Var = CInt(oUser.Invoke("Get", New Object() {"userAccountControl"}))
             If IsDisabled Then
                 ' For example, a normal account at &H200 becomes &H202 when disabled and returns
@@ -237,6 +237,7 @@ Public Class CreateUsersAndGroups
             End If
             oUser.Invoke("Put", New Object() {"userAccountControl", ADSI_Var})
             oUser.CommitChanges()
+            End Using
             Return True
         Catch ex As Exception
             Return False
@@ -244,9 +245,8 @@ Public Class CreateUsersAndGroups
     End Function
     Private Function DomUserpwdNeverExpires(ByVal Username As String, ByVal NoExpire As Boolean) As Boolean
         Dim ADSI_Var As Integer
-        Dim oUser As System.DirectoryServices.DirectoryEntry
         Try
-            oUser = New System.DirectoryServices.DirectoryEntry(Username)
+            Using oUser As New System.DirectoryServices.DirectoryEntry(Username)
             ADSI_Var = CInt(oUser.Invoke("Get", New Object() {"userAccountControl"}))
             If NoExpire Then
                 ADSI_Var = ADSI_Var Or ADS_UF_DONT_EXPIRE_PASSWD 'pwd never exp
@@ -255,6 +255,7 @@ Public Class CreateUsersAndGroups
             End If
             oUser.Invoke("Put", New Object() {"userAccountControl", ADSI_Var})
             oUser.CommitChanges()
+            End Using
             Return True
         Catch ex As Exception
             Return False
