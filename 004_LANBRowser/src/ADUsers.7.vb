@@ -101,7 +101,7 @@ Partial Public Class ADUsers
                 Else
                     Temparr(8) = "No"
                 End If
-                If (flags And LOCKOUT) Then
+                If (flags And &H10) Then
                     Temparr(9) = "Yes"
                 Else
                     Temparr(9) = "No"
