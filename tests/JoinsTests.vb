@@ -546,4 +546,42 @@ Public Class JoinsTests
         Assert.Equal(0, cu.ListView1.Items.Count)
     End Sub
 
+    ''' <summary>
+    ''' File contents of a local folder from its menu (device "tmp" as above): an OK refused for a
+    ''' recursive count of 0 frees the shared queue, and the OK with count 1 reports the line once.
+    ''' </summary>
+    <Fact>
+    Public Sub FileContents_ReportsTheLineOnceAfterARefusedOk()
+        Dim f As Form1 = NewForm()
+        LANBmain.MainForm = f
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests", "fc3")
+        Directory.CreateDirectory(dir)
+        IO.File.WriteAllLines(Path.Combine(dir, "a.txt"), {"the needle line"})
+        GLobals.GlobalCollection.Clear()
+        Dim refused As List(Of String) = Nothing
+        Dim inUse As Boolean = True
+        Answer(Of FileQuery3)(Sub(q As FileQuery3)
+                                  q.ListView2.Items.Clear()
+                                  q.ListView2.Items.Add(New ListViewItem(New String() {"tmp", "Workstation"}))
+                                  q.tbQueryString.Text = "joinstests\fc3\*.txt"
+                                  q.slf.Items.Clear()
+                                  q.slf.Items.Add("needle")
+                                  q.rbreconly.Checked = True
+                                  q.tbreccount.Text = "0"
+                                  refused = LicTests.Messages(Sub() q.bnOk.PerformClick())
+                                  inUse = GLobals.GlobalInUse
+                                  q.tbreccount.Text = "1"
+                                  If inUse Then q.DialogResult = DialogResult.Cancel Else q.bnOk.PerformClick()
+                              End Sub)
+        f.filecont_fileserv.PerformClick()
+        Assert.Equal({"The recursive count must be at least 1"}, refused)
+        Assert.False(inUse)
+        Dim report As Form = ReportOf(f, "FileContent", 10)
+        Assert.NotNull(report)
+        Dim r() As String = Rows(TaskOf(report))
+        Assert.Single(r)
+        Assert.Contains("the needle line", r(0))
+        report.Close()
+    End Sub
+
 End Class
