@@ -584,4 +584,28 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    ''' <summary>
+    ''' File security of a local folder for a device given as "\\tmp" (a name with its leading
+    ''' backslashes): the subfolder is reported under its path from the share, and its file is found.
+    ''' </summary>
+    <Fact>
+    Public Sub FileSecurity_WalksTheSubfoldersOfADeviceGivenWithBackslashes()
+        Dim f As Form1 = NewForm()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests", "np")
+        Directory.CreateDirectory(Path.Combine(dir, "sub"))
+        IO.File.WriteAllText(Path.Combine(dir, "sub", "x.txt"), "x")
+        GLobals.GlobalCollection.Clear()
+        GLobals.GlobalCollection.Enqueue("\\tmp")
+        Dim sp As GLobals.SearchParameters
+        sp.OtherParameters = New String() {"joinstests\np" & vbTab & "*.txt" & vbTab & "True" & vbTab & "False" & vbTab & "0" & vbTab & "True"}
+        GLobals.SearchStuff = sp
+        CallForm(f, "NTFSPermsThread1")
+        Dim report As Form = ReportOf(f, "FileSecurity", 10)
+        Assert.NotNull(report)
+        Dim r() As String = Rows(TaskOf(report)).Select(Function(x) x.Replace("\", "/")).ToArray()
+        Assert.Contains(r, Function(x) x.StartsWith("//tmp" & vbTab & "joinstests/np/sub" & vbTab & "FOLDER"))
+        Assert.Contains(r, Function(x) x.Contains("np/sub/x.txt"))
+        report.Close()
+    End Sub
+
 End Class
