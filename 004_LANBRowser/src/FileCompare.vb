@@ -82,16 +82,16 @@ Friend Class FileCompare
                     Exit Function
                 End If
 
-                ' The offset Len(server) + 4 skips the two leading backslashes, the server name
-                ' and the separator after it, leaving the path relative to the server. Example:
-                ' server "SRV1" and strDir "\\SRV1\data\a" give "data\a".
-                If NotInExclusions(Mid(strDir, Len(server) + 4, Len(strDir))) = True Then
-                    fname = "DIR " & vbTab & Mid(strDir, Len(server) + 4, strDir.Length)
+                ' The offset skips the "\\" + server + "\" prefix of directory, leaving the path
+                ' relative to the server. Example: server "SRV1" or "\\SRV1" and strDir
+                ' "\\SRV1\data\a" give "data\a".
+                If NotInExclusions(Mid(strDir, Len(directory) - Len(share) + 1, Len(strDir))) = True Then
+                    fname = "DIR " & vbTab & Mid(strDir, Len(directory) - Len(share) + 1, strDir.Length)
                     sr2.WriteLine(fname)
                     ' The result of the recursive call is ignored. A failure in one subfolder ends
                     ' only that subfolder's listing and is reported through its own Catch, while
                     ' the parent goes on with its remaining folders and its files.
-                    CreateDestFile(tmpfilename, server, Mid(strDir, Len(server) + 4, Len(strDir)), mask, fpropinfo) 'recursive call
+                    CreateDestFile(tmpfilename, server, Mid(strDir, Len(directory) - Len(share) + 1, Len(strDir)), mask, fpropinfo) 'recursive call
                 End If
             Next
 
@@ -765,10 +765,10 @@ Friend Class FileCompare
                     Exit Function
                 End If
 
-                If NotInExclusions(Mid(strDir, Len(server) + 4, Len(strDir))) = True Then
-                    fname = "DIR " & vbTab & Mid(strDir, Len(server) + 4, strDir.Length)
+                If NotInExclusions(Mid(strDir, Len(directory) - Len(share) + 1, Len(strDir))) = True Then
+                    fname = "DIR " & vbTab & Mid(strDir, Len(directory) - Len(share) + 1, strDir.Length)
                     sr1.WriteLine(fname)
-                    InitSourceDevice(tmpfilename, server, Mid(strDir, Len(server) + 4, Len(strDir)), mask, fpropinfo) 'recursive call
+                    InitSourceDevice(tmpfilename, server, Mid(strDir, Len(directory) - Len(share) + 1, Len(strDir)), mask, fpropinfo) 'recursive call
                 End If
             Next
 
@@ -983,8 +983,8 @@ Friend Class FileCompare
                 If stopsearching Then
                     Exit Sub
                 End If
-                If NotInExclusions(Mid(strDir, Len(server) + 4, Len(strDir))) = True Then
-                    RaiseEvent SearchSubDir(server, Mid(strDir, Len(server) + 4, Len(strDir)), FPropInfo, TaskNumber)
+                If NotInExclusions(Mid(strDir, Len(directory) - Len(share) + 1, Len(strDir))) = True Then
+                    RaiseEvent SearchSubDir(server, Mid(strDir, Len(directory) - Len(share) + 1, Len(strDir)), FPropInfo, TaskNumber)
                 End If
             Next
             win32 = 0
