@@ -160,11 +160,10 @@ Friend Class FileContents
                 Else
 
                     ' Strips the leading "\\", the server and the next "\" so handlers get
-                    ' "share\sub". Server "srv" and "\\srv\data\sub" give "data\sub". This offset
-                    ' assumes the server name was given without leading backslashes.
-                    If NotInExclusions(Mid(propitem, Len(server) + 4, Len(propitem))) = True Then
+                    ' "share\sub". Server "srv" or "\\srv" and "\\srv\data\sub" give "data\sub".
+                    If NotInExclusions(Mid(propitem, Len(startdir) - Len(share) + 1, Len(propitem))) = True Then
 
-                        RaiseEvent SearchSubDir(server, Mid(propitem, Len(server) + 4, Len(propitem)), FPropInfo, TaskNumber)
+                        RaiseEvent SearchSubDir(server, Mid(propitem, Len(startdir) - Len(share) + 1, Len(propitem)), FPropInfo, TaskNumber)
                     End If
                 End If
             Next
