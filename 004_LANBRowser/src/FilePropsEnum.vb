@@ -73,7 +73,7 @@ Friend Class FilePropsEnum
                     If stopsearching Then Exit Sub
                     ' Strips the leading "\\", the server and the next "\" so handlers get
                     ' "share\sub".
-                    Dim rel As String = Mid(propitem, Len(server) + 4, Len(propitem))
+                    Dim rel As String = Mid(propitem, Len(startdir) - Len(share) + 1, Len(propitem))
                     If NotInExclusions(rel) Then
                         RaiseEvent SearchSubDir(server, rel, FPropInfo, TaskNumber)
                     End If
