@@ -608,4 +608,38 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    ''' <summary>
+    ''' File comparison of two local folders with the size compared: a file of 2048 bytes against
+    ''' one of 2 bytes is a size difference, though both sizes read 2 in their K and byte forms.
+    ''' </summary>
+    <Fact>
+    Public Sub FileCompare_ReportsASizeDifferenceAcrossUnits()
+        Dim f As Form1 = NewForm()
+        Dim root As String = Path.Combine(Path.GetTempPath(), "joinstests")
+        For Each d As String In {"szsrc", "szdst"}
+            If Directory.Exists(Path.Combine(root, d)) Then Directory.Delete(Path.Combine(root, d), True)
+            Directory.CreateDirectory(Path.Combine(root, d))
+        Next
+        IO.File.WriteAllText(Path.Combine(root, "szsrc", "a.txt"), New String("x"c, 2048))
+        IO.File.WriteAllText(Path.Combine(root, "szdst", "a.txt"), "xx")
+        GLobals.GlobalCollection.Clear()
+        Answer(Of frmFileCompare)(Sub(fc As frmFileCompare)
+                                      fc.tbsource.Text = "tmp"
+                                      fc.tbsourcedir.Text = "joinstests\szsrc\*.*"
+                                      fc.ListView1.Items.Clear()
+                                      fc.ListView1.Items.Add(New ListViewItem(New String() {"tmp", "joinstests\szdst\*.*"}))
+                                      fc.ifd.Checked = False
+                                      fc.ifs.Checked = True
+                                      fc.rbrecall.Checked = True
+                                      fc.Button8.PerformClick()
+                                  End Sub)
+        f.filecomp_fileserv.PerformClick()
+        Dim report As Form = Nothing
+        Dim shown As List(Of String) = LicTests.Messages(Sub() report = ReportOf(f, "FileCompare", 10))
+        Assert.Empty(shown)
+        Assert.NotNull(report)
+        Assert.Contains(Rows(TaskOf(report)), Function(r) r.Contains("FILE SIZE DIFFERENCE") AndAlso r.Contains("a.txt"))
+        report.Close()
+    End Sub
+
 End Class
