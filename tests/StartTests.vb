@@ -394,4 +394,13 @@ Public Class StartTests
         Assert.Equal("/tmp/starttests/lbchanges.log", Microsoft.Win32.Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath).GetValue("Changelog"))
     End Sub
 
+    <Fact>
+    Public Sub BySubnets_SkipsADeviceWithoutAddressAndKeepsSubnetsThatEndAlike()
+        Dim f As Form1 = MainWindow()
+        AddDevices(f, {"PC9", "Workstation", "WG", "5.1", "110.1.2.7", "-"}, {"PC8", "Workstation", "WG", "5.1", "", "-"}, PC1)
+        f.MenuItem2.PerformClick()
+        Assert.Equal({"110.1.2(1)", "10.1.2(1)"}, f.ListView2.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToArray())
+        f.Close()
+    End Sub
+
 End Class
