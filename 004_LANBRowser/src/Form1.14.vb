@@ -314,10 +314,9 @@ Partial Public Class Form1
     End Sub
 
     Private Sub W32FileProps_Finfo(ByVal server As String, ByVal Filename As String, ByVal name As String, ByVal productname As String, ByVal productversion As String, ByVal companyname As String, ByVal fileversion As String, ByVal Filedescription As String, ByVal originalfilename As String, ByVal legalCopyRight As String, ByVal internalname As String, ByVal isdebug As String, ByVal fsize As String, ByVal created As String, ByVal modified As String, ByVal tasknum As Integer) Handles W32Fileprops.Finfo
-        ' Strips "\\", the server name and the next "\" from the path. Example: server "SRV1" and
-        ' "\\SRV1\c$\x\a.dll" start at character 8, giving "c$\x\a.dll". This assumes the server
-        ' argument has no leading backslashes.
-        Dim rfilename As String = Mid(Filename, Len(server) + 4, Len(Filename))
+        ' Strips "\\", the server name and the next "\" from the path. Example: server "SRV1" or
+        ' "\\SRV1" and "\\SRV1\c$\x\a.dll" start at character 8, giving "c$\x\a.dll".
+        Dim rfilename As String = Mid(Filename, Len(server.TrimStart("\"c)) + 4, Len(Filename))
         Dim textline() As String = rfilename.Split("\"c, "/"c)
         ' The last path segment is the bare file name, "a.dll" in the example above.
         Dim tfilename As String = textline(textline.GetUpperBound(0))
