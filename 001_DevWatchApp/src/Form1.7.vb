@@ -60,18 +60,9 @@ Partial Public Class Form1
                 End If
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
-                    ' The mail fields are set on the mail thread under a lock, together with the
-                    ' send, since EmailSend's fields are shared by all sends.
-                    mailParts(0) = Date.Now.ToString & " " & dw.node & " is not responding to ping"
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & " is not responding to ping"
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
                     ' Sending on its own thread keeps the form's thread from waiting on the mail
                     ' server.
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(Date.Now.ToString & " " & dw.node & " is not responding to ping", Date.Now.ToString & " " & dw.node & " is not responding to ping", dw.mailuser)
                 End If
                 ' The follow-up action runs after all notifications have been started, whether or
                 ' not any of them were enabled.
@@ -102,20 +93,15 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
+                    Dim body As String
                     If optionalinfo Is Nothing Then
-                        mailParts(0) = Date.Now.ToString & " " & dw.node & " has new open files"
+                        body = Date.Now.ToString & " " & dw.node & " has new open files"
                     Else
-                        mailParts(0) = Date.Now.ToString & " " & optionalinfo(0)
+                        body = Date.Now.ToString & " " & optionalinfo(0)
                     End If
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
                     ' The node name appears twice in this subject, before and after the fixed
                     ' text.
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & " Open files alert for " & dw.node
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(body, Date.Now.ToString & " " & dw.node & " Open files alert for " & dw.node, dw.mailuser)
                 End If
                 RunAction(dw)
             Case "DISKMONITOR"
@@ -176,21 +162,16 @@ Partial Public Class Form1
                     ' Email
                     If dw.mailuser.Length > 1 Then
                         emSend = New EmailSend
-                        Dim mailParts(4) As String
+                        Dim body As String
                         If Not optionalinfo Is Nothing Then
-                            mailParts(0) = Date.Now.ToString & " " & optionalinfo(0)
+                            body = Date.Now.ToString & " " & optionalinfo(0)
                         Else
-                            mailParts(0) = Date.Now.ToString & " " & dw.node & " has new alerts"
+                            body = Date.Now.ToString & " " & dw.node & " has new alerts"
                         End If
 
-                        mailParts(1) = DWGMod.MailStuff._mEmailAccount
                         ' When optionalinfo is given, the body carries the caller's text, but the
                         ' subject always uses the generic wording.
-                        mailParts(2) = Date.Now.ToString & " " & dw.node & "  " & dw.service & " has added alerts detected for " & dw.node
-                        mailParts(3) = dw.mailuser
-                        mailParts(4) = DWGMod.MailStuff._mMailServer
-                        Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                        thr.Start(mailParts)
+                        StartMailSerialized(body, Date.Now.ToString & " " & dw.node & "  " & dw.service & " has added alerts detected for " & dw.node, dw.mailuser)
                     End If
                     RunAction(dw)
                 End With
@@ -233,15 +214,8 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
                     ' The body repeats the node before msg, which already names it.
-                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(Date.Now.ToString & " " & dw.node & " " & msg, Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node, dw.mailuser)
                 End If
                 RunAction(dw)
 
@@ -281,14 +255,7 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
-                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & msg
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(Date.Now.ToString & " " & dw.node & " " & msg, Date.Now.ToString & " " & dw.node & " " & msg, dw.mailuser)
                 End If
                 RunAction(dw)
 
@@ -327,14 +294,7 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
-                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(Date.Now.ToString & " " & dw.node & " " & msg, Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node, dw.mailuser)
                 End If
                 RunAction(dw)
             Case "CPU UTILIZATION"
@@ -377,16 +337,9 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
-                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
                     ' This subject joins the date and the node with "-", unlike the single space
                     ' used in the other branches.
-                    mailParts(2) = Date.Now.ToString & "-" & dw.node & " " & msg
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(Date.Now.ToString & " " & dw.node & " " & msg, Date.Now.ToString & "-" & dw.node & " " & msg, dw.mailuser)
                 End If
                 RunAction(dw)
             Case "PROCESSMONITOR"
@@ -423,14 +376,7 @@ Partial Public Class Form1
                 ' Email
                 If dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
-                    mailParts(0) = Date.Now.ToString & " " & dw.node & " " & msg
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(Date.Now.ToString & " " & dw.node & " " & msg, Date.Now.ToString & " " & dw.node & " " & dw.service & " has added alerts detected for " & dw.node, dw.mailuser)
                 End If
                 RunAction(dw)
             ' This branch covers every service value not listed above, including any that are
@@ -490,21 +436,16 @@ Partial Public Class Form1
                 ' Email
                 If Not dw.mailuser Is Nothing AndAlso dw.mailuser.Length > 1 Then
                     emSend = New EmailSend
-                    Dim mailParts(4) As String
+                    Dim body As String
                     If Not optionalinfo Is Nothing Then
-                        mailParts(0) = Date.Now.ToString & " " & dw.service & " " & optionalinfo(0) & " " & dw.node
+                        body = Date.Now.ToString & " " & dw.service & " " & optionalinfo(0) & " " & dw.node
                     Else
-                        mailParts(0) = Date.Now.ToString & " " & dw.service & " has added alerts detected for " & dw.node
+                        body = Date.Now.ToString & " " & dw.service & " has added alerts detected for " & dw.node
                     End If
 
-                    mailParts(1) = DWGMod.MailStuff._mEmailAccount
                     ' The node and the service are joined with no space here. For example, node
                     ' "db1" and service "X" give "db1X has added…".
-                    mailParts(2) = Date.Now.ToString & " " & dw.node & dw.service & " has added alerts detected for " & dw.node
-                    mailParts(3) = dw.mailuser
-                    mailParts(4) = DWGMod.MailStuff._mMailServer
-                    Dim thr As New Threading.Thread(AddressOf SendMailSerialized)
-                    thr.Start(mailParts)
+                    StartMailSerialized(body, Date.Now.ToString & " " & dw.node & dw.service & " has added alerts detected for " & dw.node, dw.mailuser)
                 End If
                 RunAction(dw)
         End Select

@@ -52,14 +52,10 @@ Partial Public Class Form1
                         okl.SendMessage("", DWE.SendMsgTo, DWE.node & " is now responding to ping")
                     End If
                     If DWE.mailuser.Length > 1 Then
-                        ' The mail fields are set on the EmailSend type itself, not on emSend. They
-                        ' are assigned on the mail thread under a lock, together with the send.
                         emSend = New EmailSend
-                        Dim mailParts() As String = New String() {Date.Now.ToString & " " & DWE.node & " is now responding to ping", MailStuff._mEmailAccount, Date.Now.ToString & " " & DWE.node & " is now responding to ping", DWE.mailuser, MailStuff._mMailServer}
                         ' SMTP delivery runs on its own thread, so this handler returns without
                         ' waiting for the mail server.
-                        Dim se As New Threading.Thread(AddressOf SendMailSerialized)
-                        se.Start(mailParts)
+                        StartMailSerialized(Date.Now.ToString & " " & DWE.node & " is now responding to ping", Date.Now.ToString & " " & DWE.node & " is now responding to ping", DWE.mailuser)
                         Zaddtolog("Sending email notification to " & DWE.mailuser & " for node " & DWE.node)
                     End If
                     ' Clearing the flag here makes the next success skip the notice block.
@@ -133,15 +129,21 @@ Partial Public Class Form1
                     End If
                     If DWE.mailuser.Length > 1 Then
                         emSend = New EmailSend
-                        Dim mailParts() As String = New String() {Date.Now.ToString & " " & DWE.node & " " & msg, MailStuff._mEmailAccount, Date.Now.ToString & " " & DWE.node & " " & msg, DWE.mailuser, MailStuff._mMailServer}
-                        Dim se As New Threading.Thread(AddressOf SendMailSerialized)
-                        se.Start(mailParts)
+                        StartMailSerialized(Date.Now.ToString & " " & DWE.node & " " & msg, Date.Now.ToString & " " & DWE.node & " " & msg, DWE.mailuser)
                         Zaddtolog("Sending email notification to " & DWE.mailuser & " for node " & DWE.node)
                     End If
                 End If
         End Select
     End Sub
     Private Shared ReadOnly mailFieldsLock As New Object
+    ''' <summary>
+    ''' Sends one mail on a thread of its own. EmailSend's fields are shared by all sends, so the
+    ''' thread sets them under a lock, together with the send.
+    ''' </summary>
+    Private Sub StartMailSerialized(ByVal body As String, ByVal subj As String, ByVal mailTo As String)
+        Dim se As New Threading.Thread(AddressOf SendMailSerialized)
+        se.Start(New String() {body, MailStuff._mEmailAccount, subj, mailTo, MailStuff._mMailServer})
+    End Sub
     Private Sub SendMailSerialized(ByVal state As Object)
         Dim p() As String = CType(state, String())
         SyncLock mailFieldsLock
