@@ -20,6 +20,8 @@ Module LoUserMod
     Public Const RASPRIV_AdminSetCallback As Integer = 2
     Public Const RASPRIV_CallerSetCallback As Integer = 4
     Public Const RASPRIV_DialinPrivilege As Integer = 8
+    ' Buffer length for the PDC name returned by MprAdminGetPDCServer (MAX_COMPUTERNAME_LENGTH + 3).
+    Private Const PDC_NAME_BUFLEN As Integer = 18
 
     Private Declare Unicode Function MprAdminUserSetInfo Lib "mprapi.dll" (<MarshalAs(UnmanagedType.LPWStr)> ByVal acctsvr As String, <MarshalAs(UnmanagedType.LPWStr)> ByVal zuser As String, <MarshalAs(UnmanagedType.U4)> ByVal dlevel As Integer, ByVal prasset As IntPtr) As Int32
     Private Declare Auto Function MprAdminGetPDCServer Lib "mprapi.dll" (ByVal acctdmn As String, ByVal lpszserver As String, ByVal rserv As String) As Int32
@@ -50,18 +52,19 @@ Module LoUserMod
                 MsgBox("GetDialinPerms2:Unable to Find Domain Controller for " & zdom)
                 Return 0
             End If
-            zx = MprAdminGetPDCServer(zsvr, Nothing, zserv)
-            If zx > 0 Then
-                ' A positive result is taken as the name length, and the buffer is cut to that
-                ' many characters.
-                zserv = Mid(zserv, 1, zx)
+            zserv = Space(PDC_NAME_BUFLEN)
+            zx = MprAdminGetPDCServer(zdom, Nothing, zserv)
+            If zx = 0 Then
+                ' On success the name ends at the first null, and the buffer is cut
+                ' there.
+                zserv = Mid(zserv, 1, InStr(zserv & vbNullChar, vbNullChar) - 1)
             End If
         Else
-            ' A "\\" prefix marks zdom as a server name. Space(15) gives a 15-character buffer for
-            ' the returned server name.
-            zserv = Space(15) 'received domain name pdc
+            ' A "\\" prefix marks zdom as a server name.
+            zserv = Space(PDC_NAME_BUFLEN) 'received domain name pdc
             zsvr = String.Empty
             zx = MprAdminGetPDCServer(zsvr, zdom, zserv)
+            If zx = 0 Then zserv = Mid(zserv, 1, InStr(zserv & vbNullChar, vbNullChar) - 1)
         End If
         'model the incoming structure
         estruct = NewSettings
@@ -74,8 +77,8 @@ Module LoUserMod
             zx = MprAdminUserSetInfo(zserv, zuser, zdlevel, pras_asset)
             Marshal.FreeHGlobal(pras_asset)
 
-            ' 0 is returned whenever no exception occurred, whatever zx holds.
-            Return 0
+            ' zx is returned, so 0 means the permissions were set.
+            Return zx
         Catch ex As Exception
             MsgBox("Error " & ex.Message & " getting dial-in permissions")
             Return 1
@@ -106,18 +109,25 @@ Module LoUserMod
                 Return gstruct
             End If
             ' first param will be a domain name
-            zx = MprAdminGetPDCServer(zsvr, Nothing, zserv)
-            If zx > 0 Then zserv = Mid(zserv, 1, zx)
+            zserv = Space(PDC_NAME_BUFLEN)
+            zx = MprAdminGetPDCServer(zdom, Nothing, zserv)
+            If zx = 0 Then zserv = Mid(zserv, 1, InStr(zserv & vbNullChar, vbNullChar) - 1)
         Else
-            zserv = Space(15) 'received domain name pdc
+            zserv = Space(PDC_NAME_BUFLEN) 'received domain name pdc
             zsvr = String.Empty
             zx = MprAdminGetPDCServer(zsvr, zdom, zserv)
+            If zx = 0 Then zserv = Mid(zserv, 1, InStr(zserv & vbNullChar, vbNullChar) - 1)
         End If
         'GET PRIVILEGE FROM COMPUTER DOMAIN
         Try
 
             pras_asset = Marshal.AllocHGlobal(Marshal.SizeOf(gstruct))
             zx = MprAdminUserGetInfo(zserv, zuser, zdlevel, pras_asset)
+            If zx <> 0 Then
+                Marshal.FreeHGlobal(pras_asset)
+                MsgBox("Error " & zx & " getting dial-in permissions")
+                Return gstruct
+            End If
             ' The structure must be read out of the buffer before FreeHGlobal releases it.
             gstruct = Marshal.PtrToStructure(pras_asset, GetType(RAS_USER_1))
             Marshal.FreeHGlobal(pras_asset)
@@ -200,6 +210,9 @@ Module LoUserMod
             End If
         Catch ex As Exception
             Return False
+        Finally
+            If skey IsNot Nothing Then skey.Close()
+            If mainkey IsNot Nothing Then mainkey.Close()
         End Try
     End Function
     Private Function loIsTermServRunningO(ByVal Devname As String) As Boolean
