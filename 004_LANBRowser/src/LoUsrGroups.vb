@@ -169,11 +169,13 @@ Partial Public Class LoUsrGroups
         Next
         ' Additions run before removals; each failure is reported on its own and the remaining
         ' groups are still processed.
+        Dim uPath As String = muser
+        If InStr(uPath, "\\", CompareMethod.Binary) = 1 Then uPath = Mid(uPath, 3, Len(uPath))
         If Not addthis Is Nothing Then
             For i = 0 To addthis.Length - 1
                 Try
                     Dim adr As ActiveDs.IADsGroup = CType(GetObject(addthis(i)), ActiveDs.IADsGroup)
-                    adr.Add("WinNT://" + muser)
+                    adr.Add("WinNT://" + uPath)
                 Catch ex As Exception
                     MsgBox("Error:" + ex.Message)
                 End Try
@@ -183,7 +185,7 @@ Partial Public Class LoUsrGroups
             For i = 0 To remthis.Length - 1
                 Try
                     Dim adr As ActiveDs.IADsGroup = CType(GetObject(remthis(i)), ActiveDs.IADsGroup)
-                    adr.Remove("WinNT://" + muser)
+                    adr.Remove("WinNT://" + uPath)
                 Catch ex As Exception
                     MsgBox("Error:" + ex.Message)
                 End Try
