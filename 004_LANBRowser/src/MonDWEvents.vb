@@ -5,6 +5,10 @@ Public Class MonDWEvents
 
 
     Public Sub Stopit()
+        If watcher IsNot Nothing Then
+            watcher.EnableRaisingEvents = False
+            watcher.Dispose()
+        End If
         watcher = Nothing
     End Sub
     Public Sub RuniT()
@@ -43,7 +47,7 @@ Public Class MonDWEvents
         Try
             Dim vinfo As String()
 
-            Dim myreader As IO.StreamReader = New IO.StreamReader(e.FullPath)
+            Using myreader As IO.StreamReader = New IO.StreamReader(e.FullPath)
             Dim MaxLines As Integer = GLobals.LogRecords
             Dim reccount As Integer = 0
             Dim sline As String = myreader.ReadLine()
@@ -53,17 +57,19 @@ Public Class MonDWEvents
                 reccount += 1
                 sline = myreader.ReadLine()
             End While
+            If sline IsNot Nothing Then
             myinfo = sline
             vinfo = myinfo.Split(Tab)
             RaiseEvent ShowData(vinfo)
             sline = myreader.ReadLine()
+            End If
             While Not sline Is Nothing
                 myinfo = sline
                 vinfo = myinfo.Split(Tab)
                 RaiseEvent ShowData(vinfo)
                 sline = myreader.ReadLine()
             End While
-            myreader.Close()
+            End Using
 
         Catch ex As Exception
             Dim mydata As String() = New String(0) {}
