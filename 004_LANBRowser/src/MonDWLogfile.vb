@@ -10,6 +10,10 @@ Public Class MonDWLogfile
 
 
     Public Sub Stopit()
+        If Not watcher Is Nothing Then
+            watcher.EnableRaisingEvents = False
+            watcher.Dispose()
+        End If
         watcher = Nothing
     End Sub
     Public Sub RuniT()
@@ -39,7 +43,7 @@ Public Class MonDWLogfile
                 LastPos = MyLastpos ' now set it
 
             Catch ex As Exception
-
+                RaiseEvent ShowData("Error " & ex.Message)
             End Try
             AddHandler watcher.Changed, New System.IO.FileSystemEventHandler(AddressOf Me.OnChanged)
             watcher.EnableRaisingEvents = True
@@ -70,7 +74,7 @@ Public Class MonDWLogfile
                     ' Stops at the first line equal to the marker, so a repeated identical line
                     ' earlier in the file resumes from there. At end of file sline.Length throws,
                     ' and the inner Catch leaves sline Nothing.
-                    While (Not (sline Is Nothing) And Not sline = LastPos)
+                    While (Not (sline Is Nothing) AndAlso Not LastPos Is Nothing AndAlso Not sline = LastPos)
                         sline = myreader.ReadLine()
                         System.Windows.Forms.Application.DoEvents()
                         reccount += sline.Length
@@ -81,7 +85,7 @@ Public Class MonDWLogfile
                 End Try
                 ' Skips the marker line itself so it is not shown twice. If the marker was never
                 ' found, sline is Nothing and nothing is raised.
-                If Not sline Is Nothing AndAlso sline = LastPos Then
+                If Not sline Is Nothing AndAlso Not LastPos Is Nothing AndAlso sline = LastPos Then
                     sline = myreader.ReadLine()
                 End If
                 While Not sline Is Nothing
