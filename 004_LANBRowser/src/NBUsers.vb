@@ -169,6 +169,7 @@ Public Class NBUsers
                     iflags = ServerInfo.usri2_flags
 
                     RaiseEvent UserInfox(deez, comm, iflags, cdis)
+                    TypeACount = TypeACount + 1
                     ' Records sit back to back; five Integers make each one 20 bytes past the
                     ' previous.
                     mnmn = mnmn + Len(ServerInfo)
@@ -206,9 +207,10 @@ Public Class NBUsers
 
         ganno = 0
 
-        For Each p In CType(u, System.Collections.IEnumerable)
+        For Each o As ActiveDs.IADs In CType(u, System.Collections.IEnumerable)
 
-            If p.Class = "User" Then
+            If o.Class = "User" Then
+                p = CType(o, ActiveDs.IADsUser)
                 ganno = ganno + 1
                 qqq(1) = p.Name
                 qqq(2) = p.Description
