@@ -375,9 +375,11 @@ Partial Public Class ReportFormB
 
             sr.Close()
         Catch ex As Exception
+            If Not sr Is Nothing Then sr.Close()
             MsgBox("The process failed: {0}" & ex.ToString)
         End Try
 
+        GLobals.SetTaskStatus(MyReportID, GLobals.TaskStatuses.Completed)
         GLobals.AddTaskinfo(MyReportID, "Completed")
 
 
@@ -579,7 +581,7 @@ Partial Public Class ReportFormB
                     tmpStr = ListView1.Items(i).Text
                     ' Pads the device name to 40 characters before the second column. For example,
                     ' "PC01" (4 characters) gets 36 spaces.
-                    TmpSpacers = 40 - tmpStr.Length
+                    TmpSpacers = Math.Max(0, 40 - tmpStr.Length)
 
                 Catch ex As Exception
                     TmpSpacers = 20
@@ -589,7 +591,7 @@ Partial Public Class ReportFormB
                 ' first item's name length.
                 If i = 0 Then sw.WriteLine(ListView1.Columns.Item(0).Text & Space(TmpSpacers) & ListView1.Columns.Item(1).Text)
                 Try
-                    TmpSpacers = 40 - ListView1.Items(i).Text.Length
+                    TmpSpacers = Math.Max(0, 40 - ListView1.Items(i).Text.Length)
 
                 Catch ex As Exception
                     TmpSpacers = 20
@@ -657,6 +659,7 @@ Partial Public Class ReportFormB
             Next
             sw.Close()
         Catch e As Exception
+            If Not sw Is Nothing Then sw.Close()
             GLobals.ZAddtolog("ShowinstalledAppSummary warning " & e.Message)
 
         End Try
