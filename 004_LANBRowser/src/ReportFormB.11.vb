@@ -65,6 +65,7 @@ Partial Public Class ReportFormB
                 reader = New StreamReader(strFilename)
                 Dim inputline As String
                 inputline = reader.ReadLine()
+                reader.Close()
 
                 Dim savdata As String
                 savdata = strFilename
@@ -92,8 +93,9 @@ Partial Public Class ReportFormB
                 Dim myarray() As String = Nothing
                 Dim newcount As Integer
                 newcount = 0
-                inputline = rdr.ReadLine
                 Dim o1 As GLobals.SearchParameters
+                Try
+                inputline = rdr.ReadLine
 
                 Do Until inputline Is Nothing
                     Dim eqpos As Integer
@@ -129,14 +131,15 @@ Partial Public Class ReportFormB
                             ' fill, so it must come before them.
                             ReDim Preserve o1.Options(optionCount)
                             o1.Options(optionCount).Field1 = value
+                            optionCount = optionCount + 1
                         Case "OPTION OP"
-                            o1.Options(optionCount).op1 = value
+                            o1.Options(optionCount - 1).op1 = value
                         Case "OPTION FIELD2"
-                            o1.Options(optionCount).field2 = value
+                            o1.Options(optionCount - 1).field2 = value
                         Case "OPTION ANDOR"
                             ' Val returns 0 for non-numeric text, so a bad ANDOR value becomes 0
                             ' rather than an error.
-                            o1.Options(optionCount).andoroption = CInt(Val(value))
+                            o1.Options(optionCount - 1).andoroption = CInt(Val(value))
                         Case "PARMS"
                             ReDim Preserve o1.OtherParameters(parmcount)
                             o1.OtherParameters(parmcount) = value
@@ -148,15 +151,16 @@ Partial Public Class ReportFormB
                     End Select
                     inputline = rdr.ReadLine()
                 Loop
-
+                Finally
                 rdr.Close()
+                End Try
                 Dim cfaves As New LBFavs
                 If Not cfaves.SaveFavorites(ReportType, myarray, o1, faveName, o1.OtherParameters, td) Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Catch Ex As Exception
-
+                MsgBox("Add to favorite error: " & Ex.Message)
             End Try
 
         Catch ex As Exception
