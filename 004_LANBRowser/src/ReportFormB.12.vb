@@ -181,15 +181,10 @@ Partial Public Class ReportFormB : Inherits System.Windows.Forms.Form
                 ToolsMenu.MenuItems.Add("Unloc&k account", AddressOf UnlocAcct)
                 ' The string is compared again because this branch covers two report types. The
                 ' list view gets Move, and the check on the modify right is not applied to it. The
-                ' properties view gets the local Rename handler only with Modifyusers.
+                ' properties view adds nothing here, since its Rename entry is added above.
                 If ReportType.ToUpper = "DOMAINUSERS" Then
                     Actions_Top.MenuItems.Add("M&ove", AddressOf DomainUser_Move)
                     ToolsMenu.MenuItems.Add("M&ove", AddressOf DomainUser_Move)
-                Else
-                    If Haspermissions(ChangePerms.Modifyusers) Then
-                        Actions_Top.MenuItems.Add("Re&name", AddressOf RenameLocalUser)
-                        ToolsMenu.MenuItems.Add("Re&name", AddressOf RenameLocalUser)
-                    End If
                 End If
                 ' This is the same submenu construction as the local users branch, with the same
                 ' clone rule.
@@ -568,7 +563,7 @@ Partial Public Class ReportFormB : Inherits System.Windows.Forms.Form
                 Actions_Top.MenuItems.Clear()
                 Actions_Top.MenuItems.Add("E&xplore", AddressOf Exploreit)
 
-                ToolsMenu.MenuItems.Add("&Remove", AddressOf AddFavorite)
+                Actions_Top.MenuItems.Add("&Add to Favorites", AddressOf AddFavorite)
                 ToolsMenu.MenuItems.Add("E&xplore", AddressOf Exploreit)
                 ToolsMenu.MenuItems.Add("&Add to Favorites", AddressOf AddFavorite)
         End Select
