@@ -182,7 +182,7 @@ Partial Public Class ReportFormB
             fr.Dispose()
 
         Catch ex As Exception
-
+            MsgBox("Error closing file " & ex.Message)
         End Try
     End Sub
 
@@ -281,7 +281,7 @@ Partial Public Class ReportFormB
                     forexdelete(icount) = i1
                     icount += 1 'Get ready for another
                 Else
-                    fr.TextBox1.Text = st & vbCrLf
+                    fr.TextBox1.Text = fr.TextBox1.Text & st & vbCrLf
                 End If
 
             Catch ex As Exception
@@ -373,7 +373,8 @@ Partial Public Class ReportFormB
 
             Next
         Catch ex As Exception
-
+            MsgBox("Error deleting job " & ex.Message)
+            Action_Addtolog("Error deleting job " & ex.Message)
         End Try
 
     End Sub
@@ -503,6 +504,11 @@ Partial Public Class ReportFormB
             Dim Device As String = ListView1.Items(i).Text
             Dim SVC As ServiceController = GetSVC(ListView1.Items(i).Text, ListView1.Items(i).SubItems(1).Text)
             fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf
+            If SVC Is Nothing Then
+                fr.TextBox1.Text = fr.TextBox1.Text & "Service " & ListView1.Items(i).SubItems(1).Text & " not found on " & Device
+                ZAddtolog("Service " & ListView1.Items(i).SubItems(1).Text & " remove failed for " & Device & ". Service not found")
+                Continue For
+            End If
             If DeleteServ(Device, SVC.ServiceName) Then 'Delete it
 
                 fr.TextBox1.Text = fr.TextBox1.Text & "Service " & SVC.DisplayName & " removed successfully from " & Device
