@@ -275,6 +275,7 @@ Partial Public Class ReportFormB
                         End If
                     Next j
                 Next i
+                If ColIndices Is Nothing Then ColIndices = New Integer() {}
                 'remove items that are not selected.
                 ListView1.Items.Clear()
                 For i = 0 To ListView2.Items.Count - 1
@@ -384,8 +385,9 @@ Partial Public Class ReportFormB
                 Next
             End If
         Catch ex As Exception
+            db.CancelIT()
             MsgBox("RestartDependentServices2 Error:" & ex.Message)
-
+            Return False
         End Try
         Try
 
@@ -398,7 +400,7 @@ Partial Public Class ReportFormB
                 Sname.Start()
 
                 Sname.WaitForStatus(ServiceControllerStatus.Running, TimeSpan.FromSeconds(20))
-            Else
+            ElseIf Sname.Status = ServiceControllerStatus.Running Then
                 Call UpdateStatus(Sname.MachineName, Sname.DisplayName, "Started")
             End If
             ' Done keeps the outcome for later code, and it is also tested in
@@ -406,7 +408,7 @@ Partial Public Class ReportFormB
             Done = Sname.Status = ServiceControllerStatus.Running
             If Done = False Then
                 db.CancelIT()
-                Exit Try
+                Return False
             End If
             Call UpdateStatus(Sname.MachineName, Sname.DisplayName, "Started")
 
