@@ -527,14 +527,14 @@ Partial Public Class ReportFormB
                 If linec = MaxPrintLines Then
                     If lineCount > 1 Then
                         If line1.Length > 0 Then wtr.WriteLine(line1)
-                        For i = 0 To buffercount - 1
+                        For i = 1 To buffercount
                             wtr.WriteLine(buffer(i))
                             buffer(i) = String.Empty
                         Next
 
                         If lineCount > 2 Then
                             If line2.Length > 0 Then wtr.WriteLine(line2)
-                            For i = 0 To buffercount - 1
+                            For i = 1 To buffercount
                                 wtr.WriteLine(buffer2(i))
                                 buffer2(i) = String.Empty
                             Next
@@ -565,7 +565,7 @@ Partial Public Class ReportFormB
                     If lineCount > 1 Then
                         If line1.Length > 0 Then wtr.WriteLine(line1)
                     End If
-                    For i = 0 To buffercount - 1
+                    For i = 1 To buffercount
                         wtr.WriteLine(buffer(i))
                         buffer(i) = String.Empty
                     Next
@@ -578,7 +578,7 @@ Partial Public Class ReportFormB
                     If lineCount > 2 Then
                         If line2.Length > 0 Then wtr.WriteLine(line2)
                     End If
-                    For i = 0 To buffercount - 1
+                    For i = 1 To buffercount
                         wtr.WriteLine(buffer2(i))
                         buffer2(i) = String.Empty
                     Next
@@ -621,6 +621,10 @@ Partial Public Class ReportFormB
         End While
         rdr.Close()
         Try
+            File.Delete(tmpfilename)
+        Catch
+        End Try
+        Try
             ' pdoc is replaced on every preview, so page setup reaches the new document only
             ' through zDoc.
             pdoc = New TextDocument(lstring)
@@ -645,6 +649,7 @@ Partial Public Class ReportFormB
         Dim msg As String
         Dim tmp As String = GLobals.GetTempFileName
         Dim zFile As New System.IO.StreamWriter(tmp)
+        Try
 
         For i As Integer = 0 To ListView1.Items.Count - 1
             For j As Integer = 0 To ListView1.Columns.Count - 1
@@ -666,7 +671,9 @@ Partial Public Class ReportFormB
             zFile.WriteLine(ControlChars.CrLf)
             zFile.WriteLine(ControlChars.CrLf)
         Next
-        zFile.Close()
+        Finally
+            zFile.Close()
+        End Try
         Return tmp
     End Function
 
@@ -690,6 +697,10 @@ Partial Public Class ReportFormB
                     s = rdr.ReadLine
                 End While
                 rdr.Close()
+                Try
+                    File.Delete(tmp)
+                Catch
+                End Try
                 Try
                     pdoc = New TextDocument(lstring)
                 Catch ex As Exception
@@ -723,6 +734,10 @@ Partial Public Class ReportFormB
                         End If
                     End While
                     rdr.Close()
+                    Try
+                        File.Delete(tmpfilename)
+                    Catch
+                    End Try
                 Catch ex1 As Exception
 
                 End Try
@@ -769,6 +784,10 @@ Partial Public Class ReportFormB
                 s = rdr.ReadLine
             End While
             rdr.Close()
+            Try
+                File.Delete(tmpfilename)
+            Catch
+            End Try
         Catch ex As Exception
             MsgBox("Unable to read print temporary file. " + ex.Message)
             Return
