@@ -137,7 +137,7 @@ Partial Public Class ReportFormB
 
     Private Sub Processuptime1()
         GLobals.AddTaskinfo(MyReportID, "Reading Report File ")
-        Dim objReader As StreamReader
+        Dim objReader As StreamReader = Nothing
         Dim sLine As String
         Dim result() As String
         Dim i As Integer
@@ -164,6 +164,7 @@ Partial Public Class ReportFormB
             End While
             objReader.Close()
         Catch exp As Exception
+            If objReader IsNot Nothing Then objReader.Close()
             MsgBox("The process failed: {0}" & exp.ToString())
         End Try
         GLobals.AddTaskinfo(MyReportID, "Completed")
@@ -205,7 +206,7 @@ Partial Public Class ReportFormB
         lv.BeginUpdate()
 
         GLobals.AddTaskinfo(MyReportID, "Reading Report File ")
-        Dim objReader As StreamReader
+        Dim objReader As StreamReader = Nothing
         Dim sLine As String
         Dim result() As String
         Dim i As Integer
@@ -265,6 +266,7 @@ Partial Public Class ReportFormB
             End While
             objReader.Close()
         Catch exp As Exception
+            If objReader IsNot Nothing Then objReader.Close()
             MsgBox("Processing User properties failed: {0}" & exp.ToString())
         End Try
 
@@ -318,9 +320,10 @@ Partial Public Class ReportFormB
         Dim lv14 As ListViewItem, lv15 As ListViewItem, lv16 As ListViewItem, lv17 As ListViewItem
         Dim lv18 As ListViewItem, lv19 As ListViewItem, lv20 As ListViewItem, lv21 As ListViewItem
 
+        Dim objReader As StreamReader = Nothing
         Try
             Dim i As Integer = 0
-            Dim objReader As New StreamReader(ReportFile)
+            objReader = New StreamReader(ReportFile)
             Dim sLine As String = objReader.ReadLine()
             Dim finds As String = sLine
             ' An empty file gives a null line here. The resulting exception is swallowed by the
@@ -437,6 +440,7 @@ Partial Public Class ReportFormB
             End While
             objReader.Close()
         Catch exp As Exception
+            If objReader IsNot Nothing Then objReader.Close()
         End Try
         GLobals.AddTaskinfo(MyReportID, "Completed")
         Me.Show()
