@@ -114,9 +114,9 @@ Partial Public Class ReportFormB
                             Case 2
                                 UserChanges.ChangePasswordDomainUser(LANBmain.UserToChange, enteredpassword)
                             Case 3
-                                ' Option 3 sets the password to this row's item text in ListView1,
-                                ' the same text the path lookup uses as the account name.
-                                newpwd = Me.ListView1.Items(i).Text
+                                ' Option 3 sets the password to this row's item text, the same text
+                                ' the path lookup uses as the account name.
+                                newpwd = lv.Items(i).Text
                                 UserChanges.ChangePasswordDomainUser(LANBmain.UserToChange, newpwd)
                         End Select
                     Else
@@ -134,7 +134,7 @@ Partial Public Class ReportFormB
                             Case 2
                                 UserChanges.ChangePasswordLocalUser(userldappath, enteredpassword)
                             Case 3
-                                newpwd = Me.ListView1.Items(i).Text
+                                newpwd = lv.Items(i).Text
                                 UserChanges.ChangePasswordLocalUser(userldappath, newpwd)
 
                         End Select
@@ -248,7 +248,7 @@ Partial Public Class ReportFormB
                             Case 2
                                 UserChanges.ChangePasswordDomainUser(userldappath, enteredpassword)
                             Case 3
-                                newpwd = Me.ListView1.Items(i).Text
+                                newpwd = lv.Items(i).Text
                                 UserChanges.ChangePasswordDomainUser(userldappath, newpwd)
                         End Select
                     Next
@@ -273,7 +273,7 @@ Partial Public Class ReportFormB
                             Case 2
                                 UserChanges.ChangePasswordLocalUser(userldappath, enteredpassword)
                             Case 3
-                                newpwd = Me.ListView1.Items(i).Text
+                                newpwd = lv.Items(i).Text
                                 UserChanges.ChangePasswordLocalUser(userldappath, newpwd)
                         End Select
                     Next
@@ -323,18 +323,24 @@ Partial Public Class ReportFormB
     End Function
 
     ''' <summary>
-    ''' Same lookup for user accounts. It returns "" when the account cannot be found or bound, and
+    ''' Same lookup for user accounts, read from whichever list is visible. It returns "" when the account cannot be found or bound, and
     ''' callers pass the result straight to the change methods.
     ''' </summary>
     Private Function GetUserLDAPPathfromIndex(ByVal Index As Integer) As String
         Dim sG As String
+        Dim lv As ListView
+        If Me.ListView1.Visible Then
+            lv = Me.ListView1
+        Else
+            lv = Me.ListView2
+        End If
         Try
 
-            Dim s As String = ListView1.Items(Index).SubItems(1).Text
-            Dim usr As String = ListView1.Items(Index).Text
+            Dim s As String = lv.Items(Index).SubItems(1).Text
+            Dim usr As String = lv.Items(Index).Text
             If InStr(s, "\\") = 0 Then
                 Dim res As String
-                Dim searcher As New DirectoryServices.DirectorySearcher(New DirectoryServices.DirectoryEntry("LDAP://" & ListView1.Items(Index).SubItems(1).Text))
+                Dim searcher As New DirectoryServices.DirectorySearcher(New DirectoryServices.DirectoryEntry("LDAP://" & lv.Items(Index).SubItems(1).Text))
                 ' objectCategory=person leaves out computer accounts, which also have
                 ' objectClass=user.
                 searcher.Filter = "(&(objectClass=user)(objectCategory=person)(Name=" & EscapeLdapFilterValue(usr) & "))"
@@ -527,7 +533,7 @@ Partial Public Class ReportFormB
 
                 For Each item As Integer In lv.SelectedIndices
                     Dim userldappath As String = GetUserLDAPPathfromIndex(item)
-                    If UserChanges.ExpireDomainUserPWD(userldappath, True) Then
+                    If UserChanges.ExpireDomainUserPWD(userldappath, False) Then
 
                     Else
 
@@ -548,7 +554,7 @@ Partial Public Class ReportFormB
                 fr.Show()
             End If
         Catch ex As Exception
-
+            MsgBox("Error " & ex.Message)
         End Try
 
 
