@@ -580,6 +580,7 @@ Partial Public Class ReportFormB
                             items(i) = -1
                         Else
                             lvwTemp.Items(items(i)).imageindex = 1
+                            items(i) = -1
                         End If
                     Else
                         If UserChanges.DeleteLocalUser(dpath) Then
@@ -588,6 +589,7 @@ Partial Public Class ReportFormB
                             items(i) = -1
                         Else
                             lvwTemp.Items(items(i)).imageindex = 1
+                            items(i) = -1
                         End If
                     End If
                 Catch ex As Exception
