@@ -83,12 +83,12 @@ Partial Public Class ReportFormB
                 Next
                 Dim x As Integer
                 Try
-                    ' This runs after every delete attempt, so each index in ii is removed
-                    ' whatever the result was. The highest index goes first, which keeps the lower
+                    ' This runs after every delete attempt, and only rows marked as deleted are
+                    ' removed. The highest index goes first, which keeps the lower
                     ' ones pointing at the same rows. Any removal error is swallowed so that fr is
                     ' still shown.
                     For x = 0 To ii.Length - 1
-                        myListView.Items.RemoveAt(ii(x))
+                        If myListView.Items(ii(x)).ImageIndex = 17 Then myListView.Items.RemoveAt(ii(x))
                     Next
                 Catch ex As Exception
 
@@ -126,7 +126,7 @@ Partial Public Class ReportFormB
                 Dim x As Integer
                 Try
                     For x = 0 To ii.Length - 1
-                        myListView.Items.RemoveAt(ii(x))
+                        If myListView.Items(ii(x)).ImageIndex = 17 Then myListView.Items.RemoveAt(ii(x))
                     Next
                 Catch ex As Exception
 
@@ -311,7 +311,7 @@ Partial Public Class ReportFormB
                 LoUserToModify = ""
             Else
                 'DM uaer
-                DMUserToModify = GetUserLDAPPathfromIndex(ListView1.SelectedItems.Item(0).Index)
+                DMUserToModify = GetUserLDAPPathfromIndex(myListView.SelectedItems.Item(0).Index)
                 Dim iofslash As Integer
                 iofslash = InStr(DMUserToModify, "://")
                 DMUserToModify = Mid(DMUserToModify, iofslash + 3, DMUserToModify.Length)
@@ -365,7 +365,7 @@ Partial Public Class ReportFormB
                 LoUserToModify = ""
             Else
                 'DM uaer
-                DMUserToModify = GetUserLDAPPathfromIndex(ListView1.SelectedItems.Item(0).Index)
+                DMUserToModify = GetUserLDAPPathfromIndex(myListView.SelectedItems.Item(0).Index)
                 Dim iofslash As Integer
                 iofslash = InStr(DMUserToModify, "://")
                 DMUserToModify = Mid(DMUserToModify, iofslash + 3, DMUserToModify.Length)
@@ -413,7 +413,7 @@ Partial Public Class ReportFormB
                 vlist.Items.Add(iDevice)
                 Exit Sub
             End If
-            Dim objReader As New System.IO.StreamReader(ReportFile)
+            Using objReader As New System.IO.StreamReader(ReportFile)
             Dim strLine As String
             Dim ncount As Integer
             ncount = 0
@@ -442,7 +442,7 @@ Partial Public Class ReportFormB
                 ' Short rows are padded with empty strings so that carray(1) exists and each
                 ' column gets a cell. With NumCols = 4, a 2-field row is grown to 5 elements and
                 ' indexes 2 to 4 are set to "".
-                If carray.Length < NumCols Then
+                If carray.Length <= NumCols Then
                     ReDim Preserve carray(NumCols)
                     For L As Integer = ln + 1 To carray.Length - 1
                         carray(L) = ""
@@ -460,6 +460,7 @@ Partial Public Class ReportFormB
                 strLine = objReader.ReadLine()
             Loop
             objReader.Close()
+            End Using
 
         Catch ex As Exception
             MsgBox("The process failed: {0}" & ex.ToString)
@@ -516,7 +517,7 @@ Partial Public Class ReportFormB
         AddTaskinfo(MyReportID, "Reading Report File ")
         Try
             Dim lngFileLen As Long
-            Dim objReader As New System.IO.StreamReader(ReportFile)
+            Using objReader As New System.IO.StreamReader(ReportFile)
             Dim strLine As String
             Dim ncount As Integer
             ncount = 0
@@ -543,6 +544,7 @@ Partial Public Class ReportFormB
                 strLine = objReader.ReadLine()
             Loop
             objReader.Close()
+            End Using
 
         Catch ex As Exception
             MsgBox("The process failed: {0}" & ex.ToString)
@@ -556,7 +558,7 @@ Partial Public Class ReportFormB
         AddTaskinfo(MyReportID, "Reading Report File ")
         Try
             Dim lngFileLen As Long
-            Dim objReader As New System.IO.StreamReader(ReportFile)
+            Using objReader As New System.IO.StreamReader(ReportFile)
             Dim strLine As String
             Dim ncount As Integer
             ncount = 0
@@ -582,6 +584,7 @@ Partial Public Class ReportFormB
                 strLine = objReader.ReadLine()
             Loop
             objReader.Close()
+            End Using
 
         Catch ex As Exception
             MsgBox("The process failed: {0}" & ex.ToString)
@@ -606,7 +609,7 @@ Partial Public Class ReportFormB
         AddTaskinfo(MyReportID, "Reading Report File ")
         Try
             Dim lngFileLen As Long
-            Dim objReader As New System.IO.StreamReader(ReportFile)
+            Using objReader As New System.IO.StreamReader(ReportFile)
             Dim strLine As String
             Dim ncount As Integer
             ncount = 0
@@ -641,6 +644,7 @@ Partial Public Class ReportFormB
                 strLine = objReader.ReadLine()
             Loop
             objReader.Close()
+            End Using
 
         Catch ex As Exception
             MsgBox("The process failed: {0}" & ex.ToString)
@@ -689,7 +693,7 @@ Partial Public Class ReportFormB
         AddTaskinfo(MyReportID, "Reading Report File ")
         Try
             Dim lngFileLen As Long
-            Dim objReader As New System.IO.StreamReader(ReportFile)
+            Using objReader As New System.IO.StreamReader(ReportFile)
             Dim strLine As String
             Dim ncount As Integer
             ncount = 0
@@ -718,6 +722,7 @@ Partial Public Class ReportFormB
                 strLine = objReader.ReadLine()
             Loop
             objReader.Close()
+            End Using
 
         Catch ex As Exception
             MsgBox("The process failed: {0}" & ex.ToString)
