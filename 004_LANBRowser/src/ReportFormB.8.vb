@@ -135,7 +135,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         ' This runs after the Catch too, so a failed read is still logged as Completed. The form
@@ -190,7 +191,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -234,13 +236,15 @@ Partial Public Class ReportFormB
                     End If
                 End If
                 suba(3) = suba(3).Replace("|", vbNewLine)
+                lvItem.SubItems(3).Text = suba(3)
 
                 ListView1.Items.Add(lvItem)
                 line = reader.ReadLine()
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -286,7 +290,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -333,7 +338,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -376,7 +382,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -427,7 +434,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -473,7 +481,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -516,7 +525,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -558,7 +568,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -629,7 +640,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -797,7 +809,8 @@ Partial Public Class ReportFormB
             End While
             reader.Close()
         Catch exp As System.Exception
-            MsgBox("The process failed: {0}" & exp.ToString())
+            If reader IsNot Nothing Then reader.Close()
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
 
         End Try
         AddTaskinfo(MyReportID, "Completed")
