@@ -442,7 +442,7 @@ Partial Public Class ReportFormB
             MsgBox("The process failed: {0}" + ex.ToString())
 
         Finally
-
+            If objFile IsNot Nothing Then objFile.Close()
         End Try
 
         ListView1.Sorting = SortOrder.Ascending
@@ -494,7 +494,7 @@ Partial Public Class ReportFormB
             MsgBox("The process failed: {0}" + ex.ToString())
 
         Finally
-
+            If objFile IsNot Nothing Then objFile.Close()
         End Try
 
         ListView1.Sorting = SortOrder.Ascending
@@ -570,10 +570,10 @@ Partial Public Class ReportFormB
                 objLine = myfile
                 objArray = objLine.Split(vbTab)
                 lvi = New ListViewItem(objArray)
-                ' The icon is chosen from the first row only, while tmpImage is still 0, and every
-                ' later row reuses it. So an "ERROR:" in the first row's second field gives the
-                ' whole list icon 17, and GetTaskTitle is read just once.
-                If tmpImage = 0 Then
+                ' For domain groups the icon is chosen from the first row and every later row
+                ' reuses it. For local groups it is worked out again for each row, so an "ERROR:"
+                ' in a row's second field gives only that row icon 17.
+                If tmpImage <> 7 Then
                     If InStr(GetTaskTitle(MyReportID).ToUpper(), "LOCAL") > 0 Then 'setting the image for local grps
                         tmpImage = 8
                         Try
@@ -632,9 +632,9 @@ Partial Public Class ReportFormB
                 objLine = myfile
                 objArray = objLine.Split(vbTab)
                 lvi = New ListViewItem(objArray)
-                ' Unlike ProcessGroupinfoL, this is worked out again for every row, so
-                ' GetTaskTitle runs once per line. "LOCAL" may appear anywhere in the title, in
-                ' any case.
+                ' Unlike ProcessGroupinfoL, this is worked out again for every row, domain groups
+                ' too, so GetTaskTitle runs once per line. "LOCAL" may appear anywhere in the
+                ' title, in any case.
                 If InStr(GetTaskTitle(MyReportID).ToUpper(), "LOCAL") > 0 Then 'setting the image for local grps
                     tmpImage = 8
                     Try
