@@ -218,7 +218,7 @@ Public Class ReportFormC
 
 
         GLobals.AddTaskinfo(MyReportID, "Reading Report File ")
-        Dim sr As StreamReader
+        Dim sr As StreamReader = Nothing
         Dim str As String
         Dim TestString As String
         Dim strings() As String
@@ -264,6 +264,7 @@ Public Class ReportFormC
 
         Catch ex As Exception
             MsgBox("The process failed: {0}" & ex.ToString)
+            If Not sr Is Nothing Then sr.Close()
 
         End Try
         GLobals.AddTaskinfo(MyReportID, "Completed")
@@ -561,7 +562,7 @@ Public Class ReportFormC
         Dim ColCount As Integer
         Dim LineCount As Integer
         Dim ChosenFile As String
-        Dim FSave As StreamWriter
+        Dim FSave As StreamWriter = Nothing
         Dim DLine As String
         Dim SaveLine As String
 
@@ -661,6 +662,7 @@ Public Class ReportFormC
 
         Catch ex As Exception
             MsgBox("Error saving file " & ex.Message)
+            If Not FSave Is Nothing Then FSave.Close()
         End Try
 
 
@@ -850,9 +852,9 @@ Public Class ReportFormC
                 JustName = FN(FN.Length - 1)
 
                 Try
-                    ' File.Copy without the overwrite flag fails when the destination already
-                    ' exists. The error is logged and the next row is processed.
-                    File.Copy(ChangedSourceFile, ChangedDestFile)
+                    ' File.Copy with the overwrite flag replaces an existing destination. Any
+                    ' error is logged and the next row is processed.
+                    File.Copy(ChangedSourceFile, ChangedDestFile, True)
                     fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf & "file " & ChangedSourceFile & " copied."
 
                     GLobals.ZAddtoChangelog("file " & ChangedSourceFile & " copied.")
@@ -928,7 +930,7 @@ Public Class ReportFormC
                 JustName = FN(FN.Length - 1)
 
                 Try
-                    File.Copy(ChangedDestFile, ChangedSourceFile)
+                    File.Copy(ChangedDestFile, ChangedSourceFile, True)
                     fr.TextBox1.Text = fr.TextBox1.Text & vbCrLf & "file " & ChangedDestFile & " copied."
                     Application.DoEvents()
 
