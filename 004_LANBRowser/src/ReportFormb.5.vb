@@ -175,6 +175,9 @@ Partial Public Class ReportFormB
 
                         MyResult = UserChanges.RenameGlobalGroups(tLDAPPath, strLDAPPath, NewName)
                         If MyResult Then
+                            If InStr(NewName.ToUpper, "CN=") = 1 Then
+                                NewName = Mid$(NewName, 4, NewName.Length)
+                            End If
                             llvs.Items(gn).Text = NewName
                         End If
                     End If
@@ -359,8 +362,11 @@ Partial Public Class ReportFormB
                         MyResult = UserChanges.RenameDomainUser(tLDAPPath, strLDAPPath, NewName)
 
                         If MyResult Then
-                            ' The list text takes NewName as passed to the rename, including any
-                            ' CN= prefix added above.
+                            ' The CN= prefix added for the LDAP call is stripped again, so the
+                            ' list shows the plain name.
+                            If InStr(NewName.ToUpper, "CN=") = 1 Then
+                                NewName = Mid$(NewName, 4, NewName.Length)
+                            End If
                             llvs.Items(j).Text = NewName
                         End If
                     End If
