@@ -17,6 +17,7 @@ Friend Class TCPClA
 
     Public Sub SendTCP(ByVal Message As String)
         Dim readbuf As String = String.Empty
+        Dim client As TcpClient = Nothing
         Try
             ' Create a TcpClient.
             ' Note, for this client to work you need to have a TcpServer 
@@ -24,7 +25,7 @@ Friend Class TCPClA
             ' combination.
             Dim port As Int32 = 13000
             Dim server As String = "127.0.0.1"
-            Dim client As New TcpClient(server, port)
+            client = New TcpClient(server, port)
 
             ' Translate the passed message into ASCII and store it as a Byte array.
             Dim data As [Byte]() = System.Text.Encoding.ASCII.GetBytes(Message)
@@ -83,6 +84,7 @@ Friend Class TCPClA
                     End If
                 Else
                     cline = readbuf
+                    readbuf = String.Empty
                 End If
                 ' The match is case-insensitive. Mid from 13 skips the 11-character prefix plus
                 ' one more character, so "SENDALARMS: C:\a.txt" yields "C:\a.txt".
@@ -100,9 +102,11 @@ Friend Class TCPClA
             readbuf = String.Empty
             GLobals.DWAlarmForm.Text = "DEVWatch Alarms"
         Catch e As ArgumentNullException
-            GLobals.DWAlarmForm.Text = "Communication Error: {0}" + e.Message
+            GLobals.DWAlarmForm.Text = String.Format("Communication Error: {0}", e.Message)
         Catch e As SocketException
-            GLobals.DWAlarmForm.Text = "Communication Error: {0}" + e.Message
+            GLobals.DWAlarmForm.Text = String.Format("Communication Error: {0}", e.Message)
+        Finally
+            If client IsNot Nothing Then client.Close()
         End Try
     End Sub
 End Class
