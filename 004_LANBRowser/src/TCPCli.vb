@@ -11,6 +11,7 @@ Friend Class TCPCli
     Private MyEv As ListView
     Sub SendTCP(ByVal Message As String)
         Dim clientmsg As String = String.Empty 'buffered
+        Dim client As TcpClient = Nothing
 
         Try
             ' Translate the passed message into ASCII and store it as a Byte array.
@@ -20,7 +21,7 @@ Friend Class TCPCli
 
             Dim UnicodeChar As Byte() 'byte array to store data
             Dim server As String = "127.0.0.1"
-            Dim client As New TcpClient(server, port)
+            client = New TcpClient(server, port)
             UnicodeChar = System.Text.Encoding.ASCII.GetBytes(Message)
             Dim stream As NetworkStream = client.GetStream()
             stream.Write(UnicodeChar, 0, UnicodeChar.Length)
@@ -76,6 +77,7 @@ Friend Class TCPCli
                     End If
                 Else
                     strCmd = clientmsg
+                    clientmsg = String.Empty
                 End If
                 If InStr(strCmd.ToUpper, "SENDEVENTS:") = 1 Then
 
@@ -101,6 +103,8 @@ Friend Class TCPCli
             GLobals.DWEventForm.Text = String.Format("ArgumentNullException: {0}", ex.Message)
         Catch ex As SocketException
             GLobals.DWEventForm.Text = String.Format("SocketException: {0}", ex.Message)
+        Finally
+            If client IsNot Nothing Then client.Close()
         End Try
 
     End Sub
