@@ -52,10 +52,11 @@ Module TServMod
             Return "N/A"
         End Try
         Try
-            Dim objClass As System.Management.ManagementClass = New ManagementClass(ClassName)
+            Using objClass As System.Management.ManagementClass = New ManagementClass(ClassName)
             objClass.Scope = W
-            Dim objCollection As ManagementObjectCollection = objClass.GetInstances
+            Using objCollection As ManagementObjectCollection = objClass.GetInstances
             For Each arr5 As ManagementObject In objCollection
+            Using arr5
                 For Each prp As PropertyData In arr5.Properties
                     ' Names match case-insensitively, so "name" finds "Name".
                     If prp.Name.ToUpper = Prop.ToUpper Then
@@ -73,8 +74,11 @@ Module TServMod
                         End If
                     End If
                 Next prp
+            End Using
             Next arr5
+            End Using
             Return result
+            End Using
         Catch ex As Exception
             Return "N/A"
         End Try
@@ -86,6 +90,7 @@ Module TServMod
     Private Function ObjToString(ByVal Theval As Object) As String
         Dim S As String
         Dim f As UInt16
+        If Theval Is Nothing Then Return "N/A"
         Try
             S = DirectCast(Theval, UInt32).ToString
 
