@@ -59,6 +59,8 @@ Public Class Users_FromFrmMods
             RaiseEvent UserChanged(0, "Profile path for " & FixPath(PathtoUser) & " changed to " & NewProfile)
         Catch myex As Exception
             RaiseEvent UserChanged(-1, "Error changing profile path for " & FixPath(PathtoUser) & " Error=" & myex.Message)
+        Finally
+            usr.Dispose()
         End Try
     End Function
     ''' <summary>
@@ -161,6 +163,7 @@ Public Class Users_FromFrmMods
             Else
                 RaiseEvent UserChanged(0, "User password for " & FixPath(PathtoUser) & " unexpired")
             End If
+            LocalUserExpirePassword = True
         Catch myex As Exception
             RaiseEvent UserChanged(-1, myex.Message)
         End Try
@@ -360,7 +363,7 @@ Public Class Users_FromFrmMods
             oDirEntry = New DirectoryServices.DirectoryEntry(PathtoUser)
             Dim children As DirectoryServices.DirectoryEntries
 
-            children = oDirEntry.Children
+            children = oDirEntry.Parent.Children
             children.Remove(oDirEntry)
 
             RaiseEvent UserChanged(0, "User " & FixPath(PathtoUser) & " deleted.")
@@ -487,9 +490,10 @@ Public Class Users_FromFrmMods
                 Return False
             End If
         Catch ex As Exception
-            ' An exception here is only logged. No UserChanged event is raised, and the function
-            ' returns its default False.
+            ' An exception here is logged and reported with code -1, and the function returns its
+            ' default False.
             GLobals.ZAddtolog("GrantDomainUsreDialinAccess: warning " & ex.Message)
+            RaiseEvent UserChanged(-1, "Error changing dial in access for " & FixPath(PathtoUser) & ". " & ex.Message)
         End Try
 
     End Function
@@ -1042,9 +1046,10 @@ Public Class Users_FromFrmMods
                 Return False
             End If
         Catch ex As Exception
-            ' As in the domain variant, an exception is only logged, with no UserChanged event,
-            ' and the function returns False.
+            ' As in the domain variant, an exception is logged and reported with code -1, and the
+            ' function returns False.
             GLobals.ZAddtolog("GrantLocalUserDialin: warning " & ex.Message)
+            RaiseEvent UserChanged(-1, "Error changing dial in access for " & pth & "\" & usr & ". " & ex.Message)
         End Try
 
     End Function
