@@ -60,15 +60,19 @@ Public Class W32CpuUtil
             percentProcessorTime = mngobj.Properties("PercentProcessorTime").Value
             timeStamp_Sys100NS = mngobj.Properties("TimeStamp_Sys100NS").Value
         Next
+        moc.Dispose()
 
         ' This gap is the sampling window, and both counter deltas span it.
         System.Threading.Thread.Sleep(1000) ' let's wait a moment
 
         ' This is the later sample, despite the prev names.
-        For Each mngobj In mosrc.Get
+        moc = mosrc.Get()
+        For Each mngobj In moc
             prevPercentProcessorTime = mngobj.Properties("PercentProcessorTime").Value
             prevTimeStamp_Sys100NS = mngobj.Properties("TimeStamp_Sys100NS").Value
         Next
+        moc.Dispose()
+        mosrc.Dispose()
 
         Dim percentPrcTime As String = percentProcessorTime.ToString
         Dim timeSys As String = timeStamp_Sys100NS.ToString
@@ -85,7 +89,7 @@ Public Class W32CpuUtil
         End If
         Dim dx As String
 
-        dx = cp_Total.ToString
+        dx = cp_Total.ToString(System.Globalization.CultureInfo.InvariantCulture)
         Dim zi As Integer
 
             ' Cuts at the decimal point without rounding, so 79.9 is reported as "79".
@@ -144,12 +148,16 @@ Public Class W32CpuUtil
                 timeStamp_Sys100NS = mngobj.Properties("TimeStamp_Sys100NS").Value
             Next
 
+            moc.Dispose()
             System.Threading.Thread.Sleep(1000) ' let's wait a moment
 
-            For Each mngobj In mosrc.Get
+            moc = mosrc.Get()
+            For Each mngobj In moc
                 prevPercentProcessorTime = mngobj.Properties("PercentProcessorTime").Value
                 prevTimeStamp_Sys100NS = mngobj.Properties("TimeStamp_Sys100NS").Value
             Next
+            moc.Dispose()
+            mosrc.Dispose()
 
             Dim percentPrcTime As String = percentProcessorTime.ToString
             Dim timeSys As String = timeStamp_Sys100NS.ToString
@@ -163,7 +171,7 @@ Public Class W32CpuUtil
             End If
             Dim dx As String
 
-            dx = cp_Total.ToString
+            dx = cp_Total.ToString(System.Globalization.CultureInfo.InvariantCulture)
             Dim zi As Integer
 
             zi = InStr(dx, ".")
