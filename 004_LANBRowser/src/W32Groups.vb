@@ -31,7 +31,7 @@ Public Class W32Groups
     End Function
 
     Public Function GetADGroups(ByVal ThePath As String, ByVal TaskNumber As Integer) As Integer
-        Dim cont As DirectoryEntry
+        Dim cont As DirectoryEntry = Nothing
 
         Dim mstr_path As String
         Dim W32path As String
@@ -60,10 +60,11 @@ Public Class W32Groups
             childobjcount = 0
 
             ' Termination is checked once here, before enumeration starts. Inside the loop it is
-            ' checked only on the throttled progress step below.
+            ' checked on the throttled progress step below and after each container's subtree.
             If GLobals.GetTaskStatus(TaskNumber) = GLobals.TaskStatuses.terminating Then Exit Function
 
             For Each grp3 As DirectoryEntry In cont.Children
+                Using grp3
 
 
                 ' Lets the form repaint and handle input while a large tree is walked.
@@ -75,6 +76,7 @@ Public Class W32Groups
                 ' subtree is logged by its own Catch and its siblings still run.
                 Case "ORGANIZATIONALUNIT", "CONTAINER", "BUILTINDOMAIN"
                     GetADGroups(grp3.Path, TaskNumber)
+                    If GLobals.GetTaskStatus(TaskNumber) = GLobals.TaskStatuses.terminating Then Exit For
                     Continue For
                 Case "GROUP"
                     ' Counts every child, not only groups, so this is true for the 3rd, 7th,
@@ -85,19 +87,21 @@ Public Class W32Groups
                         GLobals.AddTaskinfo(TaskNumber, "Processing:" & tmpstr)
                         If GLobals.GetTaskStatus(TaskNumber) = GLobals.TaskStatuses.terminating Then
                             GLobals.ZAddtolog("Task " & GLobals.GetTaskTitle(TaskNumber) & " terminated")
-                            ' Skips the details for this group only. The loop still moves on to
-                            ' the next child.
-                            Continue For
+                            ' Stops the walk here. Callers above stop when this subtree returns.
+                            Exit For
                         End If
                     End If
 
                     GetGroupDetails(grp3.Path, W32path, TaskNumber)
 
                 End Select
+                End Using
             Next
 
         Catch ex As Exception
             GLobals.ZAddtolog("GetAdGroups Error : " & ex.Message)
+        Finally
+            If cont IsNot Nothing Then cont.Dispose()
         End Try
     End Function
     Private Sub GetGroupDetails(ByVal thepath As String, ByVal thedomain As String, ByVal thenumber As Integer)
@@ -146,8 +150,10 @@ Public Class W32Groups
             GroupDetails(3) = tmpstr2
             GroupDetails(4) = getmembers(grp4.Path, GroupDetails(0))
 
-            ' Event argument order is name, path, description, members, type, task.
+            ' The type goes in the members slot and the members in the type slot: Form1's handler
+            ' and the domain group report read the fourth field as the type.
             RaiseEvent Groupinfo(GroupDetails(0), GroupDetails(1), GroupDetails(2), GroupDetails(3), GroupDetails(4), thenumber)
+            grp4.Dispose()
 
         Catch ex As Exception
             ' Any failure, including one from getmembers, is logged and no event is raised for
@@ -168,7 +174,7 @@ Public Class W32Groups
 
         Dim mystr_path As String
         Dim theSearcher As DirectorySearcher
-        Dim grpsall As SearchResultCollection
+        Dim grpsall As SearchResultCollection = Nothing
         Dim grps As SearchResult
         Dim grp3 As DirectoryEntry
 
@@ -233,6 +239,8 @@ Public Class W32Groups
         Catch ex As Exception
             GLobals.ZAddtolog("Error duing GetADGroups:" & ex.Message)
 
+        Finally
+            If grpsall IsNot Nothing Then grpsall.Dispose()
         End Try
 
 
@@ -256,6 +264,7 @@ Public Class W32Groups
         ' Any path containing "CN=DOMAIN USERS" in any case goes to GetDomUsers and skips both
         ' member lookups.
         If Not InStr(Thepath.ToUpper, "CN=DOMAIN USERS") = 0 Then
+            theenterp.Dispose()
             Return GetDomUsers(Thepath)
         End If
 
@@ -274,6 +283,7 @@ Public Class W32Groups
                         theuser = New DirectoryEntry(theuserpath)
                         If strreturn2.Length > 0 Then strreturn2 = strreturn2 & ","
                         strreturn2 = strreturn2 & Mid(theuser.Name, 4, theuser.Name.Length)
+                        theuser.Dispose()
                     Catch DirEx As Exception
                         If strreturn2.Length > 0 Then strreturn2 = strreturn2 & ","
                         strreturn2 = strreturn2 & "unknown"
@@ -288,6 +298,7 @@ Public Class W32Groups
                         theuser = New DirectoryEntry(theuserpath)
                         If strreturn2.Length > 0 Then strreturn2 = strreturn2 & ","
                         strreturn2 = strreturn2 & Mid(theuser.Name, 4, theuser.Name.Length)
+                        theuser.Dispose()
                     Catch DirEx As Exception
                         If strreturn2.Length > 0 Then strreturn2 = strreturn2 & ","
                         strreturn2 = strreturn2 & "unknown"
@@ -298,6 +309,7 @@ Public Class W32Groups
         Catch ex As Exception
             GLobals.ZAddtolog("GetMembers:  error during group retrieval for " & samacctname & " " & ex.Message)
         End Try
+        theenterp.Dispose()
         domainstr = Thepath
         domainpos = InStr(domainstr.ToUpper, "DC=")
         If domainpos > 0 Then
@@ -329,6 +341,7 @@ Public Class W32Groups
                     primgrpuser = New DirectoryEntry(primgrpitm.Path)
                     If strreturn2.Length > 0 Then strreturn2 = strreturn2 & ","
                     strreturn2 = strreturn2 & Mid(primgrpuser.Name, 4, primgrpuser.Name.Length)
+                    primgrpuser.Dispose()
                 Next
             End If
         Catch ex As Exception
@@ -345,8 +358,8 @@ Public Class W32Groups
         Return strreturn2
     End Function
     ''' <summary>
-    ''' Scans every group in the domain with an ADO query and returns the primaryGroupToken of the
-    ''' one whose DN matches adsPath. Returns 0 if none matches.
+    ''' Reads the group at adsPath with a base-scope ADO query and returns its primaryGroupToken
+    ''' when its DN matches. Returns 0 if none matches.
     ''' </summary>
     Private Function GetRid(ByVal samAccountName As String, ByVal adsPath As String, ByVal DomName As String) As Integer
         Dim iADsUser As ActiveDs.IADs
@@ -369,27 +382,32 @@ Public Class W32Groups
         iADODBConnection = CreateObject("ADODB.Connection")
         iADODBCommand = CreateObject("ADODB.Command")
         iADODBConnection.Provider = "ADsDSOObject"
-        iADODBConnection.Open("Active Directory Provider")
-        iADODBCommand.ActiveConnection = iADODBConnection
-        ' Uses the LDAP dialect for the provider: base; filter; attributes; scope. The base is the
-        ' dotted domain name built by getmembers.
-        Sql = "<LDAP://" & DomName & ">;(objectclass=Group);distinguishedname,ADsPath,primaryGroupToken;subtree"
+        Try
+            iADODBConnection.Open("Active Directory Provider")
+            iADODBCommand.ActiveConnection = iADODBConnection
+            ' Uses the LDAP dialect for the provider: base; filter; attributes; scope. The base is the
+            ' group itself, since primaryGroupToken is only returned by a base-scope search.
+            Sql = "<" & adsPath & ">;(objectclass=Group);distinguishedname,ADsPath,primaryGroupToken;base"
 
-        iADODBCommand.CommandText = Sql
-        iADODBRecordset = iADODBCommand.Execute
-        While Not iADODBRecordset.EOF
-            Dim tmpname As Object = iADODBRecordset.Fields("PrimaryGroupToken")
-            Dim tmpgroupname As Object = iADODBRecordset.Fields("distinguishedname")
-            ' The first group whose distinguishedname equals Path ends the scan.
-            If tmpgroupname.value = Path Then
-                PrimGrpId = CInt(tmpname.value)
-                Exit While
+            iADODBCommand.CommandText = Sql
+            iADODBRecordset = iADODBCommand.Execute
+            While Not iADODBRecordset.EOF
+                Dim tmpname As Object = iADODBRecordset.Fields("PrimaryGroupToken")
+                Dim tmpgroupname As Object = iADODBRecordset.Fields("distinguishedname")
+                ' The first group whose distinguishedname equals Path ends the scan.
+                If tmpgroupname.value = Path Then
+                    PrimGrpId = CInt(tmpname.value)
+                    Exit While
+                End If
+                iADODBRecordset.MoveNext()
+            End While
+        Finally
+            If Not iADODBRecordset Is Nothing Then
+                If iADODBRecordset.State <> ADODB.ObjectStateEnum.adStateClosed Then iADODBRecordset.Close()
             End If
-            iADODBRecordset.MoveNext()
-        End While
+            If iADODBConnection.State <> ADODB.ObjectStateEnum.adStateClosed Then iADODBConnection.Close()
+        End Try
 
-        iADODBRecordset.Close()
-        iADODBConnection.Close()
         iADODBRecordset = Nothing
         iADODBConnection = Nothing
         iADODBCommand = Nothing
@@ -485,7 +503,7 @@ Public Class W32Groups
 
             Next
         Catch ex As Exception
-
+            GLobals.ZAddtolog("GetADGroupso Error : " & ex.Message)
         End Try
     End Function
     Public Function GetW32Groups(ByVal ThePath As String, ByVal TaskNumber As Integer) As Integer
