@@ -28,12 +28,17 @@ Public Class W32Hotfix
                 rval = rkey.OpenSubKey(regstring & "\" & ourentry, False)
                 ' An entry with no Comments value is shown as "N/A".
                 tmpstr2 = CStr(rval.GetValue("Comments", "N/A"))
+                rval.Close()
                 RaiseEvent ShowData(devname, ourentry, tmpstr2, tasknumber)
             Next
-            rkey.Close()
 
         Catch ex As Exception
             RaiseEvent ShowData(devname, "ERROR " & ex.Message, "", tasknumber)
+        Finally
+            If rval IsNot Nothing Then rval.Close()
+            If the64bitkey IsNot Nothing Then the64bitkey.Close()
+            If ourhomekey IsNot Nothing Then ourhomekey.Close()
+            If rkey IsNot Nothing Then rkey.Close()
         End Try
     End Sub
 
@@ -67,12 +72,15 @@ Public Class W32Hotfix
             If Not foundithm Then
                 RaiseEvent ShowDataI(devname, HotfixName, "NOT Installed", tasknumber)
             End If
-            rkey.Close()
 
         Catch ex As Exception
             ' Unlike DisplayHotfixes, the error text goes in the status slot, with "ERROR" in the
             ' Hotfix slot.
             RaiseEvent ShowDataI(devname, "ERROR", ex.Message, tasknumber)
+        Finally
+            If the64bitkey IsNot Nothing Then the64bitkey.Close()
+            If ourhomekey IsNot Nothing Then ourhomekey.Close()
+            If rkey IsNot Nothing Then rkey.Close()
         End Try
     End Sub
 End Class
