@@ -56,7 +56,7 @@ Public Class W32Lol
 
     Private Declare Auto Function NetWkstaGetInfo Lib "netapi32.dll" (ByVal LPServer As String, ByVal level As Integer, ByRef lpBuffer As Integer) As Integer
     Private Declare Function NetWkstaUserGetInfo Lib "netapi32.dll" (ByVal Reserved As Integer, ByVal level As Integer, ByRef lpBuffer As Integer) As Integer
-    Private Declare Auto Function NetWkstaUserEnum Lib "netapi32.dll" (ByVal sname As String, ByVal level As Integer, ByRef lpBuffer As Integer, ByRef prefmaxlen As Integer, ByRef entriesread As Integer, ByRef totalentries As Integer, ByVal resume_handle As Integer) As Integer
+    Private Declare Auto Function NetWkstaUserEnum Lib "netapi32.dll" (ByVal sname As String, ByVal level As Integer, ByRef lpBuffer As Integer, ByVal prefmaxlen As Integer, ByRef entriesread As Integer, ByRef totalentries As Integer, ByRef resume_handle As Integer) As Integer
 
     Private Declare Sub CopyMemory Lib "kernel32" Alias "RtlMoveMemory" (ByVal hpvDest As Integer, ByVal hpvSource As Integer, ByVal cbCopy As Integer)
     Private Declare Sub lstrcpyw Lib "kernel32" Alias "lstrcpyW" (ByVal RetVal As Byte, ByVal Ptr As Integer)
@@ -136,8 +136,8 @@ Public Class W32Lol
                     ulptr = New System.IntPtr(lpBuf.ToInt64 + (I * iStruct))
                     ' Get the structure at that location.
                     uinfo = DirectCast(Runtime.InteropServices.Marshal.PtrToStructure(ulptr, GetType(W32Lol.WKSTA_USER_INFO_1)), W32Lol.WKSTA_USER_INFO_1)
-                    rcanon = uinfo.wkui1_logon_domain
-                    uname = uinfo.wkui1_username
+                    rcanon = Runtime.InteropServices.Marshal.PtrToStringAuto(New System.IntPtr(uinfo.wkui1_logon_domain))
+                    uname = Runtime.InteropServices.Marshal.PtrToStringAuto(New System.IntPtr(uinfo.wkui1_username))
                     ' Skips IUSR_ and IWAM_ accounts, and names whose first "$" is also their last
                     ' character. For example, "PC01$" gives InStr 5 = Len 5 and is skipped, while
                     ' "A$B" is kept. An empty name gives 0 = 0 and is skipped as well.
@@ -162,6 +162,7 @@ Public Class W32Lol
                 ' Otherwise return failure.
 
             End If
+            If rc = ERROR_MORE_DATA Then NetApiBufferFree(lpBuf)
 
         Loop While rc = ERROR_MORE_DATA
         NetApiBufferFree(lpBuf)
@@ -258,7 +259,7 @@ Public Class W32Lol
                 ' Otherwise return failure.
 
             End If
-            lpBuf = lpBuf + Runtime.InteropServices.Marshal.SizeOf(lpBuf)
+            If rc = ERROR_MORE_DATA Then NetApiBufferFree(lpBuf)
         Loop While rc = ERROR_MORE_DATA
         NetApiBufferFree(lpBuf)
 
@@ -302,7 +303,7 @@ Public Class W32Lol
         End Try
 
         ' Pass to NetName.
-        If Len(Tserv) = 2 Then Tserv = vbNullString
+        If Len(Tserv) = 0 Then Tserv = vbNullString
 
         Dim limo As WkstaInfo102
         AllDomOK = NetWkstaGetInfo(Tserv, 102, PResData)
@@ -347,7 +348,7 @@ Public Class W32Lol
 
                 I = 0
                 ruser = ""
-                Do While I < EntriesTotal
+                Do While I < EntriesRead
                     vPtr = New System.IntPtr(lpBuf)
                     uinfo = Runtime.InteropServices.Marshal.PtrToStructure(vPtr, GetType(W32Lol.WKSTA_USER_INFO_1O))
                     vPtr = New System.IntPtr(uinfo.wkui1_username)
