@@ -172,12 +172,14 @@ Public Class W32Netinfo
                 nregkey2 = regkeyrem.OpenSubKey(regmainkey & "\" & ncardkey, False)
                 netcarddescr = nregkey2.GetValue("Description", "N/A")
                 nservicename = nregkey2.GetValue("ServiceName", "N/A")
+                nregkey2.Close()
 
                 If nservicename = valueline Then
                     nohit = False
                     regmainkey = "System\CurrentControlSet\Services\" & valueline & "\Parameters\Tcpip"
                     nregkey2 = regkeyrem.OpenSubKey(regmainkey, False)
                     nlease = nregkey2.GetValue("EnableDhcp")
+                    nregkey2.Close()
 
                     regmainkey = "System\CurrentControlSet\Services\" & valueline & "\Parameters\Tcpip"
                     nregkey3 = regkeyrem.OpenSubKey(regmainkey, False)
@@ -214,6 +216,7 @@ Public Class W32Netinfo
                         lst_terminate = nregkey3.GetValue("LeaseTerminateTime")
 
                     End If
+                    nregkey3.Close()
 
                     ' Domain, Hostname and SearchList come from the global Tcpip parameters, so
                     ' every adapter of a machine reports the same values.
@@ -287,10 +290,10 @@ Public Class W32Netinfo
                     dnssearchli2 = Trim(dnssearchli2)
 
                     ' One event is raised per bound address, and the same index is used into
-                    ' subnets and gateways. If either array is shorter than ipaddress, On Error
-                    ' Resume Next skips the events for the extra addresses.
+                    ' subnets and gateways. A missing gateway is sent as empty. If subnets is
+                    ' shorter than ipaddress, On Error Resume Next skips the extra addresses.
                     For iibIpBIndung = 0 To UBound(ipaddress)
-                        RaiseEvent SendNetinfoB(devname, netcarddescr, ipaddress(iibIpBIndung), subnets(iibIpBIndung), gateways(iibIpBIndung), domain, dhcpenable, dhcpserver2, hostname, dnssearchli2, nameserverint2, t, mytasknumber)
+                        RaiseEvent SendNetinfoB(devname, netcarddescr, ipaddress(iibIpBIndung), subnets(iibIpBIndung), ItemOrEmpty(gateways, iibIpBIndung), domain, dhcpenable, dhcpserver2, hostname, dnssearchli2, nameserverint2, t, mytasknumber)
                     Next
 
                 End If
@@ -682,7 +685,7 @@ spruzumerstn:
 
                     Dim i As Integer
                     For i = 0 To UBound(ipaddress)
-                        RaiseEvent SendNetinfo(devname, netcarddescr, ipaddress(i), subnets(i), gateways(i), domain, dhcpenable, dhcpserver2, hostname, dnssearchli2, nameserverint2)
+                        RaiseEvent SendNetinfo(devname, netcarddescr, ipaddress(i), subnets(i), ItemOrEmpty(gateways, i), domain, dhcpenable, dhcpserver2, hostname, dnssearchli2, nameserverint2)
                     Next
 
                 End If
@@ -693,6 +696,13 @@ spruzumerstn:
 spruzum:
         Next
 
+        regkeyrem.Close()
+
+    End Function
+
+    Private Function ItemOrEmpty(ByVal items() As String, ByVal index As Integer) As String
+        If items Is Nothing OrElse index > UBound(items) Then Return String.Empty
+        Return items(index)
     End Function
 
 End Class
