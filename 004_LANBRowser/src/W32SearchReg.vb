@@ -34,10 +34,11 @@ Public Class W32SearchReg
         Dim Currentpath As String = Startingpath
         ' A failure on one key is reported and the walk carries on with the next queued key.
         Do
+            Dim rootkey As RegistryKey = Nothing
+            Dim RegKey As RegistryKey = Nothing
             Try
                 'Notify that we are working
                 RaiseEvent WHereAmI("Searching " & Currentpath)
-                Dim rootkey As RegistryKey
                 'Figure out what top-level hive we're searching
                 Dim Allhives() As String = Currentpath.Split("\")
                 Dim Currentpathnoroot As String = String.Empty
@@ -70,7 +71,7 @@ Public Class W32SearchReg
                 End Select
                 ' Opened read-only. A missing key returns Nothing, so the calls below throw and
                 ' the key is reported as an error.
-                Dim RegKey As RegistryKey = rootkey.OpenSubKey( _
+                RegKey = rootkey.OpenSubKey( _
                     Currentpathnoroot, False)
                 Dim count As Integer = 0
                 ' Subkeys are also listed when only searchchildren is set, because they feed the
@@ -162,6 +163,9 @@ Public Class W32SearchReg
                 End If
             Catch ex As Exception
                 RaiseEvent ShowRegData(devname, "ERROR:" & ex.Message, "ERROR", Mytasknumber)
+            Finally
+                If Not RegKey Is Nothing Then RegKey.Close()
+                If Not rootkey Is Nothing Then rootkey.Close()
             End Try
 
             ' With nothing queued the walk ends after the starting key.
