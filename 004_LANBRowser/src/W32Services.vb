@@ -41,7 +41,7 @@ Public Class W32Services
                 ' The class is checked again so only service objects are reported.
                 If WshService.Class = "Service" Then
                     Dim WSHSERVICEdisplayname As String
-                    Dim status As System.ServiceProcess.ServiceControllerStatus
+                    Dim status As System.ServiceProcess.ServiceControllerStatus = Nothing
                     Dim starttype As String
                     Dim servicepath As String
                     Dim serviceaccount As String
