@@ -286,21 +286,31 @@ Public Class W32Shares
         Try
             Dim serverEntry As DirectoryServices.DirectoryEntry
             serverEntry = New DirectoryServices.DirectoryEntry
-            serverEntry.Path = "WinNT://" + DEVName + "/LanmanServer"
-            Dim shareEntries = serverEntry.Children
+            Dim removed As Boolean = False
+            Using serverEntry
+                serverEntry.Path = "WinNT://" + DEVName + "/LanmanServer"
+                Dim shareEntries = serverEntry.Children
 
-            For Each share As DirectoryServices.DirectoryEntry In shareEntries
-                Dim xs As String = share.Name
-                If xs.ToUpper = Sharename.ToUpper Then
-                    shareEntries.Remove(share)
-                    serverEntry.CommitChanges()
-                    Exit For
-                End If
-            Next
+                For Each share As DirectoryServices.DirectoryEntry In shareEntries
+                    Using share
+                        Dim xs As String = share.Name
+                        If xs.ToUpper = Sharename.ToUpper Then
+                            shareEntries.Remove(share)
+                            serverEntry.CommitChanges()
+                            removed = True
+                            Exit For
+                        End If
+                    End Using
+                Next
+            End Using
 
 
-            ' This text is returned even when no share name matched.
-            StopSharing = "Share removed successfully"
+            ' This text is returned only when a share name matched.
+            If removed Then
+                StopSharing = "Share removed successfully"
+            Else
+                StopSharing = "Error removing share " + Sharename + " on " + DEVName + ".  Share not found."
+            End If
         Catch ex As Exception
             StopSharing = "Error removing share " + Sharename + " on " + DEVName + ".  " + ex.Message
         End Try
@@ -429,6 +439,7 @@ Public Class W32Shares
         Dim pservername As String
         Dim zrc As Integer
         pservername = "\\" + UCase(sdevice)
+        lpg = bufptr
         retcode = 0
         retval = False
         Do While Not retval
@@ -438,8 +449,10 @@ Public Class W32Shares
             ' stored in Shares stay there, and their count is returned.
             If retcode <> 0 Then
                 ZLastError = retcode
+                If bufptr <> 0 And bufptr <> lpg Then NetAPIBufferFree(bufptr)
                 Exit Do
             End If
+            zz = bufptr
 
             ' ReDim sets an upper bound, not a count, so the array always has one unused slot
             ' after the filled entries. For example, eread = 5 from an empty list gives slots 0 to
@@ -476,10 +489,11 @@ Public Class W32Shares
                 bufptr = CInt(bufptr + Len(shi2))
                 Sharecount = Sharecount + 1
             Next x
+            NetAPIBufferFree(zz)
             ' Status 0 ends the loop after a single pass.
             retval = (retcode = 0)
         Loop
-        lpl = GlobalFree(bufptr)
+        lpl = GlobalFree(lpg)
 
         Erase Buf
         Return (Sharecount)
@@ -528,6 +542,7 @@ Public Class W32Shares
         Dim pservername As String
         Dim zrc As Integer
         pservername = "\\" + UCase(ServerName1)
+        lpg = bufptr
         retcode = 0
         retval = False
         Do While Not retval
@@ -535,8 +550,10 @@ Public Class W32Shares
 
             If retcode <> 0 Then
                 ZLastError = retcode
+                If bufptr <> 0 And bufptr <> lpg Then NetAPIBufferFree(bufptr)
                 Exit Do
             End If
+            zz = bufptr
 
             ReDim Preserve Shares(CInt(Sharecount + eread))
             For x = 0 To CInt(eread - 1)
@@ -566,9 +583,10 @@ Public Class W32Shares
                 bufptr = CInt(bufptr + Len(shi2))
                 Sharecount = Sharecount + 1
             Next x
+            NetAPIBufferFree(zz)
             retval = (retcode = 0)
         Loop
-        lpl = GlobalFree(bufptr)
+        lpl = GlobalFree(lpg)
 
         Erase Buf
         Return (Sharecount)
@@ -682,6 +700,7 @@ Public Class W32Shares
         Dim ztype As String
         Dim zremark As String
         Dim mynewptr As System.IntPtr
+        Try
         If ZRCX = 0 Then ' Success
             mynewptr = New System.IntPtr(psid)
             ZMYSHARE_INFO_502 = CType(PtrToStructure(mynewptr, GetType(SHARE_INFO_502)), SHARE_INFO_502)
@@ -694,8 +713,9 @@ Public Class W32Shares
             mynewptr = New System.IntPtr(ZMYSHARE_INFO_502.Remark)
             zremark = PtrToStringAuto(mynewptr)
             SecurityPath = ztype
-            ' Only a positive address is freed. A zero or negative value in psid skips the free.
-            If psid > 0 Then NetAPIBufferFree(psid)
+            ' Freed at the end, once the descriptor has been read. Only a positive address is
+            ' freed; a zero or negative value skips the free.
+            psidx = psid
         Else
             MsgBox("Error getting share information for " + sharename + " Return code = " + Str(ZRCX))
             Exit Function
@@ -711,7 +731,7 @@ Public Class W32Shares
         s = GetSecurityDescriptorLength(ZMYSHARE_INFO_502.security_descriptor)
         mynewptr = New System.IntPtr(ZMYSHARE_INFO_502.security_descriptor)
         ' Marshal.Copy throws if the descriptor is longer than XBuf's 8193 bytes. In this method
-        ' there is no Try, so the exception reaches the caller.
+        ' there is no Catch, so the exception reaches the caller.
         Runtime.InteropServices.Marshal.Copy(mynewptr, XBuf, 0, s)
         mynewptr = New System.IntPtr(ZMYSHARE_INFO_502.security_descriptor)
         sd = CType(PtrToStructure(mynewptr, GetType(security_descriptor)), security_descriptor)
@@ -865,6 +885,9 @@ Public Class W32Shares
         Else
 
         End If
+        Finally
+            If psidx > 0 Then NetAPIBufferFree(psidx)
+        End Try
 
 
     End Function
@@ -876,20 +899,30 @@ Public Class W32Shares
         Try
             Dim serverEntry As DirectoryServices.DirectoryEntry
             serverEntry = New DirectoryServices.DirectoryEntry
-            serverEntry.Path = "WinNT://" + Devname + "/LanmanServer"
-            Dim shareEntries = serverEntry.Children
+            Dim removed As Boolean = False
+            Using serverEntry
+                serverEntry.Path = "WinNT://" + Devname + "/LanmanServer"
+                Dim shareEntries = serverEntry.Children
 
-            For Each share As DirectoryServices.DirectoryEntry In shareEntries
-                Dim xs As String = share.Name
-                If xs.ToUpper = Sharename.ToUpper Then
-                    shareEntries.Remove(share)
-                    serverEntry.CommitChanges()
-                    Exit For
-                End If
-            Next
+                For Each share As DirectoryServices.DirectoryEntry In shareEntries
+                    Using share
+                        Dim xs As String = share.Name
+                        If xs.ToUpper = Sharename.ToUpper Then
+                            shareEntries.Remove(share)
+                            serverEntry.CommitChanges()
+                            removed = True
+                            Exit For
+                        End If
+                    End Using
+                Next
+            End Using
 
-            ' This success text is returned even when no child matched Sharename.
-            StopShare = "Share " + Sharename + " on " + Devname + " removed successfully."
+            ' This success text is returned only when a child matched Sharename.
+            If removed Then
+                StopShare = "Share " + Sharename + " on " + Devname + " removed successfully."
+            Else
+                StopShare = "Share " + Sharename + " on " + Devname + " removal failed. Share not found."
+            End If
 
         Catch ex As Exception
             StopShare = "Share " + Sharename + " on " + Devname + " removal failed. " + ex.Message
@@ -978,10 +1011,10 @@ Public Class W32Shares
         Dim ZAorD As Integer
         Dim AclSizeInfo As ACL_SIZE_INFORMATION
 
+        Dim psidx As Integer
         Try
 
 
-            Dim psidx As Integer
             sharebuf2 = Servername + vbNullChar
             sharebuf3 = sharename + vbNullChar
             Dim ZRCX As Integer
@@ -1002,7 +1035,7 @@ Public Class W32Shares
                 mynewptr = New System.IntPtr(ZMYSHARE_INFO_502.Remark)
                 zremark = PtrToStringAuto(mynewptr)
                 SecurityPath = ztype
-                If psid > 0 Then NetAPIBufferFree(psid)
+                psidx = psid
             Else
                 MsgBox("Error getting share permission information for " + sharename + " Return code = " + Str(ZRCX))
                 Exit Function
@@ -1182,6 +1215,8 @@ Public Class W32Shares
             End If
         Catch ex As Exception
             MsgBox("An error occurred while processing the share security." + ex.Message)
+        Finally
+            If psidx > 0 Then NetAPIBufferFree(psidx)
         End Try
 
     End Function
