@@ -10,7 +10,7 @@ Public Class W32Sysup
     Public Function GetUpTime(ByVal Devname As String, ByVal Taskid As Integer) As String
         Try
             ' Devname picks the remote machine whose counter is read.
-            Dim myGetSystemTime As New System.Diagnostics.PerformanceCounter("System", "System Up Time", "", Devname)
+            Using myGetSystemTime As New System.Diagnostics.PerformanceCounter("System", "System Up Time", "", Devname)
             Dim n As New TimeSpan
             Dim t As New TimeSpan
             Dim Seconds As Long = 0
@@ -87,6 +87,7 @@ Public Class W32Sysup
 
             ' Results arrive only through ShowData; the function's return value is never set.
             RaiseEvent ShowData(Devname, myres, Taskid)
+            End Using
 
         Catch ex As Exception
             ' Failures go out through the same event, prefixed "ERROR ".
