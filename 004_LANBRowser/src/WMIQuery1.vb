@@ -303,7 +303,7 @@ Public Class WMIQuery1
             For I = SII.Length - 1 To 0 Step -1
                 FoundDup = False
                 For J = ListView2.Items.Count - 1 To 0 Step -1
-                    If SII(I) < ListView2.Items.Count Then
+                    If SII(I) < ListView1.Items.Count Then
                         If ListView2.Items(J).Text = ListView1.Items(SII(I)).Text Then
                             FoundDup = True
                             Exit For
@@ -488,6 +488,10 @@ Public Class WMIQuery1
                     GetFromList("BDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
+                    GetFromList("PrimaryDC")
+                    GetFromList("BackupDC")
+                    GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
 
                 Case "Workstations"
 
@@ -524,6 +528,14 @@ Public Class WMIQuery1
                 Case "Servers"
 
                     GetFromList("Server")
+
+                Case "NON NT based Windows Devices"
+
+                    GetFromList("NON WINDOWS")
+
+                Case "Windows"
+
+                    GetFromList("Windows")
 
             End Select
         End If
@@ -617,8 +629,6 @@ Public Class WMIQuery1
             Return
         End If
 
-        'Get all selected Devices
-        GetGlobalSelectionsDev(GLobals.DetailedQuery)
         'NOTE, the list contains the WMI Class name and property name  Properties are separated by ";" 
         S = ComboBox1.Text
         ' WMIQueryParameters is the class name followed by each selected property, separated by
@@ -717,6 +727,8 @@ Public Class WMIQuery1
             MsgBox("Error in Where Statement ")
             Return
         End Try
+        'Get all selected Devices
+        GetGlobalSelectionsDev(GLobals.DetailedQuery)
         ' Setting DialogResult closes the modal dialog. Every earlier Return leaves it open so the
         ' user can correct the input.
         DialogResult = System.Windows.Forms.DialogResult.OK
@@ -1142,6 +1154,7 @@ Public Class WMIQuery1
         ' Unlike bnOk_Click, this reads the conditions without queueing devices or changing
         ' SearchStuff.
         SParms = GetSearchParms2()
+        If SParms.OtherParameters Is Nothing Then Return
         '( pull the selected Where Clause )
 
         ReDim ListOfFields(ListBox2.SelectedItems.Count)
