@@ -56,6 +56,7 @@ Public Class WMIQueryClass
                 Try
                     strLoginUser = WMIGlobals.Username
                     strLoginPass = WMIGlobals.UserPass
+                    m_ConnOptions = New System.Management.ConnectionOptions
                     m_ConnOptions.Username = strLoginUser
                     m_ConnOptions.Password = WMIGlobals.UserPass
                 Catch ex As Exception
@@ -71,7 +72,7 @@ Public Class WMIQueryClass
             Dim winaccount As Boolean = False
             ' Dev is placed straight into the scope path, so it must be a host name or address
             ' that WMI accepts.
-            Dim connectscope As New ManagementScope("//" & Dev & "/root/cimv2")
+            Dim connectscope As New ManagementScope("//" & Dev & "/root/cimv2", m_ConnOptions)
             If classname.ToUpper = "WIN32_ACCOUNT" Then winaccount = True
             Dim qrystring2 As String = "SELECT * FROM " & classname
             Dim selQ As New SelectQuery(qrystring2)
@@ -97,12 +98,12 @@ Public Class WMIQueryClass
                     If winaccount Then
                         Dim ss As String = CStr(obj("Caption"))
                         ' InStr returning 1 means the account Caption begins with Dev. Any other
-                        ' account ends the whole method, not just this row.
+                        ' account skips just this row.
                         Select Case InStr(ss.ToUpper, Dev.ToUpper)
                             Case 1
                                 ischecked = True
                             Case Else
-                                Exit Sub
+                                Continue For
                         End Select
                     End If
                     For j = 0 To CompArgs.Length - 1
@@ -116,7 +117,7 @@ Public Class WMIQueryClass
                             pvalue(j) = "N/A"
                         End Try
                         PType = VarType(pvalue(j))
-                        vtype = VarType(obj(CompArgs(j)))
+                        vtype = VarType(pvalue(j))
                         ' Each DirectCast succeeds only when the boxed value is exactly that
                         ' unsigned type, so at most one of the three sets ms. Any other type
                         ' leaves ms empty and shows "UDT Type".
@@ -200,6 +201,8 @@ Public Class WMIQueryClass
                                     End If
                                 Next
                                 showline = tstr.ToString
+                            Else
+                                showline = Nothing
                             End If
                         ElseIf vtype = 8192 Or vtype = 8200 Then
                             showline = ""
@@ -234,6 +237,7 @@ Public Class WMIQueryClass
                             End If
                         Else
                             ZAddtolog("WmiQueryClass- invalid Type " & PType & " for " & PropName)
+                            showline = Nothing
                         End If
                         Dim vl As String = showline
                         ' A property that produced Nothing is shown as "-", so each row keeps one
