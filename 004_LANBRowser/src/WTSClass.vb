@@ -206,7 +206,11 @@ Public Class WTSClass
                     ' so it has to be read before the buffer is freed.
                     Strprocessname = Marshal.PtrToStringAnsi(pname)
 
-                    UserID = TempProcess.pUserid
+                    If TempProcess.pUserid <> 0 Then
+                        UserID = New System.Security.Principal.SecurityIdentifier(New IntPtr(TempProcess.pUserid)).Value
+                    Else
+                        UserID = ""
+                    End If
                     ThisMachine = Server
                     RaiseEvent ShowData2(Server, sessid.ToString(), ThisMachine, Strprocessid, UserID, MyNumber)
 
@@ -279,6 +283,7 @@ Public Class WTSClass
                 'Release unmanaged memory
                 WTSFreeMemory(sroworg)
             End If
+            WTSCloseServer(winServer)
         End If
     End Sub
 
