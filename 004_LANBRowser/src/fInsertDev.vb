@@ -17,6 +17,7 @@ Public Class fInsertDev
     Private WithEvents thr1 As InsDevCls
     Private WithEvents b1 As frmInsDev2
     Private haschanged As Boolean = False
+    Private declinedSave As Boolean = False
     Private ThreadCount As Integer = 0
 
     ''' <summary>
@@ -28,7 +29,7 @@ Public Class fInsertDev
     Private Sub b1_AddDev(ByVal name As String, ByVal ztype As String, ByVal dom As String, ByVal zver As String, ByVal ziP As String, ByVal zGroup As String, ByVal AutoLoad As String, ByVal IDS As String) Handles b1.AddDev
         Dim sc() As String = {name, ztype, dom, zver, ziP, zGroup, AutoLoad, "YES"}
         Dim litm As ListViewItem
-        haschanged = False
+        haschanged = True
         ' An empty ID means a new entry from Add. Otherwise it is the "name/IP" key set by
         ' EditIt, and the matching row is updated. New rows start enabled; an update leaves
         ' the Enabled column as it was.
@@ -359,8 +360,8 @@ Public Class fInsertDev
     Private Sub OpenByFile()
         Dim evop As New OpenFileDialog
         If evop.ShowDialog(Me) = DialogResult.OK Then
+            Dim fil As System.IO.StreamReader = Nothing
             Try
-                Dim fil As System.IO.StreamReader
                 fil = New StreamReader(evop.FileName)
                 Dim inline As String
                 Dim lineItems() As String
@@ -384,6 +385,8 @@ Public Class fInsertDev
                 fil.Close()
             Catch ex As Exception
                 MsgBox("Error reading " + evop.FileName + ".  " + ex.Message)
+            Finally
+                If fil IsNot Nothing Then fil.Close()
             End Try
         End If
     End Sub
@@ -448,8 +451,8 @@ Public Class fInsertDev
         ' DefDir must end with a path separator. With "C:\Inv\" the file is
         ' "C:\Inv\Incdev.ini".
         fname = GLobals.DefDir & "Incdev.ini"
+        Dim en As StreamWriter = Nothing
         Try
-            Dim en As StreamWriter
             en = New StreamWriter(fname)
             Dim satan As String
             Dim lineitm() As String
@@ -457,26 +460,28 @@ Public Class fInsertDev
                 satan = String.Empty
                 ' Eight fields (name, type, domain, version, IP, group, autoload, enabled)
                 ' joined by tabs with no quoting. A tab inside any field would shift the
-                ' columns when the file is read back. Every row needs all eight subitems, or
-                ' SubItems(7) throws and the write stops.
-                lineitm = {ListView1.Items(i).Text, vbTab, ListView1.Items(i).SubItems(1).Text,
-                           vbTab, ListView1.Items(i).SubItems(2).Text, vbTab, ListView1.Items(i).SubItems(3).Text,
-                           vbTab, ListView1.Items(i).SubItems(4).Text, vbTab, ListView1.Items(i).SubItems(5).Text, vbTab, ListView1.Items(i).SubItems(6).Text, vbTab, ListView1.Items(i).SubItems(7).Text}
+                ' columns when the file is read back. Missing subitems are written as empty
+                ' fields.
+                lineitm = {ListView1.Items(i).Text, vbTab, SubText(ListView1.Items(i), 1),
+                           vbTab, SubText(ListView1.Items(i), 2), vbTab, SubText(ListView1.Items(i), 3),
+                           vbTab, SubText(ListView1.Items(i), 4), vbTab, SubText(ListView1.Items(i), 5), vbTab, SubText(ListView1.Items(i), 6), vbTab, SubText(ListView1.Items(i), 7)}
                 satan = String.Concat(lineitm)
                 en.WriteLine(satan)
             Next
             en.Close()
         Catch ex As Exception
             MsgBox("Unable to read include file.  " + ex.Message())
+        Finally
+            If en IsNot Nothing Then en.Close()
         End Try
     End Sub
     Private Sub fInsertDev_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
+        Dim ac As System.IO.StreamReader = Nothing
         Try
             Dim fname As String, Acctmp As String
             fname = GLobals.DefDir & "Incdev.ini"
             If System.IO.File.Exists(fname) = False Then Exit Sub
-            Dim ac As System.IO.StreamReader
             ac = New StreamReader(fname)
             Acctmp = ac.ReadLine
             ListView1.Items.Clear()
@@ -485,15 +490,14 @@ Public Class fInsertDev
                 lineItems = Acctmp.Split(vbTab)
                 ' Lines with other than eight fields are cut or padded to eight, and the last
                 ' field, Enabled, is then set to "Yes". A line with a single field leaves the
-                ' type Nothing, so ToUpper below throws and the rest of the file is not
-                ' loaded.
+                ' type Nothing, which UCase below reads as an empty type.
                 If lineItems.Length <> 8 Then
                     ReDim Preserve lineItems(7)
                     lineItems(7) = "Yes"
                 End If
                 Dim item As ListViewItem = New ListViewItem(lineItems)
                 Dim ty As String
-                ty = lineItems(1).ToUpper
+                ty = UCase(lineItems(1))
                 Select Case ty
                     ' Known types get image 0, and any other type gets image 5.
                     Case "WORKSTATION", "SERVER", "DC", "WINDOWS"
@@ -510,6 +514,8 @@ Public Class fInsertDev
 
         Catch ex As Exception
             MsgBox("Unable to read include file.  " + ex.Message())
+        Finally
+            If ac IsNot Nothing Then ac.Close()
         End Try
 
     End Sub
@@ -543,25 +549,31 @@ Public Class fInsertDev
     End Sub
     Private Sub bnEdit_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
     End Sub
+    Private Function SubText(ByVal itm As ListViewItem, ByVal ix As Integer) As String
+        If ix < itm.SubItems.Count Then Return itm.SubItems(ix).Text
+        Return String.Empty
+    End Function
     Private Sub Savelist()
+        Dim en As StreamWriter = Nothing
         Try
             Dim fname As String
             fname = GLobals.DefDir & "Incdev.ini"
-            Dim en As StreamWriter
             en = New StreamWriter(fname)
             Dim satan As String
             Dim lineitm() As String
             Dim i As Integer
             For i = 0 To ListView1.Items.Count - 1 Step 1
-                lineitm = {ListView1.Items(i).Text, vbTab, ListView1.Items(i).SubItems(1).Text,
-                           vbTab, ListView1.Items(i).SubItems(2).Text, vbTab, ListView1.Items(i).SubItems(3).Text,
-                           vbTab, ListView1.Items(i).SubItems(4).Text, vbTab, ListView1.Items(i).SubItems(5).Text, vbTab, ListView1.Items(i).SubItems(6).Text, vbTab, ListView1.Items(i).SubItems(7).Text}
+                lineitm = {ListView1.Items(i).Text, vbTab, SubText(ListView1.Items(i), 1),
+                           vbTab, SubText(ListView1.Items(i), 2), vbTab, SubText(ListView1.Items(i), 3),
+                           vbTab, SubText(ListView1.Items(i), 4), vbTab, SubText(ListView1.Items(i), 5), vbTab, SubText(ListView1.Items(i), 6), vbTab, SubText(ListView1.Items(i), 7)}
                 satan = String.Concat(lineitm)
                 en.WriteLine(satan)
             Next
             en.Close()
         Catch ex As Exception
             MsgBox("Unable to write include file.  " + ex.Message())
+        Finally
+            If en IsNot Nothing Then en.Close()
         End Try
     End Sub
     Private Sub IncludeChecked()
@@ -572,7 +584,7 @@ Public Class fInsertDev
                 ' Enabled is compared upper-cased, so "Yes" written on load and "YES" from
                 ' Enable both count. A device is handed on only when it is enabled, checked
                 ' and has a non-blank IP. The ADs path is always "-".
-                If ListView1.Items(ix).SubItems(7).Text.ToUpper = "YES" Then
+                If SubText(ListView1.Items(ix), 7).ToUpper = "YES" Then
                     If ListView1.Items(ix).Checked = True Then
                         xr = True
                         Try
@@ -595,6 +607,8 @@ Public Class fInsertDev
         If haschanged Then
             If MsgBox("Save changes?", MsgBoxStyle.YesNo) = MsgBoxResult.Yes Then
                 Savelist()
+            Else
+                declinedSave = True
             End If
         End If
         Close()
@@ -608,8 +622,8 @@ Public Class fInsertDev
     End Sub
 
     Private Sub fInsertDev_Closing(ByVal sender As System.Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
-        ' The list is written to Incdev.ini every time the form closes.
-        Savelist()
+        ' The list is written to Incdev.ini when the form closes, unless saving was declined on exit.
+        If Not declinedSave Then Savelist()
     End Sub
 
     Private Sub enable_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles enable_devices.Click
