@@ -204,7 +204,15 @@ Public Class fileDirSelect
         ' Editing is switched off again so shares and existing folders cannot be renamed. The
         ' folder is then created under the parent's path with the entered name.
         tv.LabelEdit = False
-        tv.SelectedNode.Tag = tv.SelectedNode.Parent.Tag & "\" & e.Label
-        IO.Directory.CreateDirectory(tv.SelectedNode.Tag)
+        Dim newLabel As String = e.Label
+        If newLabel Is Nothing Then newLabel = tv.SelectedNode.Text
+        tv.SelectedNode.Tag = tv.SelectedNode.Parent.Tag & "\" & newLabel
+        Try
+            IO.Directory.CreateDirectory(tv.SelectedNode.Tag)
+        Catch ex As Exception
+            MsgBox("The folder could not be created: " & ex.Message)
+            e.CancelEdit = True
+            e.Node.Remove()
+        End Try
     End Sub
 End Class
