@@ -728,7 +728,9 @@ Public Class frSearchCri
 
                     newnode = Nothing
                 End If
+                subde.Dispose()
             Next
+            de.Dispose()
         Catch ex As Exception
             GLobals.ZAddtolog("Error enumerating directory for " & nod.Text & ".  " & ex.Message)
             MsgBox("Error enumerating directory for " & nod.Text & ".  Make sure you have the appropriate permissions.")
@@ -797,7 +799,7 @@ Public Class frSearchCri
             Dim fullname As String = Me.FixnameForOU(flag)
 
             'Don't add duplicate ou
-            If Me.IsADupeOU(fullname) Then Exit Sub
+            If Me.IsADupeOU(flag) Then Exit Sub
             ' Subitems follow the column order Container, Info, Servers, Workstations, Windows.
             ' The Y/N flags are fixed when the row is added and do not follow later checkbox
             ' changes.
@@ -821,8 +823,8 @@ Public Class frSearchCri
     End Sub
 
     ''' <summary>
-    ''' Duplicates are judged on the shortened name in the first column, ignoring case. Containers
-    ''' with the same OU path in two domains therefore shorten to the same text.
+    ''' Duplicates are judged on the row tag, ignoring case, so containers with the same OU path
+    ''' in two domains stay distinct.
     ''' </summary>
     Private Function IsADupeOU(ByVal s1 As String) As Boolean
         If ListView1.Items.Count = 0 Then Return False
@@ -830,7 +832,7 @@ Public Class frSearchCri
         Dim i As Integer
         Dim s2 As String
         For i = 0 To ListView1.Items.Count - 1
-            s2 = CStr(ListView1.Items(i).Text.ToUpper)
+            s2 = CStr(ListView1.Items(i).Tag).ToUpper
             If s2.ToUpper = s1.ToUpper Then
                 Return True
             End If
@@ -965,7 +967,7 @@ Public Class frSearchCri
 
 
             'Don't add duplicate ou
-            If Me.IsADupeOU(fullname) Then
+            If Me.IsADupeOU(flag) Then
             Else
 
                 Dim subitem(4) As String
