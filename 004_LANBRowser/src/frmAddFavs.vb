@@ -102,9 +102,9 @@ Public Class frmAddFavs
     Private Sub Form1_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Load
         Dim node As TreeNode
         Try
-            ' Only top-level nodes are compared, case-insensitively. If DefaultContainer is
+            ' Only the root's direct children are compared, case-insensitively. If DefaultContainer is
             ' Nothing, ToUpper throws and the catch leaves the selection unset.
-            For Each node In Me.TreeView1.Nodes
+            For Each node In Me.TreeView1.Nodes(0).Nodes
                 If node.Text.ToUpper = Me.DefaultContainer.ToUpper Then
                     Me.TreeView1.SelectedNode = node
                     Exit For
@@ -203,7 +203,7 @@ Public Class frmAddFavs
                 newChild = Nothing
             Next
         Catch ex As Exception
-
+            MsgBox("Error reading folder " & CStr(Node.Tag) & ".  " & ex.Message)
         End Try
 
 
@@ -221,7 +221,7 @@ Public Class frmAddFavs
                 End If
 
             Case 2
-                If e.Node.IsExpanded = False Then
+                If e.Node.IsExpanded = True Then
                     e.Node.ImageIndex = 2
                 Else
                     e.Node.ImageIndex = 1
@@ -304,7 +304,8 @@ Public Class frmAddFavs
                         Dim ToDir As String = path & Newname
                         Directory.Move(FromDir, ToDir)
                         Me.TreeView1.SelectedNode.Text = Newname
-                        TreeView1.SelectedNode.Tag = path & Newname
+                        TreeView1.SelectedNode.Tag = path & Newname & "\"
+                        If TreeView1.SelectedNode.IsExpanded Then CheckFavs(TreeView1.SelectedNode, "")
                         ' The main window reads this record as a verb, then the old and new paths
                         ' split on "|". The text is set before FavChange so the flag never points
                         ' at a stale record.
@@ -335,8 +336,8 @@ Public Class frmAddFavs
                         MsgBox("File rename failed:" & ex.Message)
                     End Try
             End Select
-            thePath = thePath & "\" & Newname
-            If Not Directory.Exists(thePath) Then
+            thePath = CStr(TreeView1.SelectedNode.Tag)
+            If Not Directory.Exists(thePath) AndAlso Not File.Exists(thePath) Then
                 Try
 
                 Catch ex As Exception
@@ -363,8 +364,9 @@ Public Class frmAddFavs
                 CurDir = CStr(TreeView1.TopNode.Tag)
                 newFolder = TreeView1.TopNode
             Else
-                CurDir = CStr(TreeView1.SelectedNode.Tag)
                 newFolder = TreeView1.SelectedNode
+                If newFolder.ImageIndex = 7 Then newFolder = newFolder.Parent
+                CurDir = CStr(newFolder.Tag)
             End If
             Newname = InputBox("Enter Folder Name")
             If Newname Is Nothing Then
@@ -428,8 +430,8 @@ Public Class frmAddFavs
                     ' The parent tag already ends in "\", so no separator is added here.
                     newtag = Uparent & Newname
                     If newtag <> UTag Then
+                        Directory.Move(UTag, newtag)
                         e.Node.Tag = newtag
-                        Directory.Move(UTag, CStr(e.Node.Tag))
                         ' The parent is reloaded so every child node gets a tag that matches the
                         ' renamed folder on disk.
                         CheckFavs(e.Node.Parent, "")
@@ -445,6 +447,7 @@ Public Class frmAddFavs
             End Select
 
         Catch ex As Exception
+            e.CancelEdit = True
             MsgBox("Error renaming folder")
         End Try
 
@@ -555,6 +558,7 @@ Public Class frmAddFavs
                     End If
                     RemoveContents(CStr(TreeView1.SelectedNode.Tag))
                     Directory.Delete(CStr(TreeView1.SelectedNode.Tag), True)
+                    Dim DelParent As TreeNode = TreeView1.SelectedNode.Parent
                     TreeView1.SelectedNode.Remove()
                     ' Folder deletions record only the node text, while file deletions below
                     ' record the full path.
@@ -562,7 +566,7 @@ Public Class frmAddFavs
                     GLobals.FavChange = True
                     Try
 
-                        CheckFavs(TreeView1.SelectedNode.Parent, "")
+                        CheckFavs(DelParent, "")
 
                     Catch ex As Exception
 
