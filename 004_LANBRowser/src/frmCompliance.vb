@@ -124,15 +124,15 @@ Public Class frmCompliance
             Exit Sub
         End If
 
-        If tos Is Nothing = True And tsp Is Nothing = True And tpart Is Nothing = True And tram Is Nothing = True _
-            And tprog Is Nothing = True And tserv Is Nothing = True And tvol Is Nothing = True And tcpu Is Nothing = True _
-            And twmi = Nothing Then
-            MsgBox("Nothing has been selected.  Please enter something to compare")
-            Exit Sub
-        End If
         ' Saves the edits on the page currently shown, which have not gone through a tab change
         ' yet.
         UpdateValues()
+        If String.IsNullOrEmpty(tos) And String.IsNullOrEmpty(tsp) And String.IsNullOrEmpty(tpart) And String.IsNullOrEmpty(tram) _
+            And String.IsNullOrEmpty(tprog) And String.IsNullOrEmpty(tserv) And String.IsNullOrEmpty(tvol) And String.IsNullOrEmpty(tcpu) _
+            And String.IsNullOrEmpty(twmi) Then
+            MsgBox("Nothing has been selected.  Please enter something to compare")
+            Exit Sub
+        End If
         '        --- create a global table with all the user selected devs and service name 
         '------------------------------------------------------------------------
         If GetGlobalSelectionsDev(DetailedQuery) = False Then
