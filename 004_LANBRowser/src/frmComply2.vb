@@ -246,6 +246,7 @@ Public Class frmComply2
         resp1.Routine = Me.Initproc.ToUpper
         resp1.Devname = Me.InitDEV.ToUpper
         resp1.ShowDialog()
+        resp1.Dispose()
     End Sub
 
     Private Sub TextBox1_TextChanged(sender As Object, e As System.EventArgs) Handles TextBox1.TextChanged
@@ -262,5 +263,6 @@ Public Class frmComply2
         resp1.Routine = Me.Initproc.ToUpper
         resp1.Devname = Me.InitDEV.ToUpper
         resp1.ShowDialog()
+        resp1.Dispose()
     End Sub
 End Class
