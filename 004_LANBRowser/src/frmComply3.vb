@@ -142,6 +142,9 @@ Public Class frmComply3
                     sTmpKey = baseKey.OpenSubKey(subkey, False)
                     appName = CStr(sTmpKey.GetValue("DisplayName"))
                 Catch err As Exception
+                    appName = Nothing
+                Finally
+                    If sTmpKey IsNot Nothing Then sTmpKey.Close()
                 End Try
 
                 'Quiet Displayname
@@ -153,6 +156,7 @@ Public Class frmComply3
                     Catch err As Exception
                         appname = "N/A"
                     Finally
+                        If UIKey IsNot Nothing Then UIKey.Close()
 
                     End Try
                 End If
@@ -164,22 +168,26 @@ Public Class frmComply3
 
             Next
 
-            k1.Close()
-            baseKey.Close()
-
         Catch ex As Exception
             MsgBox("ERROR Connectinng to device " & ex.Message)
 
+        Finally
+            If k1 IsNot Nothing Then k1.Close()
+            If baseKey IsNot Nothing Then baseKey.Close()
         End Try
     End Sub
     Private Sub Showservs()
         Dim tmpservs() As ServiceProcess.ServiceController
         Dim x As Object
-        tmpservs = ServiceProcess.ServiceController.GetServices(Devname)
+        Try
+            tmpservs = ServiceProcess.ServiceController.GetServices(Devname)
 
-        For Each x In tmpservs
-            ListBox1.Items.Add(x.displayname)
-        Next
+            For Each x In tmpservs
+                ListBox1.Items.Add(x.displayname)
+            Next
+        Catch ex As Exception
+            MsgBox("Error getting Service Information " & ex.Message)
+        End Try
     End Sub
 
     Private Sub ShowParts()
@@ -200,9 +208,9 @@ Public Class frmComply3
                 If TotalSpace > 1000000000 Then
                     tmpParts(i) = Str(TotalSpace / 1000000000)
                     iDecimal = InStr(tmpParts(i), ".")
-                    ' This truncates rather than rounds, to one digit after the point. Example: "
-                    ' 79.93" has its point at position 4 and is cut to " 79.9". A value with no
-                    ' point, or with only one digit after it, is left as is.
+                    ' This truncates rather than rounds, to one digit after the point, only when
+                    ' three or more digits follow it, as W32Compliance does for the values it compares
+                    ' these with: " 80.026" is cut to " 80.0", and " 79.93" is left as is.
                     If iDecimal > 0 And iDecimal + 2 < tmpParts(i).Length Then
                         tmpParts(i) = Mid(tmpParts(i), 1, iDecimal + 1)
                     End If
@@ -356,12 +364,17 @@ Public Class frmComply3
             For Each hotfix In arrayhotfix
                 c1 = baseKey.OpenSubKey(strRegKey & "\" & hotfix, False)
                 hfcmt = CStr(c1.GetValue("Comments", "N/A"))
+                c1.Close()
                 ListBox1.Items.Add(hotfix)
             Next
 
-            baseKey.Close()
         Catch ex As Exception
             MsgBox("ERROR getting hotfix information " & ex.Message)
+        Finally
+            If c1 IsNot Nothing Then c1.Close()
+            If k1 IsNot Nothing Then k1.Close()
+            If regkey IsNot Nothing Then regkey.Close()
+            If basekey IsNot Nothing Then basekey.Close()
         End Try
     End Sub
     Private Sub ShowOS()
