@@ -77,17 +77,18 @@ Partial Public Class frmConnectAs
     Private Sub SaveKeys()
         Dim RegKey As Microsoft.Win32.RegistryKey
 
-        RegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(AppRegParmPath, True)
+        RegKey = Nothing
 
         Try
-
+            RegKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(AppRegParmPath, True)
 
             RegKey.SetValue("DefConnectAsU", tbuser.Text)
             RegKey.SetValue("DefConnectAsD", tbdomain.Text)
 
         Catch ex As Exception
+        Finally
+            If Not RegKey Is Nothing Then RegKey.Close()
         End Try
-        RegKey.Close()
 
     End Sub
 
@@ -104,6 +105,7 @@ Partial Public Class frmConnectAs
 
             Dim password As String = pass & Chr(0)
             Dim userName As String = usr & Chr(0)
+            If Not String.IsNullOrEmpty(dom) Then userName = dom & "\" & usr & Chr(0)
 
             Dim result As Long
 
@@ -188,11 +190,11 @@ Partial Public Class frmConnectAs
             scode = Connectas(dev, username, password, domain)
             Select Case scode
                 Case 0
-                    f.TextBox1.Text = "Successfully connected to " & dev
+                    f.TextBox1.Text &= "Successfully connected to " & dev & vbCrLf
                 Case -1
-                    f.TextBox1.Text = "Error connecting to " & dev
+                    f.TextBox1.Text &= "Error connecting to " & dev & vbCrLf
                 Case Else
-                    f.TextBox1.Text = "Error connecting to " & dev & "-" & ErrText(scode)
+                    f.TextBox1.Text &= "Error connecting to " & dev & "-" & ErrText(scode) & vbCrLf
             End Select
 
 
