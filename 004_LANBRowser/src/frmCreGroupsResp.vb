@@ -82,6 +82,7 @@ Public Class frmCreGroupsResp
         Dim Groupname, Path As String
         Dim sel As Integer = Me.ListView1.SelectedItems.Count
         If sel = 0 Then Exit Sub
+        If Me.ListView1.SelectedItems(0).SubItems.Count < 4 Then Exit Sub
         Groupname = Me.ListView1.SelectedItems(0).Text
         Path = Me.ListView1.SelectedItems(0).SubItems(1).Text
         Dim Devolver As String = Me.ListView1.SelectedItems(0).SubItems(3).Text
