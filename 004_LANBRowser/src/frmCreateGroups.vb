@@ -229,9 +229,12 @@ Partial Public Class frmCreateGroups
                     End Select
                     node = Nothing
                 End If
+                Result.Dispose()
             Next
         Catch ex As Exception
             MsgBox("Error " & ex.ToString)
+        Finally
+            If ADS IsNot Nothing Then ADS.Dispose()
         End Try
     End Sub
     Private Function Isdupe(ByVal st As String) As Boolean
@@ -307,7 +310,7 @@ Partial Public Class frmCreateGroups
             ' addit decides the kind of target from tv.Visible, which both combo boxes toggle.
             ' Whichever combo changed last decides whether a tree path or local computers are
             ' added.
-            If Isdupe(tv.SelectedNode.Tag) = False Then
+            If tv.SelectedNode IsNot Nothing AndAlso Isdupe(tv.SelectedNode.Tag) = False Then
                 Dim tstr As String = String.Empty
                 Dim tmp(1) As String
                 tmp(0) = tv.SelectedNode.Tag
