@@ -40,8 +40,8 @@ Public Class frmDMGroups
         With dsearch
             .SearchRoot.Path = strPath
             .PageSize = 1000
-            ' Only cn is matched, and the first hit anywhere under the domain wins.
-            .Filter = "(&(cn=" & EscapeLdapFilter(objname) & "))"
+            ' The logon name is matched, which is unique within the domain.
+            .Filter = "(&(sAMAccountName=" & EscapeLdapFilter(objname) & "))"
             sresults = .FindOne()
             If Not (sresults Is Nothing) Then
                 Dim de As System.DirectoryServices.DirectoryEntry
@@ -87,7 +87,7 @@ Public Class frmDMGroups
                 End Try
             End If
 
-            lpth = GetADSPathFromWinnt(GTarget.domain, shortcut)
+            lpth = GetADSPathFromWinnt(GTarget.domain, u.Name)
             strAttr = New String(1) {shortcut, objtyp}
             itm = New ListViewItem(CType(strAttr, String()))
             Select Case objtyp.ToUpper
@@ -134,6 +134,7 @@ Public Class frmDMGroups
         Dim savegp As Object
         Dim ldappath As String
         Dim newscope, newgrtype As Integer
+        Dim writeFailed As Boolean = False
 
 
         ldappath = Group_LDAP_Path
@@ -146,6 +147,8 @@ Public Class frmDMGroups
                 d.Properties("description").Value = tbdesc.Text
                 d.CommitChanges()
             Catch ex As Exception
+                d = New DirectoryServices.DirectoryEntry(ldappath)
+                writeFailed = True
                 MsgBox("Error setting the Description " & ex.Message)
             End Try
         End If
@@ -154,6 +157,8 @@ Public Class frmDMGroups
                 d.Properties("mail").Value = tbemail.Text
                 d.CommitChanges()
             Catch ex As Exception
+                d = New DirectoryServices.DirectoryEntry(ldappath)
+                writeFailed = True
                 MsgBox("Error setting the email: " & ex.Message)
             End Try
         End If
@@ -163,6 +168,8 @@ Public Class frmDMGroups
                 d.CommitChanges()
             End If
         Catch ex As Exception
+            d = New DirectoryServices.DirectoryEntry(ldappath)
+            writeFailed = True
             MsgBox("Error setting notes: " & ex.Message)
         End Try
         If samAccountName <> tbprew2kname.Text Then
@@ -170,6 +177,8 @@ Public Class frmDMGroups
                 d.Properties("sAMAccountName").Value = tbprew2kname.Text
                 d.CommitChanges()
             Catch ex As Exception
+                d = New DirectoryServices.DirectoryEntry(ldappath)
+                writeFailed = True
                 MsgBox("Error setting PreWindows 2000 Name: " & ex.Message)
             End Try
         End If
@@ -195,14 +204,22 @@ Public Class frmDMGroups
                 d.Properties("grouptype").Value = savegp
                 d.CommitChanges()
             Catch ex As Exception
-                ' The message is inferred from the scope being set, not read from the exception.
-                ' Other scopes show nothing on failure.
-                Select Case newscope
-                    Case 0
-                        MsgBox("Unable to process this change.  A local group can only be a member of other local groups")
-                    Case 1
-                        MsgBox("Global Groups can not contain universal groups")
-                End Select
+                d = New DirectoryServices.DirectoryEntry(ldappath)
+                writeFailed = True
+                ' For a scope change to local or global the message is inferred from the scope
+                ' being set. Other failures show the directory's message.
+                If groupscope = newscope Then
+                    MsgBox("Unable to change the group type: " & ex.Message)
+                Else
+                    Select Case newscope
+                        Case 0
+                            MsgBox("Unable to process this change.  A local group can only be a member of other local groups")
+                        Case 1
+                            MsgBox("Global Groups can not contain universal groups")
+                        Case Else
+                            MsgBox("Unable to change the group scope: " & ex.Message)
+                    End Select
+                End If
 
             End Try
 
@@ -215,12 +232,13 @@ Public Class frmDMGroups
                 d.Properties("managedBy").Value = Mid(cuManagedBy, 8, cuManagedBy.length)
                 d.CommitChanges()
             Catch ex As Exception
+                writeFailed = True
                 MsgBox("Unable to set property ManagedBy:" & ex.message)
             End Try
         End If
-        ' Makes the values just written the new baseline, so a second Apply writes only later
-        ' edits.
-        Call saveGroupsettings()
+        ' When every write succeeded, makes the values just written the new baseline, so a second
+        ' Apply writes only later edits.
+        If Not writeFailed Then Call saveGroupsettings()
 
     End Sub
     ''' <summary>
@@ -412,7 +430,7 @@ Public Class frmDMGroups
             Try
                 Dim valxy As ActiveDs.LargeInteger
                 valxy = xg.Properties("usnCreated").Value
-                lboriginalUSN.Text = (valxy.HighPart + valxy.LowPart)
+                lboriginalUSN.Text = (CLng(valxy.HighPart) * 4294967296L + (CLng(valxy.LowPart) And &HFFFFFFFFL)).ToString()
             Catch ex As Exception
                 lboriginalUSN.Text = "N/A"
             End Try
@@ -420,7 +438,7 @@ Public Class frmDMGroups
             Try
                 Dim valx As ActiveDs.LargeInteger
                 valx = xg.Properties("usnChanged").Value
-                lbCurrentUSN.Text = (valx.HighPart + valx.LowPart)
+                lbCurrentUSN.Text = (CLng(valx.HighPart) * 4294967296L + (CLng(valx.LowPart) And &HFFFFFFFFL)).ToString()
             Catch ex As Exception
                 lbCurrentUSN.Text = "N/A"
             End Try
@@ -744,13 +762,17 @@ Public Class frmDMGroups
             Try
                 v = groupentry.Properties("member").Value
                 ' The property value is an array for several values and a single value for one.
-                ' Any failure here is swallowed, and the list keeps whatever was added so far.
+                ' A member that cannot be read is listed by its DN; any other failure here is swallowed.
                 If IsArray(v) Then
                     For Each x As Object In v
                         lpathx = "LDAP://" & x
-                        dd = New DirectoryServices.DirectoryEntry(lpathx)
-                        ' Mid from 4 drops the leading "CN=" from the entry name.
-                        Call AddToLVMems(Mid(dd.name, 4, dd.name.Length), dd.Path, dd.SchemaClassName.ToUpper)
+                        Try
+                            dd = New DirectoryServices.DirectoryEntry(lpathx)
+                            ' Mid from 4 drops the leading "CN=" from the entry name.
+                            Call AddToLVMems(Mid(dd.name, 4, dd.name.Length), dd.Path, dd.SchemaClassName.ToUpper)
+                        Catch memberEx As Exception
+                            Call AddToLVMems(CStr(x), lpathx, "")
+                        End Try
                     Next
                 Else
                     'we have 1 member
@@ -795,8 +817,8 @@ Public Class frmDMGroups
     Private Function NotADupeM2(ByVal Grname As String) As Boolean
         Dim i As Integer
         For i = 0 To lvmemberof.Items.Count - 1
-            ' Compares the display text of each item, ignoring case.
-            If lvmemberof.Items(i).Text.ToUpper = Grname.ToUpper Then
+            ' Compares the path stored in each item's tag, ignoring case.
+            If CStr(lvmemberof.Items(i).Tag).ToUpper = "LDAP://" & Grname.ToUpper Then
                 Return True
             End If
         Next
@@ -900,11 +922,15 @@ Public Class frmDMGroups
             .Filter = "(&(objectclass=user)(primaryGroupID=" & PriGroupToken & "))"
             coll = .FindAll()
             If Not (coll Is Nothing) Then
-                For Each Sr In coll
-                    de = New DirectoryServices.DirectoryEntry(Sr.Path)
-                    Call AddToLVMems(Mid(de.name, 4, de.name.Length), de.Path, de.SchemaClassName.ToUpper)
+                Try
+                    For Each Sr In coll
+                        de = New DirectoryServices.DirectoryEntry(Sr.Path)
+                        Call AddToLVMems(Mid(de.name, 4, de.name.Length), de.Path, de.SchemaClassName.ToUpper)
 
-                Next
+                    Next
+                Finally
+                    coll.Dispose()
+                End Try
             End If
         End With
 
@@ -960,6 +986,7 @@ Public Class frmDMGroups
             MsgBox("NUllReferenceException:" & ex.Message)
             Dim i As Integer = 0
         Catch ex As Exception
+            MsgBox("Error:" & ex.Message)
         End Try
         ' Runs on every path out of the handler, including after caught exceptions.
         Me.Cursor = Cursors.Default
@@ -1219,6 +1246,7 @@ Public Class frmDMGroups
             ' The cleared manager is committed at once, not on Apply or OK.
             x.Properties("managedBy").Clear()
             x.CommitChanges()
+            svManagedBy = ""
         Catch ex As Exception
             MsgBox("Error:" & ex.Message)
         End Try
