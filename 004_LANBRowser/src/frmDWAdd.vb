@@ -141,6 +141,7 @@ Friend Class frmDWAdd
 
 
                 Case "CPU UTILIZATION"
+                    cbServ_SelectedIndexChanged(Nothing, Nothing)
                     Me.tbthresh.Text = "80"
                     Exit Sub
                 Case "CONNECTIONS"
@@ -165,6 +166,8 @@ Friend Class frmDWAdd
                     Me.tbParm1.Text = DEVWatch_Default_Parms.parm1
             End Select
             Exit Sub
+        Else
+            ShowEditingFields()
         End If
 
 
@@ -734,6 +737,7 @@ Friend Class frmDWAdd
         ' Connect the socket
         Ending = False
         Dim returData As String = String.Empty
+        Dim client As TcpClient = Nothing
         Try
 
             Dim port As Int32 = 13000
@@ -741,7 +745,7 @@ Friend Class frmDWAdd
 
             ' The constructor connects at once. A refused or failed connection raises
             ' SocketException, which is handled at the end of this method.
-            Dim client As New TcpClient(Server, port)
+            client = New TcpClient(Server, port)
             ' ASCII encoding turns any non-ASCII character in a node name, path or address into
             ' "?".
             Dim data As [Byte]() = System.Text.Encoding.ASCII.GetBytes(Message)
@@ -837,6 +841,13 @@ Friend Class frmDWAdd
         Catch e As SocketException
             dbresp.TextBox1.Text &= "DWADDM003E2:ArgumentNullException: {0}" & e.Message
             ZAddtolog("DWADDM003E2:ArgumentNullException: {0}" & e.Message)
+        Catch e As IOException
+            dbresp.TextBox1.Text &= String.Format("DWADDM003E3:IOException: {0}", e.Message)
+            ZAddtolog(String.Format("DWADDM003E3:IOException: {0}", e.Message))
+        Finally
+            If client IsNot Nothing Then
+                client.Close()
+            End If
         End Try
     End Sub
 
