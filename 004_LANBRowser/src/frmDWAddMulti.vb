@@ -564,6 +564,7 @@ Friend Class frmDWAddMulti
       ' Every device in the list gets an entry, not just the selected ones. Each device is sent on
       ' its own connection, and all replies collect in one response dialog.
       For Each lstitem In ListBox1.Items
+        mydeventry = dev
         mydeventry.node = lstitem
         Select Case mydeventry.service.ToUpper
           ' For these three services a list item may read "server/value". It splits at the first
@@ -658,6 +659,7 @@ Friend Class frmDWAddMulti
   End Sub
   Private Sub SendTCP(ByVal Message As String)
     Dim reply As String = String.Empty
+    Dim client As TcpClient = Nothing
     Try
       Dim port As Integer
       port = 13000
@@ -665,7 +667,7 @@ Friend Class frmDWAddMulti
       server = "127.0.0.1"
       ' Opens one connection per entry, to the service listening on the local machine at port
       ' 13000.
-      Dim client As New TcpClient(server, port)
+      client = New TcpClient(server, port)
       Dim data As [Byte]()
       Dim sendem As Char
       ' ASCII encoding turns any non-ASCII character in a node name, path or address into "?".
@@ -753,6 +755,10 @@ Friend Class frmDWAddMulti
 
       ZAddtolog("DWADDM003E2:ArgumentNullException: {0}" + e.Message)
 
+    Finally
+      If client IsNot Nothing Then
+        client.Close()
+      End If
     End Try
   End Sub
 
