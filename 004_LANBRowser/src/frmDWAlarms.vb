@@ -68,6 +68,7 @@ Partial Public Class frmDWAlarms
         MsgBox(aline)
     End Sub
     Private Sub n_AddAlarms(ByVal aline As String) Handles n.AddAlarms
+        Dim sr As System.IO.StreamReader = Nothing
         Try
             Dim fn As String = aline
             Dim fi As FileInfo
@@ -79,12 +80,13 @@ Partial Public Class frmDWAlarms
                 MsgBox("Events:" & fn & " does not exist")
                 Exit Sub
             End If
-            Dim sr As New System.IO.StreamReader(fn)
             fi = New FileInfo(fn)
             If fi.Length = 0 Then
                 MsgBox("Events:" & fn & " is empty")
+                System.IO.File.Delete(fn)
                 Exit Sub
             End If
+            sr = New System.IO.StreamReader(fn)
             ' ListView1 is a hidden staging list; rows are built there and then copied into the
             ' visible list.
             ListView1.Items.Clear()
@@ -130,6 +132,8 @@ Partial Public Class frmDWAlarms
         Catch ex As Exception
             MsgBox("Events: Error:" & ex.Message())
             Exit Sub
+        Finally
+            If sr IsNot Nothing Then sr.Close()
         End Try
     End Sub
     Private Sub SendTCP(ByVal s As String)
