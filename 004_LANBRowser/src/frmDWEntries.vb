@@ -21,12 +21,13 @@ Public Class frmDWEntries
 
     Private Shared Sub SendTCP(ByVal Message As String)
         Dim ReceiveStr As String = String.Empty
+        Dim client As TcpClient = Nothing
         Try
             Dim port As Int32 = 13000
             Dim server As String = "127.0.0.1"
             ' Create a TcpClient. Note, for this client to work you need to have a TcpServer 
             ' connected to the same address as specified by the server, port combination.
-            Dim client As TcpClient = New TcpClient(server, port)
+            client = New TcpClient(server, port)
 
             ' Translate the passed message into ASCII and store it as a Byte array.
             Dim data As [Byte]() = System.Text.Encoding.ASCII.GetBytes(Message)
@@ -86,6 +87,7 @@ Public Class frmDWEntries
                 Else
                     ' Text with no terminator is taken whole as one packet.
                     onepacket = ReceiveStr
+                    ReceiveStr = String.Empty
                 End If
                 ' The prefix is matched case-insensitively and only at the start. Both prefixes
                 ' are 15 characters, so Mid from 16 yields the payload.
@@ -111,9 +113,13 @@ Public Class frmDWEntries
             ReceiveStr = String.Empty
             MyForm.Text = "DEVWatch Entries"
         Catch e As ArgumentNullException
-            mySB.Panels(1).Text = "Exception Error: {0}" & e.Message
+            mySB.Panels(1).Text = "Exception Error: " & e.Message
         Catch e As SocketException
-            mySB.Panels(1).Text = "Socket Error: {0}" & e.Message
+            mySB.Panels(1).Text = "Socket Error: " & e.Message
+        Catch e As System.IO.IOException
+            mySB.Panels(1).Text = "IO Error: " & e.Message
+        Finally
+            If client IsNot Nothing Then client.Close()
         End Try
     End Sub
 
@@ -310,7 +316,7 @@ Public Class frmDWEntries
                 curEntry.TagID = fld(19)
 
                 Dim ndx As Integer
-                Dim foundndx As Integer
+                Dim foundndx As Integer = -1
                 For ndx = 0 To mylV.Items.Count - 1
                     ' The row is found by comparing its Tag with the record's TagID, which
                     ' ShowEntry stores in Tag.
@@ -319,7 +325,7 @@ Public Class frmDWEntries
                         Exit For
                     End If
                 Next
-                ShowEntry(foundndx, curEntry, False)
+                If foundndx >= 0 Then ShowEntry(foundndx, curEntry, False)
             Else
                 Throw New Exception("GetEntryStatus Error - Invalid record size")
             End If
@@ -431,12 +437,12 @@ Public Class frmDWEntries
     ''' Loads all entries from the file named in the reply, one tab-separated record per line.
     ''' </summary>
     Private Shared Sub AddEntry(ByRef aline As String)
+        Dim infil As System.IO.StreamReader = Nothing
         Try
             'New routine that adds all entries that are read 3/1/08
             'Get multi-line records working
             Dim i As Integer
             Dim curEntry As DWMod.DWEntries
-            Dim infil As System.IO.StreamReader
             Dim File2open As String
             File2open = aline
             If System.IO.File.Exists(File2open) = False Then
@@ -448,6 +454,8 @@ Public Class frmDWEntries
             fil2 = New System.IO.FileInfo(File2open)
             If fil2.Length = 0 Then
                 mySB.Panels(1).Text = "LoadEntries:" & File2open & " is empty"
+                infil.Close()
+                System.IO.File.Delete(File2open)
                 Exit Sub
             End If
             ' ListView2 is hidden and used as a staging list. ListView1 is only cleared after the
@@ -457,7 +465,7 @@ Public Class frmDWEntries
             i = 0
             Dim inrec As String
             inrec = infil.ReadLine
-            While inrec <> Nothing
+            While inrec IsNot Nothing
                 Dim fld() As String = inrec.Split(Chr(9))
                 ' A record with fewer than 20 fields is joined with the following line, without a
                 ' line break. Only one extra line is taken per record.
@@ -552,6 +560,8 @@ Public Class frmDWEntries
         Catch ex As Exception
             mySB.Panels(1).Text = "LoadEntries: Error:" & ex.Message
             LockWindowUpdate(0)
+        Finally
+            If infil IsNot Nothing Then infil.Close()
         End Try
     End Sub
     ''' <summary>
