@@ -24,6 +24,7 @@ Public Class frmDetailedQuery
     ''' ShowDomainTypes.
     ''' </summary>
     Dim qtype As Integer = 0
+    Dim WhereFailed As Boolean = False
 
     Public WithEvents FillComboBox As GetReportColumns
     Public Sub New()
@@ -219,10 +220,14 @@ FinishOff:
             ProgressBar1.Maximum = LANBMain.MainForm.ListView1.Items.Count
             ProgressBar1.Visible = True
         End If
+        Dim devEnabled As Boolean = ddbDevices.Enabled
+        Dim domEnabled As Boolean = ddbDomains.Enabled
+        ddbDevices.Enabled = False
+        ddbDomains.Enabled = False
         For j = 0 To LANBMain.MainForm.ListView1.Items.Count - 1
             If bUseProg = True Then ProgressBar1.Value = j
-            ' DoEvents lets other handlers, including the combo handlers, run in the middle of the
-            ' scan.
+            ' DoEvents lets other handlers run in the middle of the scan; the filter combos stay
+            ' disabled until it ends.
             LANBMain.DoEvents()
             If LANBMain.MainForm.ListView1.Items.Item(j).SubItems(1).Text.ToUpper = S.ToUpper Then
                 If DoingDomains = False Then
@@ -237,6 +242,8 @@ FinishOff:
                 End If
             End If
         Next
+        ddbDevices.Enabled = devEnabled
+        ddbDomains.Enabled = domEnabled
         If bUseProg = True Then
             ProgressBar1.Visible = False
         End If
@@ -361,7 +368,7 @@ FinishOff:
                 'See if the selectd item is already there
                 For n = ListView2.Items.Count - 1 To 0 Step -1
                     x = sel(i)
-                    If x < ListView2.Items.Count Then
+                    If x < ListView1.Items.Count Then
                         If ListView2.Items.Item(n).Text = ListView1.Items.Item(sel(i)).Text Then
                             itemfound = True
                             Exit For
@@ -607,6 +614,8 @@ FinishOff:
                     GetFromList("NON Windows")
                 Case "Servers"
                     GetFromList("Server")
+                Case "Windows"
+                    GetFromList("Windows")
             End Select
         End If
 FinishOff:
@@ -673,18 +682,7 @@ FinishOff:
         ' Setting the flag before queueing makes the wait loop above, in any later call, hold off
         ' until this call clears it at the end.
         GlobalInUse = True
-        'Add all the selected devices to the queue
-
-        For I = 0 To ListView2.Items.Count - 1
-            ' Both branches queue the name as shown in ListView2. The queue order follows the
-            ' current list order, including any column sort.
-            If DoingDomains Then
-                GlobalCollection.Enqueue(ListView2.Items.Item(I).Text)
-            Else
-                GlobalCollection.Enqueue(ListView2.Items.Item(I).Text)
-            End If
-
-        Next
+        WhereFailed = False
         Dim X As Integer
         Dim Y As Integer
         Dim SA() As String
@@ -769,7 +767,22 @@ FinishOff:
                     ' inside the value is dropped as well.
                     SearchParms.Options(SInd).field2 = vData.Replace("'", "")
                     SearchParms.Options(SInd).andoroption = ok
+                    VField = ""
+                    vopt = ""
+                    vData = ""
                     q = q + 1
+                End If
+
+            Next
+            'Add all the selected devices to the queue
+
+            For I = 0 To ListView2.Items.Count - 1
+                ' Both branches queue the name as shown in ListView2. The queue order follows the
+                ' current list order, including any column sort.
+                If DoingDomains Then
+                    GlobalCollection.Enqueue(ListView2.Items.Item(I).Text)
+                Else
+                    GlobalCollection.Enqueue(ListView2.Items.Item(I).Text)
                 End If
 
             Next
@@ -778,6 +791,8 @@ FinishOff:
             SearchStuff = SearchParms
         Catch ex As Exception
             MsgBox("Error in Where Statement ")
+            WhereFailed = True
+            GlobalInUse = False
             Exit Sub
         End Try
         GlobalInUse = False
@@ -805,6 +820,7 @@ FinishOff:
         ' Parses the conditions and queues the selected names before DialogResult is set, which
         ' closes the dialog.
         GetGlobalSelectionsDev(DetailedQuery)
+        If WhereFailed Then Exit Sub
         DialogResult = System.Windows.Forms.DialogResult.OK
     End Sub
 
@@ -816,9 +832,9 @@ FinishOff:
         Dim FaveServer() As String
         Dim favDoQuery1 As String
 
-        ' On a parse error this shows a message and returns Nothing, which is then passed on as
-        ' the conditions.
+        ' On a parse error this shows a message and returns Nothing, and no favorite is saved.
         Dim xParms1 As SearchParameters = GetSearchParms2()
+        If WhereFailed Then Exit Sub
         If ListView2.Items.Count = 0 Then Exit Sub
         Dim FaveForm As New frmAddFavs
         FaveForm.DefaultContainer = DetailedQuery
@@ -1007,6 +1023,7 @@ FinishOff:
         Dim vData As String
         Dim SInd As Integer
         Try
+            WhereFailed = False
             SA = TextBox2.Text.Split(Chr(13))
             For I = 0 To SA.Length - 1
                 If SA(I).Length > 0 Then
@@ -1067,6 +1084,7 @@ FinishOff:
             GetSearchParms2 = SearchParms
         Catch ex As Exception
             MsgBox("Error in Where Statement ")
+            WhereFailed = True
         End Try
     End Function
 
