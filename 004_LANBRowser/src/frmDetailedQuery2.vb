@@ -302,7 +302,7 @@ Public Class frmDetailedQuery2
 
                 n = False
                 For j = ListView2.Items.Count - 1 To 0 Step -1
-                    If x(i) < ListView2.Items.Count Then
+                    If x(i) < ListView1.Items.Count Then
                         If ListView2.Items(j).Text = ListView1.Items(x(i)).Text Then
                             n = True
                             Exit For
@@ -612,6 +612,8 @@ Public Class frmDetailedQuery2
                     GetFromList("NON WINDOWS")
                 Case "Servers"
                     GetFromList("Server")
+                Case "Windows"
+                    GetFromList("Windows")
             End Select
         End If
         'now remove the ones selected on the left which are already selected on the right
@@ -705,6 +707,8 @@ Public Class frmDetailedQuery2
             MsgBox("No devices selected.  Click Cancel or modify your search criterea")
             Exit Sub
         End If
+
+        If GetSearchParms2().OtherParameters Is Nothing Then Exit Sub
 
         ' Set before GetGlobalSelectionsDev runs, so the search string is in place when the queued
         ' selection is picked up.
@@ -811,7 +815,7 @@ Public Class frmDetailedQuery2
         fpath = SaveFaveName
         'now trim off the favorites
         fpath = Mid(fpath, sModality + 11, fpath.Length)
-        fpath = Mid(fpath, 1, fpath.Length - (svcs(svcs.Length - 1).Length + 1))
+        fpath = Mid(fpath, 1, Math.Max(0, fpath.Length - (svcs(svcs.Length - 1).Length + 1)))
         SaveFaveName = svcs(svcs.Length - 1)
 
         'get devices
@@ -916,7 +920,7 @@ Public Class frmDetailedQuery2
 
                     ' j counts only non-empty lines, so Options has no gaps.
                     ReDim Preserve SP.Options(j)
-                    SP.Options(j).Field1 = GetDropDownIndex(Field1)
+                    SP.Options(j).Field1 = GetDropDownIndex(Field1.Replace("'", ""))
                     SP.Options(j).op1 = Op1
                     SP.Options(j).field2 = Field2.Replace("'", "")
                     SP.Options(j).andoroption = andor
