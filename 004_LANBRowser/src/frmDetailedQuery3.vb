@@ -376,7 +376,7 @@ x:
                 expand = False
                 For x = ListView2.Items.Count - 1 To 0 Step -1
 
-                    If indexAr(cntr) < ListView2.Items.Count Then
+                    If indexAr(cntr) < ListView1.Items.Count Then
                         If ListView2.Items(x).Text = ListView1.Items(indexAr(cntr)).Text Then
 
                             expand = True
@@ -656,6 +656,8 @@ x:
                     GetFromList("BDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
+                    GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "Workstations"
                     GetFromList("Workstation")
                 Case "Domain Controllers"
@@ -680,6 +682,8 @@ x:
                     GetFromList("WorkStation")
                 Case "NON Windows"
                     GetFromList("NON WINDOWS")
+                Case "Windows"
+                    GetFromList("Windows")
                 Case "Servers"
                     GetFromList("Server")
 
@@ -786,6 +790,10 @@ x:
             ' A fresh queue is created for each event-log run.
             GLobals.EventInfo.QCollection = New Queue
             GLobals.SearchStuff = GetSearchParms2()
+            If GLobals.SearchStuff.OtherParameters Is Nothing Then
+                Me.Cursor = Cursors.Default
+                Exit Sub
+            End If
             ' Rebuilds slot 1 with the same type words GetSearchParms2 already produced.
             GLobals.SearchStuff.OtherParameters(1) = String.Empty
 
