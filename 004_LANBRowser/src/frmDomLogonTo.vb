@@ -45,10 +45,12 @@ Public Class frmDomLogonTo
         DomUserMod.LogonToWorkStations = ""
         ' Join with commas but no trailing one, e.g. PC1,PC2; an empty list gives an empty string,
         ' read as all computers.
-        For x As Int32 = 0 To ListBox1.Items.Count - 1
-            DomUserMod.LogonToWorkStations &= ListBox1.Items(x)
-            If x < ListBox1.Items.Count - 1 Then DomUserMod.LogonToWorkStations &= ","
-        Next
+        If rb_logontoonly.Checked = True Then
+            For x As Int32 = 0 To ListBox1.Items.Count - 1
+                DomUserMod.LogonToWorkStations &= ListBox1.Items(x)
+                If x < ListBox1.Items.Count - 1 Then DomUserMod.LogonToWorkStations &= ","
+            Next
+        End If
 
         Me.DialogResult = DialogResult.OK
 
