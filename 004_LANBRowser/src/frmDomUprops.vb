@@ -10,6 +10,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
     Private SearchParms As GLobals.SearchParameters
     Private SelDeviceList As New System.Collections.Queue
     Private DoingDomains As Boolean = False
+    Private SelectionsDone As Boolean = False
     ''' <summary>
     ''' Placeholder child text so unexpanded tree nodes show an expander.
     ''' </summary>
@@ -105,6 +106,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
         If DoingDomains Then
             Select Case ddbDomains.SelectedIndex
                 Case 0
+                    ListView1.Items.Clear()
                     For i = 0 To NT_DomainList.Count - 1
                         Dim buf(1) As String
                         buf(0) = NT_DomainList.Item(i).Name
@@ -346,7 +348,9 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
                     End Select
                     nwnod = Nothing
                 End If
+                en.Dispose()
             Next
+            ent.Dispose()
             ent = Nothing
         Catch ex As Exception
             MsgBox("FQUG: Error " & ex.ToString)
@@ -686,12 +690,14 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
                     ' Item 0 is already selected in this branch, so this raises no further
                     ' SelectedIndexChanged.
                     If ddbDomains.Items.Count > 0 Then ddbDomains.Text = ddbDomains.Items.Item(0)
+                    RefreshAllDevs()
                 Case Else
                     TreeView1.Nodes.Clear()
                     Dim ss As String = ddbDomains.Text.ToUpper
                     For i = 0 To NT_DomainList.Count - 1
                         If NT_DomainList.Item(i).Name.ToUpper = ss Then
                             Dim nod As TreeNode = TreeView1.Nodes.Add(NT_DomainList.Item(i).Name)
+                            ListView1.Items.Add(New ListViewItem(New String() {NT_DomainList.Item(i).Name, "NT Domain"}))
                             nod.Nodes.Add(Dummy)
                             nod.Tag = nod.Text
                             nod.ImageIndex = 11
@@ -707,6 +713,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
                         stnb = GLobals.FixName(ujd.GetDomainFQDN(AD_DomainList.Item(i).Name))
                         If stnb.ToUpper = ss Then
                             Dim nod As TreeNode = TreeView1.Nodes.Add(stnb)
+                            ListView1.Items.Add(New ListViewItem(New String() {stnb, "AD"}))
                             nod.Nodes.Add(Dummy)
                             nod.Tag = strname
                             nod.ImageIndex = 0
@@ -757,6 +764,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
     Private Sub GetGlobalSelectionsDev(ByVal TheRoutine As String)
         Dim i As Integer
         Dim Tseel As GlInUse
+        SelectionsDone = False
 
         ' GlobalInUse guards GlobalCollection and SearchStuff. This waits, pumping messages, until
         ' the holder clears the flag, and shows GlInUse meanwhile.
@@ -886,8 +894,11 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
             SearchStuff = sparms
         Catch ee As Exception
             MsgBox("Error in Where Statement " & ee.Message)
+            GlobalCollection.Clear()
+            GlobalInUse = False
             Exit Sub
         End Try
+        SelectionsDone = True
         GlobalInUse = False
     End Sub
 
@@ -907,6 +918,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
         Me.Cursor = Cursors.WaitCursor
         GetGlobalSelectionsDev(DetailedQuery)
         Me.Cursor = Cursors.Default
+        If Not SelectionsDone Then Exit Sub
         Me.DialogResult = System.Windows.Forms.DialogResult.OK
 
 
@@ -919,6 +931,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
         Dim i As Integer
         Dim sParms As SearchParameters
         sParms = GetSearchParms2()
+        If sParms.OtherParameters Is Nothing Then Exit Sub
 
         ' Nothing is saved when no location is selected.
         If ListView2.Items.Count = 0 Then
