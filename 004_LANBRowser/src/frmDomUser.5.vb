@@ -75,9 +75,9 @@ Partial Public Class frmDomUser
         ListView1.Items.Clear()
         cn = s
         If cn IsNot Nothing Then
-            ' Escapes the LDAP filter characters *, ( and ) as \2a, \28 and \29 so that a name
-            ' containing them cannot change the structure of the (cn=...) filter.
-            cn = cn.Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29")
+            ' Escapes the characters \, *, (, ) and ; as \5c, \2a, \28, \29 and \3b so that a name
+            ' containing them cannot change the (cn=...) filter or the query sections.
+            cn = cn.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(";", "\3b")
         End If
         gn = adspath
         ' Turns the DC= parts of the path into a dotted, upper-case domain name, e.g.
@@ -90,6 +90,7 @@ Partial Public Class frmDomUser
         End If
 
 
+        Try
         Conn1.Provider = "ADsDSOObject"
         Conn1.Open("ADs Provider")
         ' The ADsDSOObject query text has the form <base>;filter;attributes;scope.
@@ -150,8 +151,8 @@ Partial Public Class frmDomUser
                 cn3 = rs2.Fields("primaryGroupToken")
                 cn4 = rs1.Fields("primaryGroupID")
 
-                x1 = cn3.value
                 Try
+                    x1 = cn3.value
                     x2 = cn4.value
                     If x1 = x2 Then
 
@@ -203,9 +204,11 @@ Partial Public Class frmDomUser
             End While
         End If
 
-        rs1.Close()
-
-        Conn1.Close()
+        Finally
+            If rs2 IsNot Nothing AndAlso rs2.State = ObjectStateEnum.adStateOpen Then rs2.Close()
+            If rs1 IsNot Nothing AndAlso rs1.State = ObjectStateEnum.adStateOpen Then rs1.Close()
+            If Conn1.State = ObjectStateEnum.adStateOpen Then Conn1.Close()
+        End Try
 
         rs1 = Nothing
         rs2 = Nothing
@@ -224,11 +227,19 @@ Partial Public Class frmDomUser
         Dim i As Integer
 
         For i = 0 To ListView1.Items.Count - 1
-            strflt = "LDAP://" & ListView1.Items(i).SubItems(1).Text
+            strflt = "LDAP://" & CStr(ListView1.Items(i).Tag)
             de = New DirectoryEntry(strflt)
-            gt = de.Properties("grouptype").Value
+            Try
+                gt = de.Properties("grouptype").Value
+            Finally
+                de.Dispose()
+            End Try
             gtypestring = Grouptype(gt)
-            ListView1.Items(i).SubItems(2).Text = gtypestring
+            If ListView1.Items(i).SubItems.Count > 2 Then
+                ListView1.Items(i).SubItems(2).Text = gtypestring
+            Else
+                ListView1.Items(i).SubItems.Add(gtypestring)
+            End If
         Next
 
     End Sub
