@@ -137,8 +137,8 @@ Partial Public Class frmDomUser
 
         svProfile = tbprofilepath.Text
         svLgnScript = tbloginscript.Text
-        svrbconnect = cblocalpath.Checked
-        svlocalpath = rbconnect.Checked
+        svrbconnect = rbconnect.Checked
+        svlocalpath = cblocalpath.Checked
 
 
         tsInitialProgram = ""
@@ -293,17 +293,17 @@ Partial Public Class frmDomUser
         v = Val(dval)
         ' dval is compared and divided as a number, so it must be numeric text.
         If dval >= 86400000 Then
-            days = dval / 86400000
+            days = dval \ 86400000
             dval = dval - (days * 86400000)
         End If
 
         If dval >= 3600000 Then
-            hours = dval / 3600000
+            hours = dval \ 3600000
             dval = dval - (hours * 3600000)
         End If
 
         If dval >= 60000 Then
-            mins = dval / 60000
+            mins = dval \ 60000
             dval = dval - (mins * 60000)
         End If
 
@@ -351,7 +351,7 @@ Partial Public Class frmDomUser
         ' Tokens are read as number-unit pairs, so the text must be single-space separated with a
         ' unit after every number. A repeated unit replaces the earlier value rather than adding
         ' to it.
-        For x = 0 To c.Length - 1 Step 2
+        For x = 0 To c.Length - 2 Step 2
             vald = c(x + 1).ToUpper
 
 
@@ -667,6 +667,7 @@ Partial Public Class frmDomUser
 
         w = New DirectoryEntry("LDAP://" & s)
         r = w.Properties("grouptype").Value
+        w.Dispose()
         retval = Grouptype(r)
         ' Set Primary is enabled only when the text from Grouptype contains "SECURITY" and not
         ' "DOMLOCAL"; changing those words in Grouptype changes this rule.
@@ -868,7 +869,7 @@ Partial Public Class frmDomUser
 
     Private Sub tbvc_LostFocus(ByVal sender As Object, ByVal e As System.EventArgs) Handles tbvc.LostFocus
 
-        If tpDialin.Focus = False Then
+        If tbvc.Text.Length = 0 Then
             tpDialin.Focus()
             MsgBox("Please enter a value")
             tbvc.Focus()
