@@ -105,6 +105,7 @@ Public Class frmDomainCfg
 
     Private Sub Button2_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnrediscover.Click
 
+        Dim lstyping As String = String.Empty
         Try
 
             ' The button caption doubles as the scan state, so the "&Rediscover" text set here,
@@ -118,7 +119,7 @@ Public Class frmDomainCfg
                 Aborting = False
                 bnrediscover.Text() = "&Stop"
                 ' The caption is saved so it can be put back after the scan.
-                Dim lstyping As String = Me.Text
+                lstyping = Me.Text
                 Me.Cursor = Cursors.WaitCursor
                 Me.Text = "Refreshing.."
                 GetDomainTypes()
@@ -139,6 +140,16 @@ Public Class frmDomainCfg
             Aborting = True
             ' The caption is restored so the next click starts a scan again.
             bnrediscover.Text() = "&Rediscover"
+            Me.Cursor = Cursors.Default
+            ZAddtolog("Rediscover: Error scanning domains.  " & ex.Message)
+            If lstyping <> String.Empty Then
+                Me.Text = lstyping
+                Try
+                    Me.Propagate_list()
+                Catch ex2 As Exception
+                    ZAddtolog("Rediscover: Error refreshing lists.  " & ex2.Message)
+                End Try
+            End If
         End Try
     End Sub
 
@@ -180,6 +191,7 @@ Public Class frmDomainCfg
         ' AD Domain returned  - a "name" represent the name we queried argument, DNSName represents the first DNS holder
 
         Dim D As New DomainList
+        D.Name = name
         D.Type = "AD"
         GLobals.AD_DomainList.Add(D)
     End Sub
