@@ -228,6 +228,7 @@ Public Class frmDomainCfg2
 
         '   function to add Active Directory workgroup into WorkingSet
         Dim d1 As New DomainList
+        d1.Name = name
         d1.Type = "AD"
         GLobals.AD_DomainList.Add(d1)
     End Sub
@@ -340,7 +341,10 @@ Public Class frmDomainCfg2
             Dim stype As String
             Dim dda As New ADDevClass
             Dim d1 As DomainList
-            For Each I1 As Integer In lbWorkgroups.SelectedIndices
+            Dim sel(lbWorkgroups.SelectedIndices.Count - 1) As Integer
+            lbWorkgroups.SelectedIndices.CopyTo(sel, 0)
+            Array.Reverse(sel)
+            For Each I1 As Integer In sel
                 Try
 
                     d1 = New DomainList
