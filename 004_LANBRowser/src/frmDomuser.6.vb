@@ -325,6 +325,7 @@ Partial Public Class frmDomUser
                 End If
                 coMputerPath.CommitChanges()
             Catch excp As Exception
+                MsgBox("Set Must Change Password Failed " & excp.Message)
             End Try
         End If
         If svPasswordNeverExpires <> clbAccountOptions.GetItemChecked(2) Then
@@ -334,9 +335,8 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(2) Then
                 usrAccountCon = usrAccountCon Or ADS_UF_DONT_EXPIRE_PASSWD
             Else
-                ' Xor clears the flag only while it is set in the value just read. This relies on
-                ' the state loaded at startup still matching the directory.
-                usrAccountCon = usrAccountCon Xor ADS_UF_DONT_EXPIRE_PASSWD
+                ' And Not clears the flag whether or not it is set in the value just read.
+                usrAccountCon = usrAccountCon And Not ADS_UF_DONT_EXPIRE_PASSWD
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -346,7 +346,7 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(3) Then
                 usrAccountCon = usrAccountCon Or ADS_UF_ENCRYPTED_TEXT_PASSWORD_ALLOWED
             Else
-                usrAccountCon = usrAccountCon Xor ADS_UF_ENCRYPTED_TEXT_PASSWORD_ALLOWED
+                usrAccountCon = usrAccountCon And Not ADS_UF_ENCRYPTED_TEXT_PASSWORD_ALLOWED
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -357,7 +357,7 @@ Partial Public Class frmDomUser
                 ' 2 is the ACCOUNTDISABLE bit of userAccountControl.
                 usrAccountCon = usrAccountCon Or 2
             Else
-                usrAccountCon = usrAccountCon Xor 2
+                usrAccountCon = usrAccountCon And Not 2
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -367,7 +367,7 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(5) Then
                 usrAccountCon = usrAccountCon Or SMARTCARD_REQUIRED
             Else
-                usrAccountCon = usrAccountCon Xor SMARTCARD_REQUIRED
+                usrAccountCon = usrAccountCon And Not SMARTCARD_REQUIRED
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -377,7 +377,7 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(6) Then
                 usrAccountCon = usrAccountCon Or TRUSTED_FOR_DELEGATION
             Else
-                usrAccountCon = usrAccountCon Xor TRUSTED_FOR_DELEGATION
+                usrAccountCon = usrAccountCon And Not TRUSTED_FOR_DELEGATION
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -387,7 +387,7 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(7) Then
                 usrAccountCon = usrAccountCon Or NOT_DELEGATED
             Else
-                usrAccountCon = usrAccountCon Xor NOT_DELEGATED
+                usrAccountCon = usrAccountCon And Not NOT_DELEGATED
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -397,7 +397,7 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(8) Then
                 usrAccountCon = usrAccountCon Or USE_DES_KEY_ONLY
             Else
-                usrAccountCon = usrAccountCon Xor USE_DES_KEY_ONLY
+                usrAccountCon = usrAccountCon And Not USE_DES_KEY_ONLY
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -407,7 +407,7 @@ Partial Public Class frmDomUser
             If clbAccountOptions.GetItemChecked(9) Then
                 usrAccountCon = usrAccountCon Or DONT_REQ_PREAUTH
             Else
-                usrAccountCon = usrAccountCon Xor DONT_REQ_PREAUTH
+                usrAccountCon = usrAccountCon And Not DONT_REQ_PREAUTH
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
@@ -453,7 +453,7 @@ Partial Public Class frmDomUser
             Try
                 ' CurrentGroups is rebuilt from the Tag of each list row. Each Tag holds a group
                 ' DN.
-                CurrentGroups = Nothing
+                CurrentGroups = New String() {}
                 Dim ListItemCounter As Integer
                 Dim totalitemcount As Integer = ListView1.Items.Count
                 For ListItemCounter = 0 To totalitemcount - 1
@@ -567,7 +567,11 @@ Partial Public Class frmDomUser
         End If
         If tbprofilepath.Text <> svProfile Then
             Try
-                coMputerPath.Properties("profilePath").Value = tbprofilepath.Text
+                If tbprofilepath.Text.Length = 0 Then
+                    coMputerPath.Properties("profilePath").Clear()
+                Else
+                    coMputerPath.Properties("profilePath").Value = tbprofilepath.Text
+                End If
                 coMputerPath.CommitChanges()
             Catch excp As Exception
                 MsgBox("Error setting profile path")
@@ -629,7 +633,7 @@ Partial Public Class frmDomUser
                     coMputerPath.CommitChanges()
                 End If
                 If svHomePath <> cbconnect.Text Then
-                    coMputerPath.Properties("HomeDirDrive").Value = cbconnect.Text
+                    coMputerPath.Properties("homeDirectory").Value = cbconnect.Text
                     coMputerPath.Properties("homeDrive").Value = cbhdd.Text
                     coMputerPath.CommitChanges()
                 Else
