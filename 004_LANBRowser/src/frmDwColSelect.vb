@@ -51,14 +51,13 @@ Public Class frmDwColSelect
     End Sub
     Private Sub IsColVisible(ByVal Cname As String)
         Dim i As Integer
-        ' Mid is 1-based, so this starts at the third flag; an empty string or one shorter than
-        ' three characters leaves the item unchecked.
-        For i = 3 To DWEntryColumnString.Length
-            If Mid(DWEntryColumnString, i, 1) = "1" Then
-                Me.CLB.Items.Add(Cname, True)
-                Exit Sub
-            End If
-        Next
+        ' Mid is 1-based, so this reads the flag at the item's own list position; a string too
+        ' short to hold that flag leaves the item unchecked.
+        i = Me.CLB.Items.Count + 1
+        If Mid(DWEntryColumnString, i, 1) = "1" Then
+            Me.CLB.Items.Add(Cname, True)
+            Exit Sub
+        End If
         Me.CLB.Items.Add(Cname, False)
     End Sub
 
