@@ -29,7 +29,7 @@ Partial Class frmDwEvents
                 Exit Sub
             End If
 
-            Dim s As New System.IO.StreamReader(a)
+            Using s As New System.IO.StreamReader(a)
             Dim aFile As New System.IO.FileInfo(a)
             If aFile.Length = 0 Then
                 MsgBox("Events:" + a + " is empty")
@@ -40,7 +40,7 @@ Partial Class frmDwEvents
             b = 0
             Dim x As String
             x = s.ReadLine
-            Do Until x = Nothing
+            Do Until x Is Nothing
 
                 Dim p() As String = x.Split(vbTab)
                 Dim lvi As ListViewItem
@@ -59,7 +59,7 @@ Partial Class frmDwEvents
                 ListView2.Items.Add(lvi)
                 x = s.ReadLine
             Loop
-            s.Close()
+            End Using
             System.IO.File.Delete(aline)
 
             Dim lngHwnd As System.IntPtr
