@@ -165,7 +165,7 @@ Partial Public Class ReportFormB
             objReader.Close()
         Catch exp As Exception
             If objReader IsNot Nothing Then objReader.Close()
-            MsgBox("The process failed: {0}" & exp.ToString())
+            MsgBox(String.Format("The process failed: {0}", exp.ToString()))
         End Try
         GLobals.AddTaskinfo(MyReportID, "Completed")
 
@@ -267,7 +267,7 @@ Partial Public Class ReportFormB
             objReader.Close()
         Catch exp As Exception
             If objReader IsNot Nothing Then objReader.Close()
-            MsgBox("Processing User properties failed: {0}" & exp.ToString())
+            MsgBox(String.Format("Processing User properties failed: {0}", exp.ToString()))
         End Try
 
         GLobals.AddTaskinfo(MyReportID, "Completed")
