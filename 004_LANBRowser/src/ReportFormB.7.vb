@@ -463,7 +463,7 @@ Partial Public Class ReportFormB
             End Using
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
         AddTaskinfo(MyReportID, "Completed")
         Me.Show()
@@ -547,7 +547,7 @@ Partial Public Class ReportFormB
             End Using
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
         AddTaskinfo(MyReportID, "Completed")
         Me.Show()
@@ -587,7 +587,7 @@ Partial Public Class ReportFormB
             End Using
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
         AddTaskinfo(MyReportID, "Completed")
         Me.Show()
@@ -647,7 +647,7 @@ Partial Public Class ReportFormB
             End Using
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
         AddTaskinfo(MyReportID, "Completed")
         Me.Show()
@@ -725,7 +725,7 @@ Partial Public Class ReportFormB
             End Using
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
         AddTaskinfo(MyReportID, "Completed")
         Me.Show()
