@@ -49,7 +49,7 @@ Partial Public Class ReportFormB
             objFile.Close()
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
         Finally
         End Try
         ' This runs whether or not the read failed. The window then shows the rows added before
@@ -84,7 +84,7 @@ Partial Public Class ReportFormB
             objFile.Close()
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
         Finally
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -132,7 +132,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
 
@@ -170,7 +170,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
 
@@ -207,7 +207,7 @@ Partial Public Class ReportFormB
             objFile.Close()
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
         Finally
         End Try
         AddTaskinfo(MyReportID, "Completed")
@@ -285,7 +285,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
 
@@ -439,7 +439,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
             If objFile IsNot Nothing Then objFile.Close()
@@ -491,7 +491,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
             If objFile IsNot Nothing Then objFile.Close()
@@ -596,7 +596,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
 
@@ -659,7 +659,7 @@ Partial Public Class ReportFormB
 
         Catch ex As Exception
 
-            MsgBox("The process failed: {0}" + ex.ToString())
+            MsgBox(String.Format("The process failed: {0}", ex.ToString()))
 
         Finally
 
