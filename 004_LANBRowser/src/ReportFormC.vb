@@ -263,7 +263,7 @@ Public Class ReportFormC
             sr.Close()
 
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
             If Not sr Is Nothing Then sr.Close()
 
         End Try
