@@ -18,10 +18,10 @@ Public Class ReportTests
     End Function
 
     ''' <summary>
-    ''' Writes the lines into the file of a new task of the report type, and opens the report on that
-    ''' task as ShowBReport does.
+    ''' Writes the lines into the file of a new task of the report type, the task a report window
+    ''' opens on next.
     ''' </summary>
-    Private Shared Function OpenReport(ByVal reportType As String, ByVal ParamArray lines() As String) As ReportFormB
+    Private Shared Sub NewTask(ByVal reportType As String, ByVal ParamArray lines() As String)
         If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = "/tmp/reporttests_sys.log"
         If GLobals.Changelog Is Nothing Then GLobals.Changelog = "/tmp/reporttests_change.log"
         Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
@@ -38,6 +38,13 @@ Public Class ReportTests
             Next
         End Using
         GLobals.ReportTaskId = task
+    End Sub
+
+    ''' <summary>
+    ''' Opens the report on such a task as ShowBReport does.
+    ''' </summary>
+    Private Shared Function OpenReport(ByVal reportType As String, ByVal ParamArray lines() As String) As ReportFormB
+        NewTask(reportType, lines)
         Dim rb As New ReportFormB
         rb.Show()
         Return rb
@@ -175,6 +182,27 @@ Public Class ReportTests
         Finally
             Environment.SetEnvironmentVariable("MONO_EVENTLOG_TYPE", before)
         End Try
+    End Sub
+
+    <Fact>
+    Public Sub FileCompareReport_UpdateFromSource_ReplacesAFileOfAnotherSize()
+        Dim d As String = Path.Combine(Path.GetTempPath(), "reporttests_cmp")
+        Directory.CreateDirectory(d)
+        File.WriteAllText(Path.Combine(d, "src.txt"), "new text")
+        File.WriteAllText(Path.Combine(d, "dst.txt"), "old")
+        NewTask("FILECOMPARE", String.Join(vbTab, {"PC1", "PC2", Path.Combine(d, "src.txt"), Path.Combine(d, "dst.txt"), "dst.txt", "FILE SIZE DIFFERENCE", "-", "8/3"}))
+        Dim rc As New ReportFormC
+        rc.Show()
+        rc.ListView1.Items(0).Selected = True
+        Dim drv As New FormsTests.Driver
+        drv.When("MessageBoxForm", Sub(f As Form) Click(f, "Yes"))
+        rc.updatedest.PerformClick()
+        drv.Done()
+        For Each f As frmResponse In Application.OpenForms.OfType(Of frmResponse).ToList()
+            f.Close()
+        Next
+        rc.Close()
+        Assert.Equal("new text", File.ReadAllText(Path.Combine(d, "dst.txt")))
     End Sub
 
 End Class
