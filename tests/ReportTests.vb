@@ -205,4 +205,22 @@ Public Class ReportTests
         Assert.Equal("new text", File.ReadAllText(Path.Combine(d, "dst.txt")))
     End Sub
 
+    <Fact>
+    Public Sub AddToFavorites_KeepsEveryOptionOfTheQuery()
+        Dim rb As ReportFormB = OpenReport("DISK INFORMATION", "PC1" & vbTab & "C:" & vbTab & "System")
+        GLobals.Refreshdir = GLobals.DefDir & "tmp"
+        File.WriteAllLines(Path.GetFullPath((GLobals.Refreshdir & "\refresh" & GLobals.ReportTaskId).Replace("\", "/")), {"DEVICE=PC1", "QTYPE=DISK INFORMATION", "OPTION FIELD1=Drive", "OPTION OP==", "OPTION FIELD2=C:", "OPTION ANDOR=1", "OPTION FIELD1=Label", "OPTION OP==", "OPTION FIELD2=System", "OPTION ANDOR=0"})
+        Dim favDir As String = Path.GetFullPath((GLobals.DefDir & "Favorites").Replace("\", "/"))
+        Dim drv As New FormsTests.Driver
+        drv.When("frmAddFavs", Sub(f As Form)
+                                   CType(f, frmAddFavs).fName.Text = "twoopts"
+                                   CType(f, frmAddFavs).bnOk.PerformClick()
+                               End Sub)
+        rb.Actions_Top.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "&Add to Favorites").PerformClick()
+        drv.Done()
+        rb.Close()
+        Dim saved() As String = File.ReadAllLines(Directory.GetFiles(favDir, "twoopts", SearchOption.AllDirectories).Single())
+        Assert.Equal({"OPTION FIELD1=Drive", "OPTION FIELD1=Label"}, saved.Where(Function(l) l.StartsWith("OPTION FIELD1=")).ToArray())
+    End Sub
+
 End Class
