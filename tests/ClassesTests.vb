@@ -69,4 +69,25 @@ Public Class ClassesTests
         ' The day taken off is GetDatefromLarge's own (accountExpires names the day after).
         Assert.Equal("6/14/2020", ADUsers2.GetDatefromLarge(li))
     End Sub
+    <Fact>
+    Public Sub LogWatch_StartedOnAnEmptyLog_ShowsTheLinesAddedLater()
+        Dim d As String = NewDir("classes_log")
+        File.WriteAllText(Path.Combine(d, "lb.log"), "")
+        Dim shown As New Concurrent.ConcurrentQueue(Of String)
+        Dim m As New MonDWLogfile
+        ' As the log windows give it: the path is split on "\" to follow the file.
+        m.Filename = d & "\lb.log"
+        AddHandler m.ShowData, Sub(s As String) shown.Enqueue(s)
+        m.RuniT()
+        File.AppendAllText(Path.Combine(d, "lb.log"), "added" & vbCrLf)
+        Dim waited As Integer = 0
+        While Array.IndexOf(shown.ToArray(), "added") < 0 And waited < 100
+            Threading.Thread.Sleep(100)
+            waited += 1
+        End While
+        m.Stopit()
+        Assert.Equal({"added"}, shown.ToArray())
+        Directory.Delete(d, True)
+    End Sub
+
 End Class
