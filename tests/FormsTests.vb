@@ -176,4 +176,44 @@ Public Class FormsTests
         Assert.Equal(0, count2)
     End Sub
 
+    ''' <summary>
+    ''' A where-clause line without a quoted value: OK shows the error, keeps the dialog open and
+    ''' releases the shared selections, so the next OK does not wait for them forever.
+    ''' </summary>
+    <Fact>
+    Public Sub UserPropsQuery_BadWhereLine_StaysOpenAndReleasesTheSelections()
+        Settings()
+        GLobals.DetailedQuery = "DOMAIN USER PROPERTIES"
+        GLobals.GlobalCollection.Clear()
+        Dim q As New frmdomuprops
+        q.Show()
+        q.ListView2.Items.Add(New ListViewItem({"CORP", "NT"}))
+        q.ListBox1.SelectedIndex = 0
+        q.TextBox2.Text = "'description' Contains Manager"
+        Try
+            Dim msgs As List(Of String) = LicTests.Messages(Sub() q.bnOk.PerformClick())
+            Assert.Single(msgs)
+            Assert.StartsWith("Error in Where Statement", msgs(0))
+            Assert.False(GLobals.GlobalInUse)
+            Assert.Equal(0, GLobals.GlobalCollection.Count)
+            Assert.NotEqual(DialogResult.OK, q.DialogResult)
+        Finally
+            GLobals.GlobalInUse = False
+            GLobals.GlobalCollection.Clear()
+            q.Dispose()
+        End Try
+    End Sub
+
+    <Fact>
+    Public Sub EntryColumns_EachOptionalColumnIsCheckedByItsOwnFlag()
+        Dim saved As String = GLobals.DWEntryColumnString
+        GLobals.DWEntryColumnString = "1101" & New String("0"c, 15)
+        Dim cs As New frmDwColSelect
+        cs.Show()
+        Dim checkedAt() As Integer = cs.CLB.CheckedIndices.Cast(Of Integer)().ToArray()
+        cs.Dispose()
+        GLobals.DWEntryColumnString = saved
+        Assert.Equal({0, 1, 3}, checkedAt)
+    End Sub
+
 End Class
