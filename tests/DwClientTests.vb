@@ -90,4 +90,19 @@ Public Class DwClientTests
             SvcTests.StopService(pid)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' An events file with an empty line before its end: the events after that line are listed too.
+    ''' </summary>
+    <Fact>
+    Public Sub EventsFileWithAnEmptyLineIsReadToItsEnd()
+        Dim file As String = Path.GetTempFileName()
+        IO.File.WriteAllLines(file, {"E1" & vbTab & "PING", "", "E2" & vbTab & "PING"})
+        Dim ev As New frmDwEvents
+        Dim read As Reflection.MethodInfo = GetType(frmDwEvents).GetMethod("n_Addevents", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Shown(Sub() read.Invoke(ev, New Object() {file}))
+        Dim last As String = ev.ListView2.Items(ev.ListView2.Items.Count - 1).Text
+        ev.Dispose()
+        Assert.Equal("E2", last)
+    End Sub
 End Class
