@@ -33,6 +33,7 @@ Public Class frmQueryUsersGroups
     Private SearchParms As GLobals.SearchParameters
     Private SelDeviceList As New Queue
     Private DoingDomains As Boolean = False
+    Private SelectionsDone As Boolean = False
     ''' <summary>
     ''' Placeholder text for the child added under each unloaded tree node.
     ''' </summary>
@@ -329,7 +330,9 @@ Public Class frmQueryUsersGroups
                     End Select
                     chilNode = Nothing
                 End If
+                chil.Dispose()
             Next
+            de.Dispose()
         Catch ex As Exception
             MsgBox("FQUG: Error " + ex.ToString)
 
@@ -743,6 +746,7 @@ Public Class frmQueryUsersGroups
 
     Private Sub GetGlobalSelectionsDev(ByVal TheRoutine As String)
         Dim glg As GlInUse
+        SelectionsDone = False
 
         ' GLobals.GlobalInUse guards GlobalCollection and SearchStuff, which other forms share.
         ' This loop pumps messages until the flag drops, showing GlInUse while it waits.
@@ -761,8 +765,7 @@ Public Class frmQueryUsersGroups
 
         End Try
 
-        ' The flag is cleared only at the end of this method. The Exit Sub paths inside the
-        ' parsing Try return with it still True.
+        ' The flag is cleared at the end of this method, or with the queue when the parse fails.
         GLobals.GlobalInUse = True
         Dim intx As Integer
         ' Both branches enqueue the same text. Entries are appended to whatever GlobalCollection
@@ -865,8 +868,11 @@ Public Class frmQueryUsersGroups
         Catch ex As Exception
 
             MsgBox("Error in Where Statement " + ex.Message)
+            GLobals.GlobalCollection.Clear()
+            GLobals.GlobalInUse = False
             Exit Sub
         End Try
+        SelectionsDone = True
         GLobals.GlobalInUse = False
 
     End Sub
@@ -884,6 +890,7 @@ Public Class frmQueryUsersGroups
         Me.Cursor = Cursors.WaitCursor
         GetGlobalSelectionsDev(GLobals.DetailedQuery)
         Me.Cursor = Cursors.Default
+        If Not SelectionsDone Then Exit Sub
         Me.DialogResult = DialogResult.OK
     End Sub
 
