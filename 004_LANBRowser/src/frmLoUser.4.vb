@@ -65,12 +65,8 @@ Partial Public Class frmLoUser
                     ' Or sets only this bit and leaves the other userFlags bits as read.
                     dadm = dadm Or ADS_UF_PASSWD_CANT_CHANGE
                 Else
-                    ' Xor clears the bit only when it is already set.
-                    If dadm And ADS_UF_PASSWD_CANT_CHANGE Then
-                        dadm = dadm Xor ADS_UF_PASSWD_CANT_CHANGE
-                    Else
-                        dadm = dadm Xor ADS_UF_PASSWD_CANT_CHANGE
-                    End If
+                    ' And Not clears the bit whether or not it is set in the value just read.
+                    dadm = dadm And Not ADS_UF_PASSWD_CANT_CHANGE
                 End If
                 userobj.Put("userFlags", dadm)
                 userobj.SetInfo()
@@ -88,7 +84,7 @@ Partial Public Class frmLoUser
                     ' userFlags change saved earlier in this method.
                     dadm = dn Or ADS_UF_DONT_EXPIRE_PASSWD
                 Else
-                    dadm = dn Xor ADS_UF_DONT_EXPIRE_PASSWD
+                    dadm = dn And Not ADS_UF_DONT_EXPIRE_PASSWD
                 End If
                 userobj.Put("userFlags", dadm)
                 userobj.SetInfo()
@@ -442,9 +438,9 @@ Partial Public Class frmLoUser
         Dim tmpcount As Integer
 
         ' Tokens are read in pairs. A double space adds an empty token that shifts the pairing,
-        ' and an odd token count such as a bare number reads past the array and throws. A repeated
-        ' unit replaces the earlier value instead of adding to it.
-        For tmpcount = 0 To workArray.Length - 1 Step 2
+        ' and a bare number at the end is ignored. A repeated unit replaces the earlier value
+        ' instead of adding to it.
+        For tmpcount = 0 To workArray.Length - 2 Step 2
             Select Case workArray(tmpcount + 1).ToUpper
                 Case "DAY", "DAYS"
                     tmpdays = (Val(workArray(tmpcount)) * 86400000)
@@ -474,8 +470,8 @@ Partial Public Class frmLoUser
         UALOCKEDOUT = cblocked.Checked
         svProfile = tbprofilepath.Text
         svLgnScript = tbloginscript.Text
-        svrbconnect = cblocalpath.Checked
-        svlocalpath = rbconnect.Checked
+        svrbconnect = rbconnect.Checked
+        svlocalpath = cblocalpath.Checked
 
         'save term serv settings here
         tsInitialProgram = ""
