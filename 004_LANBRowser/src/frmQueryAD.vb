@@ -153,7 +153,9 @@ Public Class frmQueryAD
                     End Select
                     tnod = Nothing
                 End If
+                d.Dispose()
             Next
+            BaseDir.Dispose()
         Catch e As Exception
             GLobals.ZAddtolog("GetSubFolders error " & e.Message)
         End Try
