@@ -755,6 +755,10 @@ Friend Class frmDWAddMulti
 
       ZAddtolog("DWADDM003E2:ArgumentNullException: {0}" + e.Message)
 
+    Catch e As IO.IOException
+
+      ZAddtolog(String.Format("DWADDM003E3:IOException: {0}", e.Message))
+
     Finally
       If client IsNot Nothing Then
         client.Close()
