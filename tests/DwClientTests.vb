@@ -105,4 +105,23 @@ Public Class DwClientTests
         ev.Dispose()
         Assert.Equal("E2", last)
     End Sub
+
+    <Fact>
+    Public Sub MultiAddSendsADeviceWithoutAServiceNoneOfThePreviousOne()
+        If GLobals.Systemlog Is Nothing Then GLobals.Systemlog = "/tmp/dwclient_sys.log"
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+        Dim pid As Integer = SvcTests.StartService(Path.Combine(Path.GetTempPath(), "dwcl_" & Guid.NewGuid.ToString("N")), "")
+        Try
+            ' "device/service" gives that device its service; an item without "/" gives none.
+            DWMod.DWDevices = New String() {"localhost/cron", "localhost"}
+            DWMod.DEVWatch_Default_Parms.service = "SERVICEMONITOR"
+            DWMod.DEVWatch_Default_Parms.UseDefault = True
+            Dim add As New frmDWAddMulti
+            add.Show()
+            Assert.Equal(New String() {"ADDENTRY:Ok" & vbCrLf & "ADDENTRY:Ok" & vbCrLf}, Shown(Sub() add.bnOK.PerformClick()).ToArray)
+            add.Close()
+        Finally
+            SvcTests.StopService(pid)
+        End Try
+    End Sub
 End Class
