@@ -124,4 +124,16 @@ Public Class DwClientTests
             SvcTests.StopService(pid)
         End Try
     End Sub
+
+    <Fact>
+    Public Sub AddDialogForACpuEntryShowsItsThreshold()
+        DWMod.DWDevices = New String() {"localhost"}
+        DWMod.DEVWatch_Default_Parms.service = "CPU UTILIZATION"
+        DWMod.DEVWatch_Default_Parms.UseDefault = True
+        Dim add As New frmDWAdd
+        add.Show()
+        Assert.True(add.tbthresh.Visible)
+        Assert.Equal("80", add.tbthresh.Text)
+        add.Close()
+    End Sub
 End Class
