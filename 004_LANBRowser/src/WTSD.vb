@@ -379,7 +379,7 @@ Public Class WTSD
         Dim t(3) As Integer
         Try
             q = CInt(WTSQueryUserConfigIO(Servname, Uname, ClassName, buff, L))
-            System.Runtime.InteropServices.Marshal.Copy(buff, t, 0, L)
+            System.Runtime.InteropServices.Marshal.Copy(buff, t, 0, Math.Min(L \ 4, t.Length))
             WTSFreeMemory(buff)
             Return t(0)
         Catch ex As Exception
@@ -395,11 +395,10 @@ Public Class WTSD
         Dim s As String
         ' A failed query makes the function return False.
         If WTSQueryUserConfig(Servname, Uname, ClassName, buff, L) Then
-            s = Marshal.PtrToStringAuto(buff)
+            Dim v As Integer = Marshal.ReadInt32(buff)
             WTSFreeMemory(buff)
-            ' String to Boolean conversion accepts "True", "False" or numeric text. Anything else
-            ' throws InvalidCastException to the caller.
-            Return CType(s, Boolean)
+            ' The setting comes back as a DWORD, so any non-zero value reads as True.
+            Return v <> 0
         Else
 
         End If
@@ -450,8 +449,10 @@ Public Class WTSD
 
         ' Reserved must be 0 and Version must be 1 for this API.
         If WTSEnumerateSessions(hserver, 0, 1, ppSessions, sessioncount) = 0 Then
+            Dim errCode As Integer = Marshal.GetLastWin32Error()
+            WTSCloseServer(hserver)
             Throw New Exception(String.Format("EnumerateWTSSessions error. Error Code: {0}.", _
-                Marshal.GetLastWin32Error()))
+                errCode))
         End If
         If sessioncount > 0 Then
             ReDim si(sessioncount - 1)
@@ -541,9 +542,11 @@ Public Class WTSD
             hServer, sessid, j, buffptr, len) = 0 _
             Then
                 ' A failure on any single class ends the loop, and no showdata event is raised.
+                Dim errCode As Integer = Marshal.GetLastWin32Error()
+                WTSCloseServer(hServer)
                 Throw New Exception(String.Format _
                 ("WTSQuerySessionInfo error. Error Code: {0}.", _
-                Marshal.GetLastWin32Error()))
+                errCode))
             End If
             ' When nothing comes back, itemvalue(i) stays Nothing. The buffer is still freed on
             ' every pass.
@@ -564,7 +567,7 @@ Public Class WTSD
     Private Shared Function WTSSetUserConfig( _
     ByVal pServerName As String, ByVal pUserName As  _
     String, ByVal WTSConfigClass As Integer, ByVal _
-    pBuffer As String, ByRef pBytes As Integer) As Boolean
+    pBuffer As String, ByVal pBytes As Integer) As Boolean
     End Function
 
     Private Declare Auto Function WTSSetUserConfigInt Lib "wtsapi32.dll" Alias "WTSSetUserConfigA" ( _
@@ -579,7 +582,7 @@ Public Class WTSD
     Private Declare Function WTSSetUserConfigInt2 Lib "wtsapi32.dll" _
     Alias "WTSSetUserConfigA" (ByVal pServerName As String, _
     ByVal pUserName As String, ByVal WTSConfigClass As _
-    Integer, ByRef pBuffer As IntPtr, ByRef pBytes As  _
+    Integer, ByRef pBuffer As IntPtr, ByVal pBytes As  _
     Integer) As Integer
 
     ''' <summary>
@@ -588,7 +591,7 @@ Public Class WTSD
     Private Declare Function WTSSetUserConfigInt3 Lib "wtsapi32.dll" _
     Alias "WTSSetUserConfigA" (ByVal pServerName As String, _
     ByVal pUserName As String, ByVal WTSConfigClass As _
-    Integer, ByRef pBuffer As Integer, ByRef pBytes As  _
+    Integer, ByRef pBuffer As Integer, ByVal pBytes As  _
     Integer) As Integer
 
     ''' <summary>
