@@ -16,7 +16,7 @@ Partial Public Class ReportFormB
         atoolName = CStr(Sender.text)
         Try
             ToolName = GetToolToRun(atoolName)
-            If ToolName.Length > 0 Then
+            If ToolName IsNot Nothing AndAlso ToolName.Length > 0 Then
                 For Each AItem As Integer In ListView1.SelectedIndices()
 
                     Dim TN As String
@@ -152,7 +152,7 @@ Partial Public Class ReportFormB
                 For i = 0 To arr.Length - 1
                     Dim CL As String
                     item = InStr(arr(i).ToUpper, "=")
-                    CL = Mid(arr(i), 1, item - 1)
+                    CL = Mid(arr(i), 1, Math.Max(item - 1, 0))
                     Select Case CL.ToUpper
                         Case "NAME"
                             name = Mid(arr(i), item + 1, arr(i).Length)
