@@ -431,11 +431,10 @@ Partial Public Class ReportFormB
                 ToolCMD = String.Empty
                 ToolNM = String.Empty
                 For i = 0 To s.Length - 1
-                    ' A field with no "=" (a blank line included) gives Pos 0, and Mid then throws
-                    ' on the length of -1. That ends the whole load at the catch; tools added from
-                    ' earlier lines stay in the menu.
+                    ' A field with no "=" (a blank line included) gives Pos 0 and an empty key, so
+                    ' it is skipped.
                     Pos = InStr(s(i).ToUpper, "=")
-                    vartmp = Mid(s(i), 1, Pos - 1)
+                    vartmp = Mid(s(i), 1, Math.Max(Pos - 1, 0))
                     Select Case vartmp.ToUpper
                         Case "NAME"
                             ' Only the first "=" splits the field, so a value may itself contain
@@ -459,9 +458,10 @@ Partial Public Class ReportFormB
                     AddToolIII = True
                 End If
 
-                If AddToolIII = True Then
+                If AddToolIII = True And ReadL.Trim.Length > 0 Then
                     ' Every tool item shares the RunMyTools handler. A line without NAME still
-                    ' adds an item, with empty text, when its scope allows it.
+                    ' adds an item, with empty text, when its scope allows it. A blank line
+                    ' adds none.
                     mytools_main.MenuItems.Add(ToolNM, AddressOf RunMyTools)
                 End If
 
