@@ -117,7 +117,7 @@ Public Class CompSysInfo
             Else
                 myadpath = "LDAP://" & Device
             End If
-            Dim search As New DirectorySearcher(myadpath)
+            Using search As New DirectorySearcher(myadpath)
             ' A nonzero PageSize makes the search paged, so results beyond the server's size limit
             ' are still returned.
             search.PageSize = 1000
@@ -125,14 +125,14 @@ Public Class CompSysInfo
             ' to computer accounts.
             search.Filter = "(&(objectCategory=computer)(objectClass=user))"
             search.SearchRoot.Path = myadpath
-            Dim myresults As SearchResultCollection = search.FindAll
+            Using myresults As SearchResultCollection = search.FindAll
             Dim tmpStr As String
             Dim strcn As String
             Dim ip As String
             If Not myresults Is Nothing Then
 
                 For Each result As DirectoryServices.SearchResult In myresults
-                    Dim MYTARGET As New System.DirectoryServices.DirectoryEntry(result.Path)
+                    Using MYTARGET As New System.DirectoryServices.DirectoryEntry(result.Path)
                     ' DirectoryEntry.Name has the form "CN=host". Mid is 1-based, so starting at 4
                     ' drops the three-character prefix, e.g. "CN=PC01" becomes "PC01".
                     strcn = Mid(MYTARGET.Name, 4, MYTARGET.Name.Length)
@@ -148,8 +148,11 @@ Public Class CompSysInfo
                     ' showpw is True only on this directory-driven route.
                     GetCompInfo(strcn, Device, True, MyTasknumber, MYTARGET.Path)
                     AddTaskinfo(MyTasknumber, "completed " & strcn)
+                    End Using
                 Next
             End If
+            End Using
+            End Using
         Catch ex As Exception
         End Try
     End Sub
@@ -181,9 +184,9 @@ Public Class CompSysInfo
                 RaiseEvent ShowCompData(Device, location, "ERROR:Unable to communicate with WMI", "", "", "", "", "", "", "", "", showpw, MyTasknumber)
                 Exit Sub
             End If
-            Dim numberofcpus As Integer
-            ' The string result is converted implicitly to Integer. A non-numeric value such as
-            ' "N/A" throws, and the outer Catch then ends the call without raising ShowCompData.
+            Dim numberofcpus As String
+            ' The string result is kept as returned, so a non-numeric value such as "N/A" is
+            ' shown as is in the processor-count column.
             numberofcpus = GetWMIData(Device, "Win32_ComputerSystem", "NumberOfProcessors")
             Dim tmpdrsiz As String
             Dim Drivesinfo() As String
@@ -248,7 +251,11 @@ Public Class CompSysInfo
             myadpath = Device
             If InStr(myadpath.ToUpper, "LDAP://") = 0 Then myadpath = "LDAP://" & myadpath
             de = New DirectoryEntry(myadpath)
-            maxPwdAge = de.Invoke("Get", New Object() {"pwdLastSet"})
+            Try
+                maxPwdAge = de.Invoke("Get", New Object() {"pwdLastSet"})
+            Finally
+                de.Dispose()
+            End Try
             Dim mya As Double
             ' pwdLastSet arrives as two 32-bit halves; high * 2^32 + low rebuilds the 64-bit count
             ' of 100-nanosecond intervals since 1601 UTC, e.g. HighPart 1 and LowPart 5 give
@@ -331,9 +338,9 @@ Public Class CompSysInfo
         End Try
 
         Try
-            Dim mc As New ManagementClass(ClassName)
+            Using mc As New ManagementClass(ClassName)
             mc.Scope = mscope
-            Dim moc As ManagementObjectCollection = mc.GetInstances
+            Using moc As ManagementObjectCollection = mc.GetInstances
             Dim mo As ManagementObject
 
             For Each mo In moc
@@ -349,8 +356,11 @@ Public Class CompSysInfo
                         End If
                     End If
                 Next
+                mo.Dispose()
             Next
             Return CompareString
+            End Using
+            End Using
         Catch ex As Exception
             Return "N/A"
         End Try
@@ -408,9 +418,9 @@ Public Class CompSysInfo
         End Try
 
         Try
-            Dim mc As New ManagementClass(ClassName)
+            Using mc As New ManagementClass(ClassName)
             mc.Scope = mscope
-            Dim moc As ManagementObjectCollection = mc.GetInstances
+            Using moc As ManagementObjectCollection = mc.GetInstances
             Dim mo As ManagementObject
 
             For Each mo In moc
@@ -426,8 +436,11 @@ Public Class CompSysInfo
                         End If
                     End If
                 Next
+                mo.Dispose()
             Next
             Return CompareString
+            End Using
+            End Using
         Catch ex As Exception
             Return "N/A"
         End Try
@@ -447,6 +460,7 @@ Public Class CompSysInfo
         End Try
         Dim ushrtval As UInt16
         Try
+            ushrtval = DirectCast(Theval, UInt16)
             Return ushrtval.ToString
         Catch ex As Exception
         End Try
@@ -481,7 +495,7 @@ Public Class CompSysInfo
             End If
             Dim strName As String
             Dim strPass As String
-            Dim connOptions As ConnectionOptions
+            Dim connOptions As New ConnectionOptions
             If WMIGlobals.UseAuthentication Then
                 Try
                     strName = WMIGlobals.UserName
@@ -502,6 +516,7 @@ Public Class CompSysInfo
 
             Dim IsWinAcc As Boolean = False
             Dim ws As New ManagementScope("//" & Dev & "/root/cimv2")
+            If WMIGlobals.UseAuthentication AndAlso Not (GLobals.MyMachineName = Dev) Then ws.Options = connOptions
             If ClassName.ToUpper = "WIN32_ACCOUNT" Then IsWinAcc = True
             Dim qstr As String = "SELECT * FROM " & ClassName
             Dim oq As New System.Management.SelectQuery(qstr)
@@ -534,9 +549,9 @@ Public Class CompSysInfo
                     End Try
                     objd = VarType(pval(ct))
                     Dim mytype As VariantType
-                    mytype = VarType(acquiredItem(PropList(ct)))
+                    mytype = VarType(pval(ct))
 
-                    Dim sder As String
+                    Dim sder As String = Nothing
                     ' VarType reports unsigned integers as UserDefinedType (36), so this branch
                     ' tries each unsigned width. A boxed value unboxes only to its exact type, so
                     ' at most one cast succeeds, and "UDT Type" is shown when none does.
