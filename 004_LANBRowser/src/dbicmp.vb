@@ -102,7 +102,8 @@ Friend Class DBICMP
         Dim Data As String
     End Structure
     ''' <summary>
-    ''' Shared across all calls on the instance. Once set, it stops every trace loop.
+    ''' Shared across all calls on the instance. Once set, it stops the running trace loop; each
+    ''' trace clears it when it starts.
     ''' </summary>
     Private CancelIT As Boolean = False
     Private bret As Boolean
@@ -259,11 +260,12 @@ Friend Class DBICMP
         If Addr Is Nothing OrElse Addr.Length = 0 Then
             RaiseEvent TraceRoute("No Host found")
         Else
+            CancelIT = False
             ' MAXWAIT is both the hop limit (30 TTLs) and the per-hop timeout (3000 ms).
             For Zi = 1 To MAXWAIT
                 ' Cancellation is checked only between hops, so an echo already in flight runs to
-                ' its timeout first. CancelIT is never set back to False here, so after CancelTR
-                ' every later trace on this instance stops before its first hop.
+                ' its timeout first. CancelIT is set back to False when a trace starts, so CancelTR
+                ' stops only the trace that is running.
                 If CancelIT Then
                     RaiseEvent TraceRoute("Cancelled")
                     Exit For
@@ -295,6 +297,7 @@ Friend Class DBICMP
             End If
             curTtl = 0
             Addr = DevName
+            CancelIT = False
             For Zi = 1 To MAXWAIT
                 If CancelIT Then
                     RaiseEvent TraceRoute("Cancelled")
@@ -377,9 +380,6 @@ Friend Class DBICMP
             ' stays False so a trace keeps going.
             If ECHO.Status <> 0 Then ' error obtained but we got reply from network
                 Done = False
-                ' odata is local, so the increment changes only the TTL shown in the text. The
-                ' shown value is one more than the TTL sent.
-                odata.Ttl = odata.Ttl + 1
                 result = "Reply from " & ereson & " time:" & ECHO.RoundTripTime.ToString & "ms TTL:" & odata.Ttl.ToString
             Else
                 Dim s As String = "Reply from " & ereson & " ttl:" & ECHO.Options.Ttl & " time: " & _
@@ -475,6 +475,7 @@ Friend Class DBICMP
                 ' This spins hard, alternatively we could use 
                 ' a blocking call end resolve.
             End While
+            state.finished.WaitOne()
             ' If the callback failed, host is still Nothing. The exception is then logged and the
             ' function returns Nothing.
             address = state.host.AddressList(0).ToString()
@@ -495,10 +496,12 @@ Friend Class DBICMP
         Catch ex As Exception
             ZAddtolog("DNSCallback:" & ex.Message)
         End Try
+        CType(ar.AsyncState, RequestState).finished.Set()
     End Sub
 
     Private Class RequestState
         Public host As IPHostEntry
+        Public finished As New System.Threading.ManualResetEvent(False)
         Public Sub New()
             host = Nothing
         End Sub
