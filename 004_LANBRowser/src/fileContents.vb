@@ -223,12 +223,13 @@ Friend Class FileContents
         ' Search strings are separated by CR only, so any LF stays part of the following entry.
         Dim ddd() As String = searchbuff.Split(vbCr(0))
 
-        ' The reader is opened outside the Try. A file that cannot be opened therefore ends the
-        ' whole SearchDrive call through its FError handler.
-        reader = New System.IO.StreamReader(fname)
+        ' The reader is opened inside the Try. A file that cannot be opened is reported through
+        ' Finfo and the search moves on to the next file.
+        reader = Nothing
         lnooked = False
 
         Try
+            reader = New System.IO.StreamReader(fname)
             tmpstring = reader.ReadLine
             While tmpstring IsNot Nothing
                 For i = 0 To ddd.Length - 1
@@ -253,7 +254,7 @@ Friend Class FileContents
 
             reader.Close()
         Catch ex As Exception
-            reader.Close()
+            If reader IsNot Nothing Then reader.Close()
             ' Errors while reading are reported through Finfo, and the search moves on to the next
             ' file.
             RaiseEvent Finfo(serv, filename, ex.Message, CInt(TaskNum))
