@@ -93,6 +93,7 @@ Partial Public Class frmDomUser
                 ' DomainRootDSE keeps whatever value it had before.
                 domainTree = New DirectoryEntry("LDAP://rootDSE")
                 str = domainTree.Properties("RootDomainNamingContext").Value
+                domainTree.Dispose()
                 str = str.ToUpper.Replace("DC=", ".")
                 str = str.Replace(",", "")
                 DomainRootDSE = "@" & Mid(str, 2, str.Length)
@@ -401,6 +402,7 @@ Partial Public Class frmDomUser
                 Dim domentry3 As DirectoryEntry
                 Dim pwdlastset As ActiveDs.LargeInteger
                 domentry3 = New DirectoryEntry("LDAP://" & TheDomName)
+                domentry3.Dispose()
 
                 pwdlastset = DirectEntry.Invoke("Get", New Object() {"pwdLastSet"})
                 ' pwdLastSet is a 64-bit value split into two 32-bit halves. The sum is zero only
@@ -663,7 +665,8 @@ Partial Public Class frmDomUser
             Try
                 Dim dtlastlogin As DateTime
 
-                dtlastlogin = DirectEntry.Properties("lastLogon").Value
+                Dim lastlogonint As ActiveDs.LargeInteger = DirectEntry.Properties("lastLogon").Value
+                dtlastlogin = DateTime.FromFileTime(CLng(lastlogonint.HighPart) * 4294967296L + (lastlogonint.LowPart And &HFFFFFFFFL))
                 lbLastLogin.Text = dtlastlogin
             Catch ex As Exception
                 lbLastLogin.Text = emptystring
@@ -1025,6 +1028,8 @@ Partial Public Class frmDomUser
 
             MsgBox("Unable to get properties of " & DomUserMod.DomUserToModify)
 
+        Finally
+            If DirectEntry IsNot Nothing Then DirectEntry.Dispose()
         End Try
 
     End Sub
