@@ -223,4 +223,26 @@ Public Class ReportTests
         Assert.Equal({"OPTION FIELD1=Drive", "OPTION FIELD1=Label"}, saved.Where(Function(l) l.StartsWith("OPTION FIELD1=")).ToArray())
     End Sub
 
+    ''' <summary>
+    ''' A blank line in MyTools.ini: the tools after it are still listed and found, with no error.
+    ''' </summary>
+    <Fact>
+    Public Sub MyTools_ABlankLineLeavesTheToolsAfterIt()
+        Dim rb As ReportFormB = OpenReport("EVENTLOG", Record("PC1", "Application", "a"))
+        Dim ini As String = GLobals.DefDir & "MyTools.ini"
+        File.WriteAllText(ini, "NAME=One" & vbTab & "CMD=a" & vbCrLf & vbCrLf & "NAME=Two" & vbTab & "CMD=b" & vbCrLf)
+        Try
+            Dim cmd As String = Nothing
+            Assert.Empty(LicTests.Messages(Sub()
+                                               rb.GetToolsList()
+                                               cmd = rb.GetToolToRun("Two")
+                                           End Sub))
+            Assert.Equal({"&Manage my tools", "One", "Two"}, rb.mytools_main.MenuItems.Cast(Of MenuItem).Select(Function(m) m.Text).ToArray())
+            Assert.Equal("b", cmd)
+        Finally
+            File.Delete(ini)
+            rb.Close()
+        End Try
+    End Sub
+
 End Class
