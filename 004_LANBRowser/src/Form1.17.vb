@@ -301,10 +301,9 @@ Partial Public Class Form1
                 For x = 0 To tokens.Length - 1
                     t = InStr(tokens(x).ToUpper, "=")
 
-                    ' A token with no "=" gives t = 0, and Mid with a length of -1 throws, so the
-                    ' read ends in the catch below. An empty line splits into one empty token and
-                    ' does the same.
-                    s = Mid(tokens(x), 1, t - 1)
+                    ' A token with no "=" gives t = 0 and an empty key, so it is skipped. An empty
+                    ' line splits into one empty token and does the same.
+                    s = Mid(tokens(x), 1, Math.Max(t - 1, 0))
                     Select Case s.ToUpper
                         Case "NAME"
                             ' The length only has to reach the end of the token, since Mid stops
@@ -378,7 +377,7 @@ Partial Public Class Form1
                 For x = 0 To tokens.Length - 1
                     t = InStr(tokens(x).ToUpper, "=")
 
-                    s = Mid(tokens(x), 1, t - 1)
+                    s = Mid(tokens(x), 1, Math.Max(t - 1, 0))
 
                     Select Case s.ToUpper
                         Case "NAME"
@@ -410,7 +409,7 @@ Partial Public Class Form1
                     End If
 
                 End If
-                If bok Then
+                If bok And line.Trim.Length > 0 Then
                     ' The menu text is the tool name, and RunMyTools looks the tool up by that
                     ' text. So two tools with the same NAME both run the first one's CMD.
                     tpopup_Srv.MenuItems.Add(name, New EventHandler(AddressOf Me.RunMyTools))
@@ -468,7 +467,7 @@ Partial Public Class Form1
                 For x = 0 To tokens.Length - 1
                     t = InStr(tokens(x).ToUpper, "=")
 
-                    s = Mid(tokens(x), 1, t - 1)
+                    s = Mid(tokens(x), 1, Math.Max(t - 1, 0))
 
                     Select Case s.ToUpper
                         Case "NAME"
@@ -498,7 +497,7 @@ Partial Public Class Form1
                     End If
 
                 End If
-                If bok Then
+                If bok And line.Trim.Length > 0 Then
 
                     ' Same lookup by menu text as in GetToolsList2, so tool names should be
                     ' unique.
@@ -529,7 +528,7 @@ Partial Public Class Form1
         Try
             CmdToRun = GetToolToRun(tName)
 
-            If CmdToRun.Length = 0 Then Exit Sub
+            If CmdToRun Is Nothing OrElse CmdToRun.Length = 0 Then Exit Sub
             For Each indx In Me.ListView1.SelectedIndices
                 ' $DEVICE and $IPADDRESS match in any case; the rest of the command line reaches
                 ' Process.Start as typed. Column 4 is read as the IP address.
