@@ -49,7 +49,7 @@ Public Class frmMyTools
                 For it = 0 To c.Length - 1
                     ' Splitting at the first "=" keeps any later "=" inside the value.
                     Dim kk As Integer = InStr(c(it).ToUpper, "=")
-                    Dim ttt As String = Mid(c(it), 1, kk - 1)
+                    Dim ttt As String = Mid(c(it), 1, Math.Max(kk - 1, 0))
                     Select Case ttt.ToUpper
 
                         Case "NAME"
@@ -73,7 +73,7 @@ Public Class frmMyTools
                 ' UpdateFileFromList.
                 Dim foo() As String = New String() {name, lpprog, t}
                 Dim lv As ListViewItem = New ListViewItem(foo)
-                ListView1.Items.Add(lv)
+                If z.Trim.Length > 0 Then ListView1.Items.Add(lv)
                 z = ts.ReadLine()
             End While
             ts.Close()
