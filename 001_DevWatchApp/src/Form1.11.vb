@@ -225,10 +225,9 @@ Partial Public Class Form1
                 tCmd = String.Empty
                 tToolName = String.Empty
                 For idx = 0 To itemdata.Length - 1
-                    ' A field with no '=' gives zidx = 0, so Mid gets a length of -1 and throws.
-                    ' The catch reports it, and no further tools from the file are added.
+                    ' A field with no '=' gives zidx = 0 and an empty key, so it is skipped.
                     zidx = InStr(itemdata(idx).ToUpper, "=") ' make sure its uppercase
-                    tDv = Mid(itemdata(idx), 1, zidx - 1) 'before finding device name
+                    tDv = Mid(itemdata(idx), 1, Math.Max(zidx - 1, 0)) 'before finding device name
                     Select Case tDv.ToUpper
                         Case "NAME"
                             tToolName = Mid(itemdata(idx), zidx + 1, itemdata(idx).Length)
@@ -253,7 +252,7 @@ Partial Public Class Form1
                         End If
                     End If
                 End If
-                If runOk Then
+                If runOk And y.Trim.Length > 0 Then
                     'add menu
                     MyTools.MenuItems.Add(tToolName, New System.EventHandler(AddressOf RunMyTools))
                 End If
@@ -296,10 +295,9 @@ Partial Public Class Form1
                 tCmd = String.Empty
                 tToolName = String.Empty
                 For idx = 0 To itemdata.Length - 1
-                    ' Same field parsing as GetToolsList. A field without '=' makes Mid throw,
-                    ' which ends the search in the catch.
+                    ' Same field parsing as GetToolsList.
                     zidx = InStr(itemdata(idx).ToUpper, "=") ' make sure its uppercase
-                    tDv = Mid(itemdata(idx), 1, zidx - 1) 'before finding device name
+                    tDv = Mid(itemdata(idx), 1, Math.Max(zidx - 1, 0)) 'before finding device name
                     Select Case tDv.ToUpper
                         Case "NAME"
                             tToolName = Mid(itemdata(idx), zidx + 1, itemdata(idx).Length)
@@ -350,7 +348,7 @@ Partial Public Class Form1
         Try
             ' now search for tool string
             tTool = GetToolToRun(ToolName)
-            If Not tTool.Length > 0 Then Exit Sub
+            If tTool Is Nothing OrElse Not tTool.Length > 0 Then Exit Sub
 
             'tool found (tTool) string
             For Each idx In ListView1.SelectedIndices
