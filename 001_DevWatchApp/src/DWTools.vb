@@ -46,9 +46,9 @@ Public Class frmMyTools
                 For a = 0 To chkcols.Length - 1
                     '*** parse the column data
                     sectionbreak = InStr(chkcols(a).ToUpper, "=")
-                    ' A column without "=" gives a length of -1 here, so Mid raises; the Catch
-                    ' reports it and no further lines are loaded. A blank line fails the same way.
-                    strSectionName = Mid(chkcols(a), 1, sectionbreak - 1)
+                    ' A column without "=" gives an empty key here, so it is skipped; a blank
+                    ' line adds no row.
+                    strSectionName = Mid(chkcols(a), 1, Math.Max(sectionbreak - 1, 0))
                     Select Case strSectionName.ToUpper
                         Case "NAME"
                             ' Everything after the first "=" is kept, so a command may itself
@@ -64,7 +64,7 @@ Public Class frmMyTools
                 ' *** String information for the subitems 
                 row = item
                 MyTool = New ListViewItem(row)
-                ListView1.Items.Add(MyTool)
+                If MyLine.Trim.Length > 0 Then ListView1.Items.Add(MyTool)
                 ' ** Add to listview ***
                 MyLine = MyReader.ReadLine
             Loop
