@@ -93,9 +93,7 @@ Partial Public Class frmDWAlarms
             Dim cnt As Int32 = 0
             Dim aline1 As String = sr.ReadLine
 
-            ' In VB an empty string equals Nothing, so reading stops at the first blank line as
-            ' well as at end of file.
-            Do Until aline1 = Nothing
+            Do Until aline1 Is Nothing
                 spt = aline1.Split(CChar(vbTab))
                 ' Fields from index 10 onward are joined with no separator into index 11. For
                 ' example, 13 fields a..m become 12 entries, with spt(10)="k" and spt(11)="klm".
