@@ -165,6 +165,7 @@ Public Class frmDetailedQuery
                     GetFromList("SERVER")
                     GetFromList("Workstation")
                     GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "Workstations"
                     GetFromList("WORKSTATION")
                 Case "Primary Domain Controllers"
@@ -588,6 +589,7 @@ FinishOff:
                     GetFromList("Server")
                     GetFromList("WorkStation")
                     GetFromList("NON WIndows")
+                    GetFromList("Windows")
                 Case "Workstations"
                     GetFromList("Workstation")
                 Case "Domain Controllers"
