@@ -600,6 +600,7 @@ Public Class frmDetailedQuery2
                     GetFromList("Server")
                     GetFromList("WorkStation")
                     GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "All NT Type Devices"
                     GetFromList("DC")
                     GetFromList("PDC")
@@ -788,6 +789,7 @@ Public Class frmDetailedQuery2
 
 
         Dim SearchParms As SearchParameters = GetSearchParms2()
+        If SearchParms.OtherParameters Is Nothing Then Exit Sub
 
         If ListView2.Items.Count = 0 Then
             Exit Sub
