@@ -956,6 +956,7 @@ x:
         ' GetSearchParms2 runs before the empty-list check, so a malformed where clause shows its
         ' message even when nothing is saved.
         Dim sp As GLobals.SearchParameters = GetSearchParms2()
+        If sp.OtherParameters Is Nothing Then Return
         Dim strarr() As String
 
         If ListView2.Items.Count = 0 Then
