@@ -642,4 +642,36 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    <Fact>
+    Public Sub DetailedQuery_WhereLineWithoutValueKeepsTheDialogAndFreesTheTargets()
+        LANBmain.MainForm = NewForm()
+        GLobals.DetailedQuery = "Services"
+        GLobals.GlobalInUse = False
+        GLobals.GlobalCollection.Clear()
+        Dim q As New frmDetailedQuery
+        q.Show()
+        q.ListView2.Items.Add("PC1")
+        q.TextBox2.Text = "'Name' Equals"
+        Assert.Equal({"Error in Where Statement "}, LicTests.Messages(Sub() q.bnOk.PerformClick()))
+        Assert.False(GLobals.GlobalInUse)
+        Assert.Empty(GLobals.GlobalCollection)
+        Assert.Equal(DialogResult.None, q.DialogResult)
+        q.Close()
+    End Sub
+
+    <Fact>
+    Public Sub EventLogQuery_WhereLineWithoutValueShowsTheErrorAndStaysOpen()
+        LANBmain.MainForm = NewForm()
+        GLobals.DetailedQuery = "Eventlog"
+        Dim q As New frmDetailedQuery3
+        q.Show()
+        q.ddbevlog.SetItemChecked(2, True)
+        q.cbwarning.Checked = True
+        q.ListView2.Items.Add("PC1")
+        q.TextBox2.Text = "'Source' Equals"
+        Assert.Equal({"Error in Where Statement "}, LicTests.Messages(Sub() q.bnOk.PerformClick()))
+        Assert.Equal(DialogResult.None, q.DialogResult)
+        q.Close()
+    End Sub
+
 End Class
