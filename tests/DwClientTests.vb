@@ -136,4 +136,44 @@ Public Class DwClientTests
         Assert.Equal("80", add.tbthresh.Text)
         add.Close()
     End Sub
+
+    <Fact>
+    Public Sub ReplyWhoseLastRecordHasNoSeparatorIsRaisedOnce()
+        ' A reply read in one go whose last record has no ESC after it: each client must raise
+        ' that record once and return.
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 13000)
+        l.Start()
+        Dim serve As New Thread(Sub()
+                                    Try
+                                        For Each r As String In New String() {"SENDALARMS: /tmp/a.txt", "SENDEVENTS: /tmp/e.txt"}
+                                            Using c As Net.Sockets.TcpClient = l.AcceptTcpClient()
+                                                Dim buf(255) As Byte
+                                                c.GetStream().Read(buf, 0, buf.Length)
+                                                c.GetStream().Write(Text.Encoding.ASCII.GetBytes(r), 0, r.Length)
+                                                ' Open until the client closes.
+                                                c.GetStream().ReadTimeout = 10000
+                                                c.GetStream().Read(buf, 0, buf.Length)
+                                            End Using
+                                        Next
+                                    Catch ex As Exception
+                                        ' The listener was stopped.
+                                    End Try
+                                End Sub)
+        serve.IsBackground = True
+        serve.Start()
+        Try
+            GLobals.DWAlarmForm = New Form
+            GLobals.DWEventForm = New Form
+            Dim got As New List(Of String)
+            Dim a As New TCPClA
+            AddHandler a.AddAlarms, Sub(s) If got.Count < 3 Then got.Add(s) Else Throw New Exception("raised again")
+            a.SendTCP("SENDALARMS:")
+            Dim e As New TCPCli
+            AddHandler e.Addevents, Sub(s) If got.Count < 3 Then got.Add(s) Else Throw New Exception("raised again")
+            e.SendTCP("SENDEVENTS:")
+            Assert.Equal(New String() {"/tmp/a.txt", "/tmp/e.txt"}, got.ToArray)
+        Finally
+            l.Stop()
+        End Try
+    End Sub
 End Class
