@@ -639,6 +639,10 @@ Public Class FileQuery2
                     GetFromList("BDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
+                    GetFromList("PrimaryDC")
+                    GetFromList("BackupDC")
+                    GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "Workstations"
                     GetFromList("Workstation")
                 Case "Domain Controllers"
