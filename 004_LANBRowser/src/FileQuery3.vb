@@ -572,6 +572,10 @@ Public Class FileQuery3
                     ' same rows.
                     GetFromList("Server")
                     GetFromList("WorkStation")
+                    GetFromList("PrimaryDC")
+                    GetFromList("BackupDC")
+                    GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "Workstations"
                     GetFromList("Workstation")
                 Case "Domain Controllers"
