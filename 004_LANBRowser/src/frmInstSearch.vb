@@ -579,6 +579,7 @@ Partial Public Class frmInstSearch
                     GetFromList("Server")
                     GetFromList("WorkStation")
                     GetFromList("Non WIndows")
+                    GetFromList("Windows")
                 Case "Workstations"
                     GetFromList("Workstation")
                 Case "Domain Controllers"
@@ -601,8 +602,10 @@ Partial Public Class frmInstSearch
                     GetFromList("BackupDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
-                Case "Non Windows Devices"
+                Case "Non Windows Devices", "NON NT based Windows Devices"
                     GetFromList("NON WINDOWS")
+                Case "Windows"
+                    GetFromList("Windows")
                 Case "Servers"
                     GetFromList("Server")
             End Select
