@@ -669,6 +669,16 @@ Public Class frmRegSearch
 
         Else
             Select Case ddbDevices.Text
+                Case "All"
+                    GetFromList("DC")
+                    GetFromList("PDC")
+                    GetFromList("BDC")
+                    GetFromList("PrimaryDC")
+                    GetFromList("BackupDC")
+                    GetFromList("Server")
+                    GetFromList("WorkStation")
+                    GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "All NT Type Devices"
                     GetFromList("DC")
                     GetFromList("PDC")
@@ -697,8 +707,10 @@ Public Class frmRegSearch
                     GetFromList("BackupDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
-                Case "Non Windows Devices"
+                Case "Non Windows Devices", "NON NT based Windows Devices"
                     GetFromList("NON WINDOWS")
+                Case "Windows"
+                    GetFromList("Windows")
                 Case "Servers"
                     GetFromList("Server")
             End Select
