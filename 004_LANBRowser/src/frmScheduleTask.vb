@@ -579,6 +579,16 @@ Public Class frmScheduleTask
             End Select
         Else
             Select Case ddbDevices.Text
+                Case "All"
+                    GetFromList("DC")
+                    GetFromList("PDC")
+                    GetFromList("BDC")
+                    GetFromList("PrimaryDC")
+                    GetFromList("BackupDC")
+                    GetFromList("Server")
+                    GetFromList("WorkStation")
+                    GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
                 Case "All NT Type Devices"
                     GetFromList("DC")
                     GetFromList("PDC")
@@ -607,8 +617,10 @@ Public Class frmScheduleTask
                     GetFromList("BackupDC")
                     GetFromList("Server")
                     GetFromList("WorkStation")
-                Case "Non Windows Devices"
+                Case "Non Windows Devices", "NON NT based Windows Devices"
                     GetFromList("NON WINDOWS")
+                Case "Windows"
+                    GetFromList("Windows")
                 Case "Servers"
                     GetFromList("Server")
             End Select
