@@ -488,6 +488,7 @@ Public Class frmShutdownRestart
                     GetFromList("Server")
                     GetFromList("WorkStation")
                     GetFromList("Windows")
+                    GetFromList("NON WINDOWS")
 
                 Case Is = "All NT Type Devices"
                     GetFromList("DC")
@@ -498,8 +499,11 @@ Public Class frmShutdownRestart
                     GetFromList("Server")
                     GetFromList("WorkStation")
 
-                Case Is = "Non Windows Devices"
+                Case Is = "Non Windows Devices", "NON NT based Windows Devices"
                     GetFromList("NON WINDOWS")
+
+                Case Is = "Windows"
+                    GetFromList("Windows")
 
                 Case Is = "Servers"
                     GetFromList("Server")
