@@ -403,4 +403,18 @@ Public Class StartTests
         f.Close()
     End Sub
 
+    <Fact>
+    Public Sub InsertDevice_KeepsTheDevicesAfterABlankLineOfTheIncludeList()
+        Dim f As Form1 = MainWindow()
+        Dim inc As String = GLobals.DefDir & "Incdev.ini"
+        File.WriteAllLines(inc, {String.Join(vbTab, PC1) & vbTab & "No" & vbTab & "YES", "", String.Join(vbTab, PC2) & vbTab & "No" & vbTab & "YES"})
+        Assert.Empty(LicTests.Messages(Sub() f.InsertDevice_tools.PerformClick()))
+        Dim ins As fInsertDev = Application.OpenForms.OfType(Of fInsertDev)().Single()
+        Assert.Contains("PC2", ins.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+        ins.Close()
+        f.Close()
+        ' Closing writes the list back, so a device the load dropped would be gone from the file.
+        Assert.Contains(String.Join(vbTab, PC2) & vbTab & "No" & vbTab & "YES", File.ReadAllLines(inc))
+    End Sub
+
 End Class
