@@ -417,4 +417,22 @@ Public Class StartTests
         Assert.Contains(String.Join(vbTab, PC2) & vbTab & "No" & vbTab & "YES", File.ReadAllLines(inc))
     End Sub
 
+    <Fact>
+    Public Sub InsertDevice_ExitWithoutSavingLeavesTheIncludeList()
+        Dim f As Form1 = MainWindow()
+        Dim inc As String = GLobals.DefDir & "Incdev.ini"
+        Dim lines As String() = {String.Join(vbTab, PC1) & vbTab & "No" & vbTab & "YES", String.Join(vbTab, PC2) & vbTab & "No" & vbTab & "YES"}
+        File.WriteAllLines(inc, lines)
+        f.InsertDevice_tools.PerformClick()
+        Dim ins As fInsertDev = Application.OpenForms.OfType(Of fInsertDev)().Single()
+        ins.ListView1.Items(0).Selected = True
+        ins.remove_devices.PerformClick()
+        ' File > Exit asks "Save changes?", answered No.
+        Dim a As New Answers(Function(d As Form) d.GetType().Name = "MessageBoxForm" AndAlso Later(d, Sub() d.Controls.OfType(Of Button)().First(Function(b) b.Text.Replace("&", "") = "No").PerformClick()))
+        ins.MenuItem2.PerformClick()
+        a.Done()
+        f.Close()
+        Assert.Equal(lines, File.ReadAllLines(inc))
+    End Sub
+
 End Class
