@@ -824,7 +824,7 @@ Friend Class frmDWAdd
                 Else
                     'Format event so that it looks good
                     dbresp.TextBox1.Text &= retval & vbCrLf
-                    ZAddtolog("DWADDM002A: {0}" & retval)
+                    ZAddtolog(String.Format("DWADDM002A: {0}", retval))
                     Me.Text = retval
 
                 End If
@@ -836,11 +836,11 @@ Friend Class frmDWAdd
             returData = String.Empty
             ZAddtolog("DWADDM001C:Closed")
         Catch e As ArgumentNullException
-            dbresp.TextBox1.Text &= "DWADDM003E1:ArgumentNullException: {0}" & e.Message
-            ZAddtolog("DWADDM003E1:ArgumentNullException: {0}" & e.Message)
+            dbresp.TextBox1.Text &= String.Format("DWADDM003E1:ArgumentNullException: {0}", e.Message)
+            ZAddtolog(String.Format("DWADDM003E1:ArgumentNullException: {0}", e.Message))
         Catch e As SocketException
-            dbresp.TextBox1.Text &= "DWADDM003E2:ArgumentNullException: {0}" & e.Message
-            ZAddtolog("DWADDM003E2:ArgumentNullException: {0}" & e.Message)
+            dbresp.TextBox1.Text &= String.Format("DWADDM003E2:ArgumentNullException: {0}", e.Message)
+            ZAddtolog(String.Format("DWADDM003E2:ArgumentNullException: {0}", e.Message))
         Catch e As IOException
             dbresp.TextBox1.Text &= String.Format("DWADDM003E3:IOException: {0}", e.Message)
             ZAddtolog(String.Format("DWADDM003E3:IOException: {0}", e.Message))
