@@ -736,7 +736,7 @@ Friend Class frmDWAddMulti
           ' dbresp must already exist here. bnOK_Click creates it before the first SendInEntry
           ' call.
           dbresp.TextBox1.Text = dbresp.TextBox1.Text + onereply + vbCrLf
-          ZAddtolog("DWADDM002A: {0}" + onereply)
+          ZAddtolog(String.Format("DWADDM002A: {0}", onereply))
           Me.Text = onereply
 
         End If
@@ -749,11 +749,11 @@ Friend Class frmDWAddMulti
       ZAddtolog("DWADDM001C:Closed")
     Catch e As ArgumentNullException
 
-      ZAddtolog("DWADDM003E1:ArgumentNullException: {0}" + e.Message)
+      ZAddtolog(String.Format("DWADDM003E1:ArgumentNullException: {0}", e.Message))
 
     Catch e As SocketException
 
-      ZAddtolog("DWADDM003E2:ArgumentNullException: {0}" + e.Message)
+      ZAddtolog(String.Format("DWADDM003E2:ArgumentNullException: {0}", e.Message))
 
     Catch e As IO.IOException
 
