@@ -205,7 +205,7 @@ Partial Public Class ReportFormB
             Loop
             sr.Close()
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
 
 
@@ -301,7 +301,7 @@ Partial Public Class ReportFormB
             Loop
             sr.Close()
         Catch ex As Exception
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
 
         GLobals.SetTaskStatus(MyReportID, GLobals.TaskStatuses.Completed)
@@ -376,7 +376,7 @@ Partial Public Class ReportFormB
             sr.Close()
         Catch ex As Exception
             If Not sr Is Nothing Then sr.Close()
-            MsgBox("The process failed: {0}" & ex.ToString)
+            MsgBox(String.Format("The process failed: {0}", ex.ToString))
         End Try
 
         GLobals.SetTaskStatus(MyReportID, GLobals.TaskStatuses.Completed)
