@@ -65,7 +65,7 @@ Public Class frmCreGroupsResp
             mStreamReader.Close()
         Catch Exc As Exception
             ' Let the user know what went wrong.
-            MsgBox("The process failed: {0}" & Exc.ToString)
+            MsgBox(String.Format("The process failed: {0}", Exc.ToString))
         End Try
     End Sub
 
