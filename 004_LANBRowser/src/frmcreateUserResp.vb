@@ -59,7 +59,7 @@ Public Class frmcreateUserResp
             Loop
             objReader.Close()
         Catch e As Exception
-            MsgBox("The process failed: {0}" & e.ToString())
+            MsgBox(String.Format("The process failed: {0}", e.ToString()))
         End Try
     End Sub
 
