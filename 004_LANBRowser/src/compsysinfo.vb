@@ -450,6 +450,7 @@ Public Class CompSysInfo
     ''' type falls through both attempts.
     ''' </summary>
     Public Function ObjToString(ByVal Theval As Object) As String
+        If Theval Is Nothing Then Return "N/A"
         Try
             Return DirectCast(Theval, UInt32).ToString
         Catch ex As Exception
