@@ -280,29 +280,36 @@ Public Class W32Shares
     End Property
     ''' <summary>
     ''' Removes a share through the ADSI WinNT provider, where LanmanServer's children are the
-    ''' shares. The name match ignores case, and only the first match is removed.
+    ''' shares. The name match ignores case, and only the first match is removed. Returns whether
+    ''' a share was removed; an error is thrown to the caller.
+    ''' </summary>
+    Private Function RemoveShare(ByVal DEVName As String, ByVal Sharename As String) As Boolean
+        Dim removed As Boolean = False
+        Using serverEntry As New DirectoryServices.DirectoryEntry
+            serverEntry.Path = "WinNT://" + DEVName + "/LanmanServer"
+            Dim shareEntries = serverEntry.Children
+
+            For Each share As DirectoryServices.DirectoryEntry In shareEntries
+                Using share
+                    Dim xs As String = share.Name
+                    If xs.ToUpper = Sharename.ToUpper Then
+                        shareEntries.Remove(share)
+                        serverEntry.CommitChanges()
+                        removed = True
+                        Exit For
+                    End If
+                End Using
+            Next
+        End Using
+        Return removed
+    End Function
+
+    ''' <summary>
+    ''' Removes a share through RemoveShare and returns the text to show.
     ''' </summary>
     Public Function StopSharing(ByVal DEVName As String, ByVal Sharename As String) As String
         Try
-            Dim serverEntry As DirectoryServices.DirectoryEntry
-            serverEntry = New DirectoryServices.DirectoryEntry
-            Dim removed As Boolean = False
-            Using serverEntry
-                serverEntry.Path = "WinNT://" + DEVName + "/LanmanServer"
-                Dim shareEntries = serverEntry.Children
-
-                For Each share As DirectoryServices.DirectoryEntry In shareEntries
-                    Using share
-                        Dim xs As String = share.Name
-                        If xs.ToUpper = Sharename.ToUpper Then
-                            shareEntries.Remove(share)
-                            serverEntry.CommitChanges()
-                            removed = True
-                            Exit For
-                        End If
-                    End Using
-                Next
-            End Using
+            Dim removed As Boolean = RemoveShare(DEVName, Sharename)
 
 
             ' This text is returned only when a share name matched.
@@ -893,29 +900,12 @@ Public Class W32Shares
     End Function
 
     ''' <summary>
-    ''' Same removal as StopSharing. Only the wording of the returned text differs.
+    ''' Same removal as StopSharing, through RemoveShare. Only the wording of the returned text
+    ''' differs.
     ''' </summary>
     Public Function StopShare(ByVal Devname As String, ByVal Sharename As String) As String
         Try
-            Dim serverEntry As DirectoryServices.DirectoryEntry
-            serverEntry = New DirectoryServices.DirectoryEntry
-            Dim removed As Boolean = False
-            Using serverEntry
-                serverEntry.Path = "WinNT://" + Devname + "/LanmanServer"
-                Dim shareEntries = serverEntry.Children
-
-                For Each share As DirectoryServices.DirectoryEntry In shareEntries
-                    Using share
-                        Dim xs As String = share.Name
-                        If xs.ToUpper = Sharename.ToUpper Then
-                            shareEntries.Remove(share)
-                            serverEntry.CommitChanges()
-                            removed = True
-                            Exit For
-                        End If
-                    End Using
-                Next
-            End Using
+            Dim removed As Boolean = RemoveShare(Devname, Sharename)
 
             ' This success text is returned only when a child matched Sharename.
             If removed Then
