@@ -327,32 +327,17 @@ Partial Public Class ADUsers
                         myint = 0
                         groupstring2 = CType(VarType(getgrouplist), VariantType).ToString
                         ' A single memberOf value arrives as a String. Several values arrive as a
-                        ' collection of distinguished names.
-                        If Not VarType(getgrouplist) = VariantType.String Then
-                            For Each g1 In getgrouplist
+                        ' collection of distinguished names; a single one is read as a list of one.
+                        If VarType(getgrouplist) = VariantType.String Then getgrouplist = New Object() {getgrouplist}
+                        For Each g1 In getgrouplist
 
-                                ReDim Preserve groups(myint)
-                                dummystring = g1
+                            ReDim Preserve groups(myint)
+                            dummystring = g1
 
-                                ' Keeps the text between the first "=" and the next ",". For
-                                ' example, "CN=Sales,OU=Groups" gives "Sales". Without "=" the
-                                ' value is kept whole; without a later "," the rest after "=" is
-                                ' kept.
-                                tempint = InStr(dummystring, "=")
-                                If tempint > 0 Then
-                                    dummystring = Mid(dummystring, tempint + 1, dummystring.Length)
-                                    tempint = InStr(dummystring, ",")
-                                    If tempint > 0 Then
-                                        dummystring = Mid(dummystring, 1, tempint - 1)
-                                    End If
-                                End If
-                                groups(myint) = dummystring
-                                myint = myint + 1
-                            Next
-                        Else
-                            ' A single value is cut down to its first name part in the same way.
-                            ReDim groups(0)
-                            dummystring = CStr(getgrouplist)
+                            ' Keeps the text between the first "=" and the next ",". For
+                            ' example, "CN=Sales,OU=Groups" gives "Sales". Without "=" the
+                            ' value is kept whole; without a later "," the rest after "=" is
+                            ' kept.
                             tempint = InStr(dummystring, "=")
                             If tempint > 0 Then
                                 dummystring = Mid(dummystring, tempint + 1, dummystring.Length)
@@ -361,8 +346,9 @@ Partial Public Class ADUsers
                                     dummystring = Mid(dummystring, 1, tempint - 1)
                                 End If
                             End If
-                            groups(0) = dummystring
-                        End If
+                            groups(myint) = dummystring
+                            myint = myint + 1
+                        Next
                         moregroups = False
                     Else
                         ' With no memberOf, only the primary group is reported. It comes from the
