@@ -470,11 +470,7 @@ Friend Class DBICMP
             Dim ar As System.IAsyncResult
             Dim state As New RequestState()
             ar = Dns.BeginResolve(s, AddressOf RespCallback, state)
-            ' Busy-waits on this thread until the resolve completes.
-            While Not ar.IsCompleted
-                ' This spins hard, alternatively we could use 
-                ' a blocking call end resolve.
-            End While
+            ' Waits on this thread until the callback has stored the host entry.
             state.finished.WaitOne()
             ' If the callback failed, host is still Nothing. The exception is then logged and the
             ' function returns Nothing.
