@@ -111,7 +111,7 @@ Public Class frmFavorits
 
 
         Catch ex As Exception
-
+            MsgBox("Error " & ex.Message & ".  Unable to load favorites")
         End Try
     End Sub
     Private Sub Doito()
@@ -279,10 +279,9 @@ Public Class frmFavorits
         Theindex = 0
         fileArray = Directory.GetFiles(ThePath)
         For Each F1 In fileArray
-            ' Strips the folder path and the separator after it, leaving the file name. With Tag
-            ' "C:\fav\A" (8 characters) and file "C:\fav\A\q.txt", the text starts at character 10
-            ' and reads "q.txt".
-            With Node.Nodes.Add(Mid(F1, Len(ThePath) + 2, Len(F1)))
+            ' Strips the folder path and the separator after it, leaving the file name. File
+            ' "C:\fav\A\q.txt" reads "q.txt".
+            With Node.Nodes.Add(System.IO.Path.GetFileName(F1))
                 .ImageIndex = 7
                 .SelectedImageIndex = 7
                 .Tag = F1
@@ -303,7 +302,7 @@ Public Class frmFavorits
                     e.Node.ImageIndex = 1
                 End If
             Case 2
-                If e.Node.IsExpanded = False Then
+                If e.Node.IsExpanded Then
                     e.Node.ImageIndex = 2
                 Else
                     e.Node.ImageIndex = 1
@@ -404,6 +403,7 @@ Public Class frmFavorits
                         ' The node is updated only after the move succeeds on disk.
                         TreeView1.SelectedNode.Text = NewName
                         TreeView1.SelectedNode.Tag = str1 & NewName
+                        If TreeView1.SelectedNode.IsExpanded Then CheckFavs(TreeView1.SelectedNode, "")
                     Catch ex As Exception
                         MsgBox("File rename failed:" & ex.Message)
                         Exit Sub
@@ -425,8 +425,8 @@ Public Class frmFavorits
 
 
             End Select
-            NewDir = NewDir & "\" & NewName
-            If Directory.Exists(NewDir) = False Then
+            NewDir = CStr(TreeView1.SelectedNode.Tag)
+            If Directory.Exists(NewDir) = False And File.Exists(NewDir) = False Then
                 Try
                 Catch ex As Exception
                     MsgBox("Error " & ex.Message & ".  Unable to Create Directory " & NewDir & ".  You must follow file naming conventions")
@@ -729,6 +729,7 @@ Public Class frmFavorits
                         favpopup.MenuItems.Add(new1)
                         favpopup.MenuItems.Add(move1)
                     Case 7
+                        new1.Enabled = False
                         favpopup.MenuItems.Add(del1)
                         favpopup.MenuItems.Add(ren1)
                         favpopup.MenuItems.Add(new1)
