@@ -15,6 +15,7 @@ Partial Public Class frmInstSearch
     Dim SearchParms As SearchParameters
     Dim SelDeviceList As Queue = New Queue
     Dim DoingDomains As Boolean = False
+    Private WhereParsed As Boolean = False
 
     Public WithEvents FillComboBox As GetReportColumns
     Dim qtype As Integer = 0
@@ -351,7 +352,7 @@ Partial Public Class frmInstSearch
             For i As Integer = SelectedOnes.Length - 1 To 0 Step -1
                 MatchFound = False
                 For y = ListView2.Items.Count - 1 To 0 Step -1
-                    If SelectedOnes(i) < ListView2.Items.Count Then
+                    If SelectedOnes(i) < ListView1.Items.Count Then
                         If ListView2.Items(y).Text = ListView1.Items(SelectedOnes(i)).Text Then
                             'already there
                             MatchFound = True
@@ -648,16 +649,8 @@ Partial Public Class frmInstSearch
     End Sub
 
     Private Sub GetGlobalSelectionsDev(ByVal TheRoutine As String)
-        ' This appends to GlobalCollection in the order of the Selected list. Nothing here empties
-        ' the queue first.
-        For i As Integer = 0 To ListView2.Items.Count - 1
-            If DoingDomains Then
-                GlobalCollection.Enqueue(ListView2.Items(i).Text)
-            Else
-                GlobalCollection.Enqueue(ListView2.Items(i).Text)
-            End If
-        Next
         Dim ic As Integer
+        WhereParsed = False
         Dim newitem As New SearchParameters
         Try
             Dim I2 As Integer
@@ -743,6 +736,9 @@ Partial Public Class frmInstSearch
                     newitem.Options(x3).op1 = j
                     newitem.Options(x3).field2 = dat.Replace("'", "")
                     newitem.Options(x3).andoroption = andoroption
+                    de = Nothing
+                    j = Nothing
+                    dat = Nothing
                     ic += 1
                 End If
             Next
@@ -752,9 +748,18 @@ Partial Public Class frmInstSearch
             ReDim newitem.OtherParameters(0)
             newitem.OtherParameters(0) = tbQueryString.Text
 
-            ' The global is replaced only when every line parsed. Any exception leaves the
-            ' previous SearchStuff in place and just shows a message.
+            ' The names are queued, in the order of the Selected list, and the global replaced only
+            ' when every line parsed. Any exception queues nothing, leaves the previous SearchStuff
+            ' in place and just shows a message. Nothing here empties the queue first.
+            For i As Integer = 0 To ListView2.Items.Count - 1
+                If DoingDomains Then
+                    GlobalCollection.Enqueue(ListView2.Items(i).Text)
+                Else
+                    GlobalCollection.Enqueue(ListView2.Items(i).Text)
+                End If
+            Next
             SearchStuff = newitem
+            WhereParsed = True
         Catch ex As Exception
             MsgBox("Error in Where Statement ")
         End Try
@@ -782,6 +787,7 @@ Partial Public Class frmInstSearch
         ' DialogResult closes the modal dialog.
         DetailedQueryString = tbQueryString.Text
         GetGlobalSelectionsDev(DetailedQuery)
+        If Not WhereParsed Then Exit Sub
         Me.DialogResult = Windows.Forms.DialogResult.OK
     End Sub
 
@@ -792,8 +798,9 @@ Partial Public Class frmInstSearch
         Dim A As String()
         Dim FQ, Fav As String
 
-        ' This returns Nothing when a where line fails to parse or an exception is caught.
+        ' This returns no OtherParameters when a where line fails to parse or an exception is caught.
         newitem = GetSearchParms2()
+        If newitem.OtherParameters Is Nothing Then Exit Sub
         If ListView2.Items.Count = 0 Then
             Exit Sub
         End If
