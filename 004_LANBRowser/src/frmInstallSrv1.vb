@@ -95,6 +95,7 @@ Public Class frmInstallSrv1
         tempnode = Nothing
         tv.Sorted = True
         Label1.Text = "Selected Path:"
+        Button1.Enabled = False
 
         ShowInitialShares(tv.Nodes.Item(0))
     End Sub
@@ -202,7 +203,7 @@ Public Class frmInstallSrv1
 
         If tv.SelectedNode Is Nothing Then Exit Sub
         Try
-            If tv.SelectedNode.Parent Is Nothing Then
+            If tv.SelectedNode.Parent Is Nothing OrElse tv.SelectedNode.ImageIndex = 3 Then
                 MsgBox("Please select a folder or share to create the folder in")
                 Exit Sub
             End If
@@ -230,6 +231,8 @@ Public Class frmInstallSrv1
         tv.SelectedNode = newNode
         tv.LabelEdit = True
         tv.SelectedNode.Expand()
+        newNode.EnsureVisible()
+        newNode.BeginEdit()
     End Sub
 
     Private Sub tv_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles tv.AfterLabelEdit
