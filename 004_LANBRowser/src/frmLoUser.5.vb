@@ -118,10 +118,10 @@ returnerror:
                 nFlags = nFlags And Not (ADS_UF_PASSWD_CANT_CHANGE)
             End If
             Infilter.Put("userFlags", nFlags)
-            ' Errors from the bind, read or write are swallowed here, so the caller gets no sign
-            ' that the write failed.
+            ' Errors from the bind, read or write are shown to the user in a message box.
             Infilter.SetInfo()
         Catch ex As Exception
+            MsgBox("SetUserCantChangePassword failed: " & ex.Message)
         End Try
     End Sub
 
@@ -137,6 +137,7 @@ returnerror:
                 Return False
             End If
         Catch ex As Exception
+            MsgBox("CanChangePassword failed: " & ex.Message)
             ' On an error the function ends without a Return and gives False.
             GoTo fin
         End Try
