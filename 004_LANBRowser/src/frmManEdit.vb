@@ -45,9 +45,9 @@ Public Class frmManEdit
         ' The match is exact and case sensitive, so any other text, including typed text, gets
         ' icon 5.
         Select Case ManDEVInfo.dtype
-            Case "PrimaryDC"
+            Case "PrimaryDC", "PDC", "DC"
                 ManDEVInfo.IconIndex = 0
-            Case "BackupDC"
+            Case "BackupDC", "BDC"
                 ManDEVInfo.IconIndex = 1
             Case "Server"
                 ManDEVInfo.IconIndex = 2
@@ -55,7 +55,7 @@ Public Class frmManEdit
                 ManDEVInfo.IconIndex = 3
             Case "WINDOWS9X"
                 ManDEVInfo.IconIndex = 4
-            Case "NON WINDOWS"
+            Case "NON WINDOWS", "NON Windows"
                 ManDEVInfo.IconIndex = 5
             Case Else
                 ManDEVInfo.IconIndex = 5
