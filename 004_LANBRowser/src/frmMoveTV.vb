@@ -145,7 +145,7 @@ Public Class frmMoveTV
                     e.Node.ImageIndex = 1
                 End If
             Case 2
-                If Not e.Node.IsExpanded Then
+                If e.Node.IsExpanded Then
                     e.Node.ImageIndex = 2
                 Else
                     e.Node.ImageIndex = 1
@@ -169,5 +169,12 @@ Public Class frmMoveTV
                 e.Node.ImageIndex = 1
                 e.Node.SelectedImageIndex = 1
         End Select
+    End Sub
+
+    Private Sub TreeView1_AfterCollapse(ByVal sender As Object, ByVal e As System.Windows.Forms.TreeViewEventArgs) Handles TreeView1.AfterCollapse
+        If e.Node.ImageIndex = 2 Then
+            e.Node.ImageIndex = 1
+            e.Node.SelectedImageIndex = 1
+        End If
     End Sub
 End Class
