@@ -542,7 +542,7 @@ Public Class frmNewCopy
                             Else
                                 MsgBox("The file is invalid.")
                                 sr.Close()
-                                Exit Try
+                                Exit While
                             End If
                         End If
                     Catch ex As Exception
@@ -585,10 +585,11 @@ Public Class frmNewCopy
     End Function
     Private Sub SaveIt(ByVal f As String)
         Dim i As Integer
+        Dim sw As System.IO.StreamWriter = Nothing
 
         Try
             Me.Cursor = Cursors.WaitCursor
-            Dim sw As New System.IO.StreamWriter(f)
+            sw = New System.IO.StreamWriter(f)
             Dim s As String
 
             For i = 0 To ListView1.Items.Count - 1
@@ -608,6 +609,8 @@ Public Class frmNewCopy
             Me.Cursor = Cursors.Default
         Catch ex As Exception
             MsgBox("Error duing save. " & ex.Message)
+        Finally
+            If sw IsNot Nothing Then sw.Close()
         End Try
     End Sub
     Private Sub Button1_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
