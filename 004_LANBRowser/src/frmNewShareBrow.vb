@@ -175,6 +175,10 @@ Partial Public Class frmNewShareBrow
         If sLabel Is Nothing Then sLabel = tv.SelectedNode.Text
         ' The Tag is rebuilt from the parent so that a renamed label becomes the path.
         tv.SelectedNode.Tag = CStr(tv.SelectedNode.Parent.Tag) & "\" & sLabel
-        System.IO.Directory.CreateDirectory(CType(tv.SelectedNode.Tag, String))
+        Try
+            System.IO.Directory.CreateDirectory(CType(tv.SelectedNode.Tag, String))
+        Catch ex As Exception
+            MsgBox("The folder could not be created: " & ex.Message)
+        End Try
     End Sub
 End Class
