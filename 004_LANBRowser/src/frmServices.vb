@@ -93,6 +93,7 @@ Public Class frmServices
                     Dim rservicename As String = GetCompRsp.name
 
                     ' The first controller with a matching display name gives the status.
+                    servstartstatus = Nothing
                     For Each c As ServiceProcess.ServiceController In thecomponent
                         If c.DisplayName = Servicename Then
                             servstartstatus = c.Status
@@ -401,8 +402,8 @@ Public Class frmServices
         ' Each pass of this loop appends the dependencies of the entries added by the previous
         ' pass, so direct dependencies come first in svcs3 and deeper ones follow. A service
         ' reached through two paths is appended once for each path. The For bounds are evaluated
-        ' once on entry, so the changes to ds1 and totaschecks inside it only take effect on the
-        ' next pass of the Do loop.
+        ' once on entry, and ds1 and totaschecks are moved on after it, ready for the next pass
+        ' of the Do loop.
         Do While morestuffs = True
             morestuffs = False
             For ds2 = ds1 To totaschecks - 1
@@ -412,9 +413,9 @@ Public Class frmServices
                     svcs3(count) = x1
                     count = count + 1
                 Next x1
-                ds1 = totaschecks
-                totaschecks = count
             Next ds2
+            ds1 = totaschecks
+            totaschecks = count
         Loop
 
         Return svcs3
@@ -570,7 +571,7 @@ Public Class frmServices
             MsgBox("StopDependentServices2 Error:" & ex.Message)
         End Try
 
-        ' An exception here is swallowed and the function still returns True.
+        ' An exception here is reported and the function returns False.
         Try
             db.SetdlgText("Stopping " & sname.DisplayName)
             sname.Stop()
@@ -591,6 +592,11 @@ Public Class frmServices
                 UpdateStatus(sname.DisplayName, "")
             End If
         Catch ex As Exception
+            If Not Done Then
+                db.CancelIT()
+            End If
+            MsgBox("StopDependentServices3 Error:" & ex.Message)
+            Return False
         End Try
 
         Return True
