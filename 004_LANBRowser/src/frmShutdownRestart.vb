@@ -270,7 +270,7 @@ Public Class frmShutdownRestart
         For I = SelArray.Length - 1 To 0 Step -1
             IsOnList = False
             For J = ListView2.Items.Count - 1 To 0 Step -1
-                If SelArray(I) < ListView2.Items.Count Then
+                If SelArray(I) < ListView1.Items.Count Then
                     If ListView2.Items.Item(J).Text = ListView1.Items.Item(SelArray(I)).Text Then
                         IsOnList = True
                         Exit For
