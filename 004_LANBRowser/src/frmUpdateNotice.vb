@@ -61,7 +61,7 @@ Public Class frmUpdateNotice
     Private Sub LoadFile(ByVal fname As String)
         Try
             Dim line As String
-            Dim dstream As New IO.StreamReader(fname)
+            Using dstream As New IO.StreamReader(fname)
             line = dstream.ReadLine
             TextBox1.Text &= "*********** UPDATE *************" & vbCrLf
             While Not line Is Nothing
@@ -69,6 +69,7 @@ Public Class frmUpdateNotice
                 line = dstream.ReadLine
             End While
             dstream.Close()
+            End Using
             TextBox1.Text &= vbCrLf & "******** END OF UPDATE *********" & vbCrLf
         Catch ex As Exception
             ZAddtolog("Error loading readme file " & fname & ".   The error was " & ex.Message & ".  Browse to the [LANBrowser\tmp\] folder to view the readme files.")
