@@ -45,12 +45,13 @@ Public Class frmWMIBuild
 
     Private Sub Buildit()
         Dim Fn As String
+        Dim sw As IO.StreamWriter = Nothing
         Try
             ' The list is built only when WMIClasses.dat is missing. An existing file is kept as
             ' it is, even if empty.
             Fn = DefDir & "WMIClasses.dat"
             If Not IO.File.Exists(Fn) Then
-                Dim sw As New IO.StreamWriter(Fn)
+                sw = New IO.StreamWriter(Fn)
                 Dim objSWBemService As Object
                 Dim colItems As Object
                 Dim objItem As Object
@@ -79,6 +80,10 @@ Public Class frmWMIBuild
                 sw.Close()
             End If
         Catch ex As Exception
+            If sw IsNot Nothing Then
+                sw.Close()
+                IO.File.Delete(Fn)
+            End If
             MsgBox("Unable to create WMI Class List file." & ex.Message)
         End Try
     End Sub
