@@ -82,7 +82,7 @@ Public Class frmchkUpdates
             bytesread = myreader.Read(mybuffer, 0, 256)
             While bytesread > 0
                 ReDim Preserve resArray(countit)
-                res = New String(mybuffer, 0, bytesread)
+                res = res & New String(mybuffer, 0, bytesread)
                 If InStr(res.ToUpper, "<LC>") > 0 Then
                     Dim p, p2 As Integer
                     p = InStr(res.ToUpper, "<LC>")
@@ -106,6 +106,8 @@ Public Class frmchkUpdates
             For I = 0 To resArray.Length - 1
             Next
         Catch ex As Exception
+            If myreader IsNot Nothing Then myreader.Close()
+            If myresponse IsNot Nothing Then myresponse.Close()
             MsgBox("Error " & ex.Message)
         End Try
 jumpOut:
