@@ -115,6 +115,9 @@ Public Class frmcreateUserResp
                 Exit Sub
             End If
             Dim UToMod As String
+            If .SelectedItems(0).SubItems.Count < 2 Then
+                Exit Sub
+            End If
             ' SubItems(1) is the "Located In" column.
             UToMod = .SelectedItems(0).SubItems(1).Text
             ' A location starting with "\\" is a local machine. Mid drops the two backslashes, so
