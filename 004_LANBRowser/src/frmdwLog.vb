@@ -26,6 +26,7 @@ Partial Public Class frmdwLog
             DefDir = CType(myreg.GetValue("DEFDir"), String)
         Catch ex As Exception
             MsgBox("Unable to find log file " & ex.Message)
+            If myreg IsNot Nothing Then myreg.Close()
             Exit Sub
         End Try
         Try
@@ -41,6 +42,7 @@ Partial Public Class frmdwLog
         Catch ex As Exception ' does not exist ?
             TheFileName = DefDir & "Devwatch20.log"
         End Try
+        myreg.Close()
         ' The designer adds no items, so at this point the count is zero.
         GLobals.LogRecords = Me.ListBox1.Items.Count
         LoadLog(TheFileName)
