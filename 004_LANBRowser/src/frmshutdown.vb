@@ -86,9 +86,13 @@ Friend Class frmshutdown
             SHutdt = 30 'default
         End If
         If Len(chrFsht) > 0 Then
-            ' The stored value is uppercased and its last character dropped, so "YESx" becomes
-            ' "YES". After this only "YES" turns force close on at load.
-            Forcesh = Mid(UCase(chrFsht), 1, Len(chrFsht) - 1) 'remove last character - for backwards compatibility
+            ' The stored value is uppercased; unless it is already "YES" its last character is
+            ' dropped, so "YESx" becomes "YES". After this only "YES" turns force close on at load.
+            If UCase(chrFsht) = "YES" Then
+                Forcesh = "YES"
+            Else
+                Forcesh = Mid(UCase(chrFsht), 1, Len(chrFsht) - 1) 'remove last character - for backwards compatibility
+            End If
         End If
     End Function
 
