@@ -19,12 +19,11 @@ Public Class frmTaskList
     Private Sub UpdateTaskList()
 
         ' DoEvents lets timer ticks and button clicks run inside this method, so the Refreshing
-        ' flag keeps only one rebuild or cancel running at a time. The wait pumps messages until
-        ' the other one finishes.
-        While Refreshing
-            System.Windows.Forms.Application.DoEvents()
-
-        End While
+        ' flag keeps only one rebuild or cancel running at a time. A rebuild that finds it held
+        ' is skipped; the next tick does it.
+        If Refreshing Then
+            Return
+        End If
         Refreshing = True
 
         LockWindowUpdate(ListView1.Handle.ToInt32)
@@ -65,6 +64,7 @@ Public Class frmTaskList
         ' The hidden ListView2 is used as a staging copy. Items are cloned because a ListViewItem
         ' can belong to only one ListView at a time, and adding it to a second one throws.
         For x = 0 To ListView1.Items.Count - 1
+            If Tasks Is Nothing OrElse x >= Tasks.Length Then Exit For
             ListView2.Items.Add(ListView1.Items(x).Clone)
 
         Next
@@ -309,11 +309,9 @@ Public Class frmTaskList
         If ListView1.Items.Count = 0 Then
             Return
         End If
-        While Refreshing
-            System.Windows.Forms.Application.DoEvents()
-
-        End While
-        ' Holding Refreshing blocks a timer rebuild while tasks are being cancelled.
+        ' Holding Refreshing blocks a timer rebuild while tasks are being cancelled. A rebuild
+        ' waiting for the task lock may hold it already; it is left held for that rebuild.
+        Dim held As Boolean = Refreshing
         Refreshing = True
 
         ' Ids are copied before any cancel so that selection changes during CancelTask do not
@@ -328,7 +326,7 @@ Public Class frmTaskList
         For x = 0 To selitems.Length - 1
             CancelTask(selitems(x))
         Next
-        Refreshing = False
+        Refreshing = held
 
     End Sub
 
