@@ -394,11 +394,13 @@ Module GLobals
 
             dps = Refreshdir & "\devices" & tasknum.ToString
             rfi = New IO.StreamWriter(dps)
-            For Each ffname In devices
-                rfi.WriteLine(ffname)
-            Next
-
-            rfi.Close()
+            Try
+                For Each ffname In devices
+                    rfi.WriteLine(ffname)
+                Next
+            Finally
+                rfi.Close()
+            End Try
 
             ffname = Refreshdir & "\param" & tasknum.ToString
             ' Uses file number 1. No other file may be open under that number while this runs.
@@ -583,7 +585,7 @@ Module GLobals
         Catch ex As Exception
             GetDWRegSettings = ""
         End Try
-        zo.Close()
+        If Not zo Is Nothing Then zo.Close()
     End Function
 
     Function GetRegSettings(ByVal keyname As String) As String
@@ -610,7 +612,7 @@ Module GLobals
             ReadRegValue = zo.GetValue(keyname)
         Catch ex As Exception
         End Try
-        zo.Close()
+        If Not zo Is Nothing Then zo.Close()
     End Function
     ''' <summary>
     ''' Each value is written in its own Try so one failure does not stop the rest. Integers are
@@ -726,6 +728,9 @@ Module GLobals
         Catch ex As Exception
             SeedValue = 2
         End Try
+        If SeedValue < TaskNumber - 1 Then
+            SeedValue = TaskNumber - 1
+        End If
         ' Keeps the persisted seed bounded. A stored 1000001 becomes 1 here.
         If SeedValue > 1000000 Then
             ZAddtolog("Over 1 million items searched")
@@ -746,7 +751,7 @@ Module GLobals
     Sub GetRegistrySettings()
         Dim zstr As String = "DevDetermineOrder"
         Dim uret As String
-        Dim zo As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(AppRegParmPath, True)
+        Dim zo As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.OpenSubKey(AppRegParmPath, False)
 
         Try
             Debugging = False
@@ -963,7 +968,7 @@ Module GLobals
     End Function
 
     ''' <summary>
-    ''' Returns Workstations, Servers, Windows, the value named "0" and IncludeOpt, in that order.
+    ''' Returns Workstations, Servers, Windows, SearchOpt and IncludeOpt, in that order.
     ''' DevDetermineOrder is also set as a side effect.
     ''' </summary>
     Function GetSearchOpts() As String()
@@ -971,7 +976,7 @@ Module GLobals
         Dim r1 As String = "Workstations"
         Dim r2 As String = "Servers"
         Dim r3 As String = "Windows"
-        Dim r4 As String = "0"
+        Dim r4 As String = "SearchOpt"
         Dim r5 As String = "DevDetermineOrder"
         Dim r6 As String = "IncludeOpt"
         Dim a1, a2, a3, a4, a5, a6 As String
@@ -1190,6 +1195,7 @@ Module GLobals
         TaskBusy = True
         Dim ue As Integer, i As Integer
 
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
 
             If Val(Tasks(i).taskid) = taskid Then
@@ -1200,6 +1206,7 @@ Module GLobals
                 Return True
             End If
         Next
+        End If
         ' Falls through to the default False when no task has this id.
         TaskBusy = False
     End Function
@@ -1302,8 +1309,8 @@ Module GLobals
         End While
         TaskBusy = True
         Dim ue As Integer, i As Integer
-        ' Getseed falls back to 2 when the registry read fails and wraps past 1,000,000 to 1, so
-        ' the next id is then 3 or 2.
+        ' Getseed falls back to 2 when the registry read fails, is never below the last id issued
+        ' in this run, and wraps past 1,000,000 to 1.
         Getseed()
         seedvalue += 1
         saveSeed()
@@ -1348,8 +1355,8 @@ Module GLobals
 
         AddtoTaskList = TaskNumber
 
-        ' This increment does not carry over, because the next call reloads TaskNumber from the
-        ' seed.
+        ' The next call reloads TaskNumber from the seed, which Getseed keeps at TaskNumber - 1 or
+        ' more, so the next id is above this one.
         TaskNumber += 1
         TaskBusy = False
     End Function
@@ -1385,12 +1392,14 @@ Module GLobals
         TaskBusy = True
         Dim ue As Integer, i As Integer
         Dim t1 As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
                 t1 = Tasks(i).taskType
                 Exit For
             End If
         Next
+        End If
         TaskBusy = False
         GetTaskTitle = t1
     End Function
@@ -1401,6 +1410,7 @@ Module GLobals
         TaskBusy = True
         Dim ue As Integer, i As Integer
         Dim t1 As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
                 TaskBusy = False
@@ -1408,6 +1418,7 @@ Module GLobals
                 Return Tasks(i).taskComment
             End If
         Next
+        End If
         TaskBusy = False
 
     End Function
@@ -1418,12 +1429,14 @@ Module GLobals
         TaskBusy = True
         Dim ue As Integer, i As Integer
         Dim t1 As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
                 t1 = Tasks(i).taskfile
                 Exit For
             End If
         Next
+        End If
         TaskBusy = False
         GetTaskLogFile = t1
     End Function
@@ -1473,6 +1486,7 @@ skip1:
         TaskBusy = True
 
         Dim ue As Integer, i As Integer, t1 As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = TheNumber Then
                 Tasks(i).taskStatus = TaskStatuses.terminating
@@ -1480,6 +1494,7 @@ skip1:
             End If
 
         Next
+        End If
         TaskBusy = False
 
     End Sub
@@ -1519,6 +1534,7 @@ skip1:
         TaskBusy = True
         Dim ue, i, p, lu As Integer
         Dim et As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = tasknumber Then
                 ' Files of tasks in any other status are left in place.
@@ -1533,6 +1549,7 @@ skip1:
                 End If
             End If
         Next
+        End If
         TaskBusy = False
     End Sub
 
@@ -1575,12 +1592,14 @@ skip1:
         TaskBusy = True
         Dim ue As Integer, i As Integer
         Dim t1 As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
                 t1 = Tasks(i).taskType
                 Exit For
             End If
         Next
+        End If
         TaskBusy = False
         GetReportType = t1
     End Function
@@ -1627,6 +1646,7 @@ skip1:
         End If
         Dim ue As Integer, i As Integer
         Dim t1 As TaskStatuses
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
                 If Tasks(i).taskStatus = TaskStatuses.terminating Then
@@ -1638,6 +1658,7 @@ skip1:
                 End If
             End If
         Next
+        End If
         TaskBusy = False
 
         Return t1
@@ -1685,12 +1706,14 @@ skip1:
         TaskBusy = True
         Dim ue As Integer, i As Integer
         Dim t1 As String
+        If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
                 t1 = Tasks(i).taskOutputFormat
                 Exit For
             End If
         Next
+        End If
         TaskBusy = False
         GetTaskFormat = t1
     End Function
