@@ -147,6 +147,7 @@ Public Class loGroups
             ' Reload only after the loop so the selected indexes stay valid while removing.
             EnumGroups()
         Catch e2 As Exception
+            MsgBox("Error removing members from " & logst.GrName & " " & e2.Message)
         End Try
 
     End Sub
