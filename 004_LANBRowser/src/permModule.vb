@@ -184,7 +184,7 @@ Module permModule
     Private Declare Function GetSecurityDescriptorControl Lib "advapi32.dll" (ByVal pSecurityDescriptor As Integer, ByRef pControl As Integer, ByRef lpdwRevision As Integer) As Integer
     Private Declare Function SetSecurityDescriptorControl Lib "advapi32.dll" (ByVal pSecurityDescriptor As Integer, ByVal controlBitsOfInterest As Integer, ByVal controlBitsToSet As Integer) As Integer
     Private Declare Function LookupAccountName Lib "advapi32.dll" Alias "LookupAccountNameA" (<MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpSystemName As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef lpAccountName As String, ByVal Sid As Integer, ByRef cbSid As Integer, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef ReferencedDomainName As String, ByRef cbReferencedDomainName As Integer, ByRef peUse As Integer) As Integer
-    Private Declare Function NetShareDel Lib "NetAPI32.dll" (<MarshalAs(UnmanagedType.VBByRefStr)> ByRef spserver As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef shname As String, ByVal reserved As Integer) As Integer
+    Private Declare Unicode Function NetShareDel Lib "NetAPI32.dll" (<MarshalAs(UnmanagedType.VBByRefStr)> ByRef spserver As String, <MarshalAs(UnmanagedType.VBByRefStr)> ByRef shname As String, ByVal reserved As Integer) As Integer
     Private Declare Sub lstrcpyw Lib "kernel32" Alias "lstrcpyW" (ByRef RetVal As Byte, ByVal Ptr As Integer)
     Private Declare Sub NetAPIBufferFree Lib "NetAPI32.dll" Alias "NetApiBufferFree" (ByVal Ptr As Integer)
     Private Declare Auto Function NetShareEnum Lib "NetAPI32.dll" (<MarshalAs(UnmanagedType.VBByRefStr)> ByRef LPServer As String, ByVal dlevel As Integer, ByRef bufptr As Integer, ByRef PrefMaxLen As Integer, ByRef eread As Integer, ByRef totalent As Integer, ByVal reshandle As Integer) As Integer
@@ -282,6 +282,7 @@ Module permModule
         resumehandle = 0
         bufptr = GlobalAlloc(0, sizer)
         plocal = GlobalLock(bufptr)
+        p = bufptr
 
         If ((plocal = 0) Or bufptr = 0) Then
             MsgBox("Error Allocating Memory for Share Enumeration")
@@ -297,7 +298,9 @@ Module permModule
         ' The loop ends after the first call either way. A non-zero result is kept in ZLastError
         ' and no entries from that call are stored.
         Do Until working = True
+            bufptr = 0
             res = NetShareEnum(servername, 2, bufptr, MaxLen, EntriesRead, totalentries, resumehandle)
+            ptr = bufptr
 
             If res <> 0 Then
                 ZLastError = res
@@ -345,7 +348,9 @@ Module permModule
             If res = 0 Then working = True
         Loop
 
-        plocal = GlobalFree(bufptr)
+        GlobalUnlock(p)
+        plocal = GlobalFree(p)
+        If ptr <> 0 Then NetAPIBufferFree(ptr)
         Erase buffer
         Return (Sharecount)
     End Function
@@ -403,8 +408,8 @@ Module permModule
             Dim retv As Integer
             Dim d1, d2 As String
 
-            d1 = StrConv(ZComputername, VbStrConv.Wide)
-            d2 = StrConv(sharename, VbStrConv.Wide)
+            d1 = ZComputername
+            d2 = sharename
             retv = NetShareDel(d1, d2, 0)
             ' The NetShareDel result is returned unchanged; 0 means success.
             Delshare = retv
@@ -500,9 +505,6 @@ Module permModule
 
             retstr = spfad
 
-            If bufptr > 0 Then
-                NetAPIBufferFree(bufptr)
-            End If
         Else
             MsgBox("Error getting share information for " & sharename & " Return code = " & Str(rc))
             Exit Function
@@ -516,6 +518,7 @@ Module permModule
             'No Security Descriptor available
             RaiseEvent SharePermInfo("Everyone", True, True, True, 0)
             GetShareSecurity2 = "No Share Security"
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
@@ -531,6 +534,7 @@ Module permModule
 
         If bcnt = 0 Then
             GetShareSecurity2 = "Unable to get Security Descriptor. RC:" & bcnt.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
@@ -540,18 +544,21 @@ Module permModule
         If Daclprsent = 0 Then
             'No security defined for  this object
             GetShareSecurity2 = "No ACL information available RC:" & bcnt.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
         If DaclPtr = 0 Then
             ' security  Daclprsent but object had security removed
             GetShareSecurity2 = "No ACL Found RC:" & bcnt.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
         rc = GetAclInformation2(DaclPtr, aclsize, Len(aclsize), AclSizeInformation)
         If rc = 0 Then
             GetShareSecurity2 = "Unable to get ACL From Descriptor RC:" & Err.LastDllError.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
         'Read share permission (ACE) from DACL an je ACE
@@ -566,6 +573,7 @@ Module permModule
 
                     If rc = 0 Then
                         GetShareSecurity2 = "Unable to obtain Ace. RC:" & Err.LastDllError.ToString
+                        NetAPIBufferFree(bufptr)
                         Exit Function
                     End If
 
@@ -694,6 +702,7 @@ Module permModule
                 GetShareSecurity2 = "ERROR-Share contains an empty access list"
             End If
         End If
+        NetAPIBufferFree(bufptr)
     End Function
 
     Public Function GetShareSecurity(ByVal Servername As String, ByVal sharename As String) As String
@@ -775,9 +784,6 @@ Module permModule
 
             retstr = spfad
 
-            If bufptr > 0 Then
-                NetAPIBufferFree(bufptr)
-            End If
         Else
             MsgBox("Error getting share information for " & sharename & " Return code = " & Str(rc))
             Exit Function
@@ -789,6 +795,7 @@ Module permModule
             'No Security Descriptor available
             RaiseEvent SharePermInfo("Everyone", True, True, True, 0)
             GetShareSecurity = "No Share Security"
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
@@ -804,6 +811,7 @@ Module permModule
 
         If bcnt = 0 Then
             GetShareSecurity = "Unable to get Security Descriptor. RC:" & bcnt.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
@@ -812,18 +820,21 @@ Module permModule
         If Daclprsent = 0 Then
             'No security defined for  this object
             GetShareSecurity = "No ACL information available RC:" & bcnt.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
         If DaclPtr = 0 Then
             ' security  Daclprsent but object had security removed
             GetShareSecurity = "No ACL Found RC:" & bcnt.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
 
         rc = GetAclInformation2(DaclPtr, aclsize, Len(aclsize), AclSizeInformation)
         If rc = 0 Then
             GetShareSecurity = "Unable to get ACL From Descriptor RC:" & Err.LastDllError.ToString
+            NetAPIBufferFree(bufptr)
             Exit Function
         End If
         'Read share permission (ACE) from DACL an je ACE
@@ -838,6 +849,7 @@ Module permModule
 
                     If rc = 0 Then
                         GetShareSecurity = "Unable to obtain Ace. RC:" & Err.LastDllError.ToString
+                        NetAPIBufferFree(bufptr)
                         Exit Function
                     End If
 
@@ -950,6 +962,7 @@ Module permModule
                 GetShareSecurity = "ERROR-Share contains an empty access list"
             End If
         End If
+        NetAPIBufferFree(bufptr)
     End Function
 
     'this function sets new permissions on the named share.
@@ -1008,6 +1021,7 @@ Module permModule
         'Add the new permissions into the existing psd
         If rc = 0 Then
             MsgBox("Unable to create Security Descriptor")
+            NetAPIBufferFree(ShareBuffer)
         Else
             'Call NetShareSetInfo with dwLevel = 502(perms info) to add
             'sdinfo.pAcl into place...don't forget to add back the oldpsd
@@ -1021,8 +1035,12 @@ Module permModule
                 pShare = pShare2.ToInt32
                 paramerr = 0
                 rc = NetShareSetInfo(ss, su, 502, pShare2.ToInt32, paramerr)
+                Marshal.FreeHGlobal(pShare2)
                 If rc <> 0 Then
                     MsgBox("NetShareSetInfo failed with error code : " & CStr(rc) & " for share " & su)
+                    If sdInfo.pSD Then Marshal.FreeHGlobal(New IntPtr(sdInfo.pSD))
+                    If sdInfo.pAcl Then Marshal.FreeHGlobal(New IntPtr(sdInfo.pAcl))
+                    NetAPIBufferFree(ShareBuffer)
 
                     Exit Function
                 End If
@@ -1133,6 +1151,7 @@ Module permModule
         'first, calculate the size of the ACL needed to incorporate the enw
         'ACL into the existing ACL   sizeof(sAce) + sizeof(sid)-4
 
+        Try
         Dim pSD As Integer = GlobalAlloc(0, SECURITY_DESCRIPTOR_MIN_LENGTH)
 
         If pSD = 0 Then
@@ -1196,9 +1215,9 @@ Module permModule
                     rc = LookupAccountName(domname, Accounts(i).AccountName, Accounts(i).pSid, dwAccName, accname, dwDomainName, AceType)
                     If rc = 0 Then Err.Raise(0)
                 Catch ex As Exception
-                    ' A failed lookup is noted in errcode and the loop goes on with the next
-                    ' account.
+                    ' A failed lookup is noted in errcode and stops the build.
                     errcode = 1
+                    Throw
                 End Try
 
             End If
@@ -1263,14 +1282,14 @@ Module permModule
         End If
 
         ' Only AceType 0 (allow) and 1 (deny) from Accounts are ever added; entries of any other
-        ' type are skipped by both loops. A failure here only shows a message and the build
-        ' continues.
+        ' type are skipped by both loops. A failure here shows a message and stops the build.
         For i = 0 To uAcct  'first for allow
 
             If Accounts(i).AceType = 0 Then
                 rc = ConstructAndAddAce(pNewAcl, Accounts(i).AceType, Accounts(i).AceFlags, Accounts(i).AccessMask, Accounts(i).pSid)
                 If rc = 0 Then
                     MsgBox("Error after call to ConstructandAddAce")
+                    Err.Raise(0)
                 End If
                 usnb = usnb + 1
             End If
@@ -1337,6 +1356,9 @@ Module permModule
 
         'points to SD mem.
         retValue = 1
+        Catch
+            ' retValue stays 0, so the block below frees the new SD and ACL.
+        End Try
 
         'free the sids looked up here
         For i = 0 To uAcct
