@@ -15,7 +15,7 @@ Public Class zShutdown
 
 
     Private Declare Sub Sleep Lib "kernel32" (ByVal dwMilliseconds As Integer)
-    Private Declare Function GetLastError Lib "kernel32" () As Integer
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
 
     Event ShowData1(ByVal Devicename As String, ByVal ShutdownStatus As String)
     ''' <summary>
@@ -90,19 +90,20 @@ Public Class zShutdown
                 Success = AdjustTokenPrivileges(lhProcToken, False, Tkp, Len(Tkpsaved), Tkpsaved, TPOld)
                 ' AdjustTokenPrivileges can report success without granting the privilege, so the
                 ' last error is what decides whether it took effect.
-                RC = GetLastError()  'This returns a zero if things went OK
+                RC = Err.LastDllError  'This returns a zero if things went OK
                 If RC = 0 Then
                     System.Windows.Forms.Application.DoEvents()
                     Success = True
                     showmsg("Authorization OK.")
                 Else
-
-                    RaiseEvent ShowData1(Zcomputer, "Not Authorized to shut this computer down." & Str(GetLastError))
+                    Success = False
+                    RaiseEvent ShowData1(Zcomputer, "Not Authorized to shut this computer down." & Str(RC))
                 End If
             End If
+            CloseHandle(lhProcToken)
         Else
             showmsg("Not Authorized to shut this computer down.")
-            RaiseEvent ShowData1(Zcomputer, "Not Authorized to shut this computer down." & Str(GetLastError))
+            RaiseEvent ShowData1(Zcomputer, "Not Authorized to shut this computer down." & Str(Err.LastDllError))
         End If
         ' When the privilege lookup fails, this returns False without raising any event.
         Return Success
@@ -114,8 +115,10 @@ Public Class zShutdown
         Dim Tkp As New TP
         ' Relies on the Tkpsaved filled in by SetPrivilege, so it only means something after
         ' SetPrivilege has run.
+        OpenProcessToken(GetCurrentProcess, 40, lhProcess)
         results = AdjustTokenPrivileges(lhProcess, False, Tkpsaved, Len(Tkp), Tkp, TPOld)
-        If results > 0 Then
+        CloseHandle(lhProcess)
+        If results = 0 Then
             RaiseEvent ShowData1("Error", "Return code " & Str(results) & " during reset privilege")
             showmsg("Return code " & Str(results) & " resetting Privilege.")
         End If
