@@ -49,6 +49,7 @@ Public Class clsRunCmd2
     Public Declare Function LockWorkStation Lib "user32.dll" Alias "LockWorkStation" () As Boolean
 
     Private Declare Function GetCurrentProcess Lib "kernel32" () As Integer
+    Private Declare Function CloseHandle Lib "kernel32" (ByVal hObject As Integer) As Integer
 
     Private Declare Function OpenProcessToken Lib "advapi32.dll" (ByVal ProcessHandle As Integer, ByVal DesiredAccess As Integer, _
     ByRef TokenHandle As Integer) As Integer
@@ -121,6 +122,8 @@ Public Class clsRunCmd2
 
         Catch ex As Exception
             RaiseEvent showmsg("Unable to set the appropriate privilege on " & comp & " " & ex.Message)
+        Finally
+            CloseHandle(hdlTokenHandle)
         End Try
     End Function
 
@@ -128,7 +131,9 @@ Public Class clsRunCmd2
         Dim hdlProcessHandle As Integer
         Dim r As Integer, lngx As Integer
         Dim tkpNewButIgnored As TP
+        OpenProcessToken(GetCurrentProcess(), TOKEN_ADJUST_PRIVILEGES Or TOKEN_QUERY, hdlProcessHandle)
         r = AdjustTokenPrivileges(hdlProcessHandle, 0, Tkpsaved, Len(tkpNewButIgnored), tkpNewButIgnored, lngx)
+        CloseHandle(hdlProcessHandle)
         ZAddtolog("Return code " & Str(r) & " resetting Privilege.")
     End Sub
     Sub Logoff(ByVal Dev As String, ByVal cmd As String, ByVal args As String)
