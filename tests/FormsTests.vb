@@ -216,4 +216,44 @@ Public Class FormsTests
         Assert.Equal({0, 1, 3}, checkedAt)
     End Sub
 
+    ''' <summary>
+    ''' Force close set to Yes is saved when the shutdown dialog closes and comes back at the next open.
+    ''' </summary>
+    <Fact>
+    Public Sub Shutdown_ForceCloseYesComesBackAtTheNextOpen()
+        Settings()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegServicePath & "\Shutdown").Close()
+        Dim sd As New frmshutdown
+        sd.DeVtoShutDOwn = "PC1"
+        sd.Show()
+        sd.Combo1.Text = "Yes"
+        sd.Close()
+        Dim again As New frmshutdown
+        again.Show()
+        Dim kept As String = again.Combo1.Text
+        again.Dispose()
+        Assert.Equal("Yes", kept)
+    End Sub
+
+    ''' <summary>
+    ''' A class list build that fails (here WMI, which Mono lacks) leaves no WMIClasses.dat behind, so the
+    ''' next open tries the build again.
+    ''' </summary>
+    <Fact>
+    Public Sub WmiClassList_FailedBuildLeavesNoFile()
+        Settings()
+        Dim dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "formstests_wmi")
+        IO.Directory.CreateDirectory(dir)
+        Dim saved As String = GLobals.DefDir
+        GLobals.DefDir = dir & "\"
+        Try
+            Dim msgs As List(Of String) = LicTests.Messages(Sub() Call (New frmWMIBuild).ShowDialog())
+            Assert.Single(msgs)
+            Assert.StartsWith("Unable to create WMI Class List file.", msgs(0))
+            Assert.False(IO.File.Exists(IO.Path.Combine(dir, "WMIClasses.dat")))
+        Finally
+            GLobals.DefDir = saved
+        End Try
+    End Sub
+
 End Class

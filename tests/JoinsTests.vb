@@ -674,4 +674,20 @@ Public Class JoinsTests
         q.Close()
     End Sub
 
+    <Fact>
+    Public Sub TaskList_DropsTheRowOfARemovedTask()
+        Dim f As Form1 = NewForm()
+        Dim kept As Integer = GLobals.AddtoTaskList("Joins kept task", "JOINS", "NORMAL")
+        Dim gone As Integer = GLobals.AddtoTaskList("Joins removed task", "JOINS", "NORMAL")
+        f.tasklist_view.PerformClick()
+        Dim tl As frmTaskList = CType(GetType(Form1).GetField("tasklist", Flags).GetValue(f), frmTaskList)
+        GLobals.RemoveFromTaskList(gone)
+        GetType(frmTaskList).GetMethod("UpdateTaskList", Flags).Invoke(tl, Nothing)
+        Dim texts As List(Of String) = tl.ListView1.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text).ToList()
+        GLobals.RemoveFromTaskList(kept)
+        tl.Dispose()
+        Assert.Contains("Joins kept task", texts)
+        Assert.DoesNotContain("Joins removed task", texts)
+    End Sub
+
 End Class
