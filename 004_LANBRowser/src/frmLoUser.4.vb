@@ -139,12 +139,16 @@ Partial Public Class frmLoUser
         End If
 
 
-        ' This write has no Try. An error here leaves the method, so the steps after it, the
-        ' changelog entry and the new baseline are all skipped.
+        ' An error here shows a message, and the steps after it, the changelog entry and the
+        ' new baseline still run.
         If cblocalpath.Checked = True Then
             If Not svHomePath = tblocalpath.Text Then
-                userobj.HomeDirectory = tblocalpath.Text
-                userobj.SetInfo()
+                Try
+                    userobj.HomeDirectory = tblocalpath.Text
+                    userobj.SetInfo()
+                Catch e As Exception
+                    MsgBox("Unable to set Home Directory")
+                End Try
 
             End If
         End If
