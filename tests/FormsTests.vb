@@ -256,4 +256,20 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>Modify on a results row that holds only an error text leaves the window as it is.</summary>
+    <Fact>
+    Public Sub CreateUsersResults_ModifyOnARowWithoutFieldsDoesNothing()
+        GLobals.CreateUserFile = IO.Path.Combine(IO.Path.GetTempPath(), "formstests_creuser.tmp")
+        IO.File.WriteAllLines(GLobals.CreateUserFile, {"Error creating bob"})
+        Dim r As New frmcreateUserResp
+        r.Show()
+        r.ListView1.Items(0).Selected = True
+        Try
+            r.ModifyUser.PerformClick()
+            Assert.True(r.Visible)
+        Finally
+            r.Dispose()
+        End Try
+    End Sub
+
 End Class
