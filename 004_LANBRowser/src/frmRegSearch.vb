@@ -200,6 +200,7 @@ Public Class frmRegSearch
                 childNode.Tag = path & "\" & valueName
                 childNode = Nothing
             Next
+            regKey.Close()
         Catch ex As Exception
         End Try
 
@@ -499,7 +500,7 @@ Public Class frmRegSearch
         For ind = xArr.Length - 1 To 0 Step -1
             hb = False
             For x02 = ListView2.Items.Count - 1 To 0 Step -1
-                If xArr(ind) < ListView2.Items.Count Then
+                If xArr(ind) < ListView1.Items.Count Then
                     If ListView2.Items.Item(x02).Text = ListView1.Items.Item(xArr(ind)).Text Then
                         hb = True
                         Exit For
@@ -756,7 +757,6 @@ Public Class frmRegSearch
         Dim SearchParms As GLOBALS.SearchParameters
         If sfor.Text.Length = 0 Then
             MsgBox("Please enter search data")
-            GlobalInUse = False
             Return False
         End If
         ' GlobalInUse is a busy flag shared through GLOBALS. While it is set, a wait window is
@@ -777,14 +777,6 @@ Public Class frmRegSearch
         Catch ex As Exception
         End Try
         GlobalInUse = True
-        ' The selected names go onto the shared GlobalCollection queue in list order.
-        For II = 0 To ListView2.Items.Count - 1
-            If DoingDomains Then
-                GlobalCollection.Enqueue(ListView2.Items.Item(II).Text)
-            Else
-                GlobalCollection.Enqueue(ListView2.Items.Item(II).Text)
-            End If
-        Next
         Dim sbits As Array
         Dim i As Integer
         Dim s As String
@@ -873,6 +865,9 @@ Public Class frmRegSearch
                         .field2 = whereq.Replace("'", "")
                         .andoroption = andoror
                     End With
+                    colname = String.Empty
+                    op1 = String.Empty
+                    whereq = String.Empty
                     r_ind = r_ind + 1
                 End If
             Next
@@ -914,6 +909,15 @@ Public Class frmRegSearch
             SearchParms.OtherParameters(0) = settings
             SearchParms.OtherParameters(1) = Label7.Text
             SearchParms.OtherParameters(2) = sfor.Text
+            ' The selected names go onto the shared GlobalCollection queue in list order, only once
+            ' every line has parsed.
+            For II = 0 To ListView2.Items.Count - 1
+                If DoingDomains Then
+                    GlobalCollection.Enqueue(ListView2.Items.Item(II).Text)
+                Else
+                    GlobalCollection.Enqueue(ListView2.Items.Item(II).Text)
+                End If
+            Next
             SearchStuff = SearchParms
             ' The flag is released on the success and exception paths so that a later search is
             ' not left waiting.
@@ -943,6 +947,7 @@ Public Class frmRegSearch
         Dim s As String
         Dim SParms As GLOBALS.SearchParameters
         SParms = GetSearchParms2()
+        If SParms.OtherParameters Is Nothing Then Exit Sub
         If ListView2.Items.Count = 0 Then Exit Sub
         Dim fd As Integer
         Dim Ilist() As String
@@ -981,7 +986,12 @@ Public Class frmRegSearch
             fcontext = ssave
             ' fd + 11 skips the ten characters of "\Favorites" plus the backslash that follows.
             fcontext = Mid(fcontext, fd + 11, fcontext.Length)
-            fcontext = Mid(fcontext, 1, fcontext.Length - (rarr(rarr.Length - 1).Length + 1))
+            ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+            If fcontext.ToUpper <> rarr(rarr.Length - 1).ToUpper Then
+                fcontext = Mid(fcontext, 1, fcontext.Length - (rarr(rarr.Length - 1).Length + 1))
+            Else
+                fcontext = DefDir & "Favorites"
+            End If
             ssave = rarr(rarr.Length - 1)
         End If
         ReDim Ilist(Me.ListView2.Items.Count - 1)
