@@ -11,6 +11,7 @@ Public Class frmScheduleTask
     Private SearchParms As SearchParameters
     Private SelDeviceList As Queue = New Queue
     Private DoingDomains As Boolean = False
+    Private SelectionsDone As Boolean = False
 
     Public WithEvents FillComboBox As GetReportColumns
 
@@ -307,7 +308,7 @@ Public Class frmScheduleTask
                 f = False
                 'first check and make sure device is not on the list already --
                 For j = (ListView2.Items.Count - 1) To 0 Step -1
-                    If Sel(K) < ListView2.Items.Count Then
+                    If Sel(K) < ListView1.Items.Count Then
                         If ListView2.Items(j).Text = ListView1.Items(Sel(K)).Text Then
                             f = True 'it already exists...
                             Exit For
@@ -692,6 +693,7 @@ Public Class frmScheduleTask
         End Try
 
         GlobalInUse = True
+        SelectionsDone = False
 
         Dim strTime, strHr, strMin, strSec As String
         ' Val reads the leading number in the text. The allowed ranges are 0–23 for the hour and
@@ -706,9 +708,9 @@ Public Class frmScheduleTask
             strHr = tbhour.Text : strMin = tbmin.Text : strSec = tbsec.Text
             ' Pads each part to two digits; the text boxes take at most two characters. For
             ' example, hour "7" becomes "07".
-            If strHr.Length < 2 Then strHr = "0" & strHr
-            If strMin.Length < 2 Then strMin = "0" & strMin
-            If strSec.Length < 2 Then strSec = "0" & strSec
+            strHr = strHr.PadLeft(2, "0"c)
+            strMin = strMin.PadLeft(2, "0"c)
+            strSec = strSec.PadLeft(2, "0"c)
             For I As Integer = 0 To ListView2.Items.Count - 1
                 If DoingDomains Then
                     GlobalCollection.Enqueue(ListView2.Items.Item(I).Text)
@@ -771,14 +773,12 @@ Public Class frmScheduleTask
                 SearchP.OtherParameters(3) = strHr & strMin & strSec & vbTab & t
 
                 SearchStuff = SearchP
+                SelectionsDone = True
             Catch ex As Exception
                 MsgBox("Error in Where Statement ")
-                Exit Sub
             End Try
-
-
-            GlobalInUse = False
         End If
+        GlobalInUse = False
     End Sub
 
     ''' <summary>
@@ -796,6 +796,7 @@ Public Class frmScheduleTask
         End If
 
         GetGlobalSelectionsDev("Scheduled Jobs")
+        If Not SelectionsDone Then Exit Sub
         ' Setting DialogResult closes the dialog when it was shown modally.
         DialogResult = Windows.Forms.DialogResult.OK
 
@@ -812,6 +813,7 @@ Public Class frmScheduleTask
         ' Built before the empty-list check, so an invalid-time message can appear even when
         ' nothing is saved.
         Dim FSP As SearchParameters = GetSearchParms2()
+        If FSP.OtherParameters Is Nothing Then Return
         If ListView2.Items.Count = 0 Then Return 'Nothing to save.
 
         'GET NAME FOR FAVORITE AND SAVE IT HERE IF NOT CANCELED -
@@ -840,7 +842,12 @@ Public Class frmScheduleTask
         're-size to get only the part we want - 
         relativepath = Mid(relativepath, startpos + 11, relativepath.Length)
         'Get rid of the file name, too.  We just want path minus existing favorites dir and filename
-        relativepath = Mid(relativepath, 1, relativepath.Length - (path(path.Length - 1).Length + 1))
+        ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+        If relativepath.ToUpper <> path(path.Length - 1).ToUpper Then
+            relativepath = Mid(relativepath, 1, relativepath.Length - (path(path.Length - 1).Length + 1))
+        Else
+            relativepath = DefDir & "Favorites"
+        End If
         favfilename = path(path.Length - 1)
         Dim I As Integer
         ReDim strlist(ListView2.Items.Count - 1)
@@ -877,9 +884,9 @@ Public Class frmScheduleTask
             Else
                 Dim strhour As String, strmin As String, strsec As String
                 strhour = tbhour.Text : strmin = tbmin.Text : strsec = tbsec.Text
-                If strhour.Length < 2 Then strhour = "0" & strhour
-                If strmin.Length < 2 Then strmin = "0" & strmin
-                If strsec.Length < 2 Then strsec = "0" & strsec
+                strhour = strhour.PadLeft(2, "0"c)
+                strmin = strmin.PadLeft(2, "0"c)
+                strsec = strsec.PadLeft(2, "0"c)
                 ' New String(4) makes five slots, indexed 0 to 4.
                 sp.OtherParameters = New String(4) {}
                 sp.OtherParameters(0) = tbcmd.Text
