@@ -690,4 +690,49 @@ Public Class JoinsTests
         Assert.DoesNotContain("Joins removed task", texts)
     End Sub
 
+    ''' <summary>
+    ''' Program search whose second where line lacks its quoted value: OK shows the error instead of
+    ''' reusing the first line's value, keeps the dialog open and queues no device.
+    ''' </summary>
+    <Fact>
+    Public Sub ProgramSearch_SecondWhereLineWithoutValueShowsTheErrorAndQueuesNothing()
+        LANBmain.MainForm = NewForm()
+        GLobals.DetailedQuery = "Program Search"
+        GLobals.GlobalCollection.Clear()
+        Dim q As New frmInstSearch
+        q.Show()
+        q.ListView2.Items.Add(New ListViewItem({"PC1", "Workstation"}))
+        q.tbQueryString.Text = "notepad"
+        q.TextBox2.Text = "'Application Name' Contains 'note'" & vbCrLf & "AND 'Device' Equals PC1"
+        Assert.Equal({"Error in Where Statement "}, LicTests.Messages(Sub() q.bnOk.PerformClick()))
+        Assert.Empty(GLobals.GlobalCollection)
+        Assert.Equal(DialogResult.None, q.DialogResult)
+        q.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Scheduled job with an hour of 25: OK shows the message, keeps the dialog open and releases
+    ''' the shared flag, so the next OK does not wait for it forever.
+    ''' </summary>
+    <Fact>
+    Public Sub ScheduleTask_InvalidHourStaysOpenAndReleasesTheSharedFlag()
+        LANBmain.MainForm = NewForm()
+        GLobals.GlobalInUse = False
+        GLobals.GlobalCollection.Clear()
+        Dim q As New frmScheduleTask
+        q.Show()
+        q.ListView2.Items.Add(New ListViewItem({"PC1", "Workstation"}))
+        q.tbcmd.Text = "backup.cmd"
+        q.tbhour.Text = "25"
+        Try
+            Assert.Equal({"Invalid Hour"}, LicTests.Messages(Sub() q.bnOk.PerformClick()))
+            Assert.False(GLobals.GlobalInUse)
+            Assert.Empty(GLobals.GlobalCollection)
+            Assert.Equal(DialogResult.None, q.DialogResult)
+        Finally
+            GLobals.GlobalInUse = False
+            q.Close()
+        End Try
+    End Sub
+
 End Class
