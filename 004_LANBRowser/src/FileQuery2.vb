@@ -849,7 +849,12 @@ Public Class FileQuery2
         End If
         favoritepath = name
         favoritepath = Mid(favoritepath, n + 11, favoritepath.Length)
-        favoritepath = Mid(favoritepath, 1, Math.Max(0, favoritepath.Length - (str(str.Length - 1).Length + 1)))
+        ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+        If favoritepath.ToUpper <> str(str.Length - 1).ToUpper Then
+            favoritepath = Mid(favoritepath, 1, favoritepath.Length - (str(str.Length - 1).Length + 1))
+        Else
+            favoritepath = DefDir & "Favorites"
+        End If
 
         name = (str(str.Length - 1))
         Dim otherparms As Object()
