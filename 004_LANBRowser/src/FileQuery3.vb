@@ -1021,7 +1021,12 @@ Public Class FileQuery3
         Else
             somepath = g
             somepath = Mid(somepath, stpath + 11, somepath.Length)
-            somepath = Mid(somepath, 1, Math.Max(0, somepath.Length - (somename(somename.Length - 1).Length + 1)))
+            ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+            If somepath.ToUpper <> somename(somename.Length - 1).ToUpper Then
+                somepath = Mid(somepath, 1, somepath.Length - (somename(somename.Length - 1).Length + 1))
+            Else
+                somepath = DefDir & "Favorites"
+            End If
 
             g = somename(somename.Length - 1)
             ReDim somedevs(Me.ListView2.Items.Count - 1)
