@@ -817,7 +817,12 @@ Public Class frmDetailedQuery2
         fpath = SaveFaveName
         'now trim off the favorites
         fpath = Mid(fpath, sModality + 11, fpath.Length)
-        fpath = Mid(fpath, 1, Math.Max(0, fpath.Length - (svcs(svcs.Length - 1).Length + 1)))
+        ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+        If fpath.ToUpper <> svcs(svcs.Length - 1).ToUpper Then
+            fpath = Mid(fpath, 1, fpath.Length - (svcs(svcs.Length - 1).Length + 1))
+        Else
+            fpath = DefDir & "Favorites"
+        End If
         SaveFaveName = svcs(svcs.Length - 1)
 
         'get devices
