@@ -473,7 +473,12 @@ Public Class frmFileCompare
         ' For D:\Favorites\Net\Sites\Daily, nin = 3 and this gives "Net\Sites\Daily". The next
         ' line cuts it to "Net\Sites", and s becomes "Daily".
         rootroute = Mid(rootroute, nin + 11, rootroute.Length)
-        rootroute = Mid(rootroute, 1, rootroute.Length - (sp(sp.Length - 1).Length + 1))
+        ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+        If rootroute.ToUpper <> sp(sp.Length - 1).ToUpper Then
+            rootroute = Mid(rootroute, 1, rootroute.Length - (sp(sp.Length - 1).Length + 1))
+        Else
+            rootroute = DefDir & "Favorites"
+        End If
         s = sp(sp.Length - 1)
         ReDim ax(ListView1.Items.Count - 1)             'Put items in this array
         For i = 0 To ListView1.Items.Count - 1
