@@ -30,7 +30,7 @@ Module modImpersonate
       ByVal ImpersonationLevel As Integer,
       ByRef DuplicateTokenHandle As IntPtr) As Integer
 
-    Private Declare Auto Function LoadUserProfile Lib "userenv.dll" (ByVal hToken As Integer, ByRef lpProfileInfo As PROFILEINFO) As Integer
+    Private Declare Ansi Function LoadUserProfile Lib "userenv.dll" (ByVal hToken As Integer, ByRef lpProfileInfo As PROFILEINFO) As Integer
     Private Declare Auto Function CreateEnvironmentBlock Lib "userenv.dll" (ByRef lpEnvironment As String, ByVal hToken As Integer, ByVal bInherit As Integer) As Integer
     Private Declare Auto Function CreateEnvironmentBlock1 Lib "userenv.dll" Alias "CreateEnvironmentBlock" (ByRef lpEnvironment As IntPtr, ByVal hToken As Integer, ByVal bInherit As Integer) As Integer
 
@@ -209,6 +209,7 @@ Module modImpersonate
 
                 swic = New System.Security.Principal.WindowsIdentity(dupeTokenHandle)
                 moImpersonationContext = swic.Impersonate()
+                CloseHandle(dupeTokenHandle.ToInt32())
 
                 If moImpersonationContext Is Nothing Then
                     Return 0
@@ -218,6 +219,7 @@ Module modImpersonate
                 End If
 
             Else
+                CloseHandle(tokenHandle.ToInt32())
                 Return 0
 
             End If
@@ -234,7 +236,6 @@ Module modImpersonate
     ''' </summary>
     Public Function RunProcAs(ByVal sFile As String, ByVal sUser As String, ByVal sPass As String, ByVal sDomain As String, ByVal bHide As Boolean) As Boolean
 
-        Dim hProcess As Integer
         Dim hToken As Integer
         Dim li As Long
 
@@ -267,7 +268,7 @@ Module modImpersonate
 
             ' LoadUserProfile needs dwSize set to the structure size before the call.
             ui.dwSize = Runtime.InteropServices.Marshal.SizeOf(ui)
-            ui.lpUserName = Space(200)
+            ui.lpUserName = sUser
             li = LoadUserProfile(hToken, ui)
             If li = 0 Then
                 li = Runtime.InteropServices.Marshal.GetLastWin32Error
@@ -301,7 +302,7 @@ Module modImpersonate
 
             ' With STARTF_USESHOWWINDOW set, wShowWindow below decides whether the window is
             ' hidden or shown normally.
-            StartupInfo.dwFlags = STARTF_USESHOWWINDOW Or STARTF_USESTDHANDLES
+            StartupInfo.dwFlags = STARTF_USESHOWWINDOW
             StartupInfo.cb = Runtime.InteropServices.Marshal.SizeOf(StartupInfo)
 
             Dim sGeneral As String
@@ -325,7 +326,7 @@ Module modImpersonate
                 ' For C:\Apps\tool.exe the last part is "tool.exe" and tmp becomes "C:\Apps\",
                 ' used as the new process's current directory.
                 tmp = Mid(tmp, 1, tmp.Length - parts(parts.Length - 1).Length)
-                li = CreateProcessAsUser(hToken, parts(parts.Length - 1), sFile, ProcessAttributes, ThreadAttributes, 1, NORMAL_PRIORITY_CLASS, slpEnv, tmp, StartupInfo, PI)
+                li = CreateProcessAsUser(hToken, Nothing, sFile, ProcessAttributes, ThreadAttributes, 1, NORMAL_PRIORITY_CLASS, slpEnv, tmp, StartupInfo, PI)
 
 
             Catch ex As Exception
@@ -345,7 +346,6 @@ Module modImpersonate
             ' references to it.
             CloseHandle(PI.hProcess)
             CloseHandle(PI.hThread)
-            CloseHandle(hProcess)
 
             RunProcAs = True
 
@@ -354,6 +354,7 @@ Module modImpersonate
             RunProcAs = False
 
         End Try
+        CloseHandle(hToken)
 
     End Function
 End Module
