@@ -111,14 +111,14 @@ Public Structure DOMAIN_CONTROLLER_INFO
         If GLobals.IsADomain(lbp.Name) Then
             ' Entry 0 is always the machine with a "\\" prefix. ComboBox1_SelectedIndexChanged
             ' uses that prefix to set IsLocal.
-            ComboBox1.Items.Add("\\" & Dname)
+            ComboBox1.Items.Add("\\" & S)
             ComboBox1.Items.Add(lbp.Name)
             GetTrusts(lbp.Name)
             ' Setting SelectedIndex raises SelectedIndexChanged, which fills the account list. It
             ' runs after the trusts are added so the combo is complete first.
             ComboBox1.SelectedIndex = 0
         Else
-            ComboBox1.Items.Add("\\" & Dname)
+            ComboBox1.Items.Add("\\" & S)
             ComboBox1.SelectedIndex = 0
         End If
     End Sub
@@ -127,7 +127,7 @@ Public Structure DOMAIN_CONTROLLER_INFO
         Dim udc As String = GetDCName(S)
         Dim DC As DS_DOMAIN_TRUSTS
         Dim Domains As IntPtr
-        Dim retval As Integer = DsEnumerateDomainTrusts(udc, DS_DOMAIN_DIRECT_INBOUND, Domains, DomainCount)
+        Dim retval As Integer = DsEnumerateDomainTrusts(udc, DS_DOMAIN_DIRECT_OUTBOUND, Domains, DomainCount)
         If retval = 0 Then
             Dim i As Integer
             Dim p As System.IntPtr = Domains
@@ -211,6 +211,8 @@ Public Structure DOMAIN_CONTROLLER_INFO
 
                 ' Class names are compared upper-cased, so the provider's casing does not matter.
                 If myitem.Class.ToUpper = "USER" Or myitem.Class.ToUpper = "GROUP" Then
+                    ST = String.Empty
+                    DS = String.Empty
                     Try
                         ST = myitem.Name
                         DS = CObj(myitem).Description
