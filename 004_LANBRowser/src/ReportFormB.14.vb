@@ -478,7 +478,7 @@ Partial Public Class ReportFormB
         Catch ex As Exception
             MsgBox("StopDependentServices2 Error:" & ex.Message)
         End Try
-        ' An exception from here on is caught and discarded, and the function still returns True.
+        ' An exception from here on is reported and the function returns False.
         Try
 
             db.SetdlgText("Stopping " & sname.DisplayName)
@@ -497,7 +497,9 @@ Partial Public Class ReportFormB
             Call UpdateStatus(sname.MachineName, sname.DisplayName, "")
 
         Catch ex As Exception
-
+            If Done = False Then db.CancelIT()
+            MsgBox("StopDependentServices3 Error:" & ex.Message)
+            Return False
         End Try
         Return True
 
