@@ -196,6 +196,8 @@ Public Class fileDirSelect
             tv.SelectedNode = xx
             tv.LabelEdit = True
             tv.SelectedNode.Expand()
+            xx.EnsureVisible()
+            xx.BeginEdit()
         End If
     End Sub
 
