@@ -243,7 +243,13 @@ Public Class frmInstallSrv1
             tv.SelectedNode.Tag = CStr(tv.SelectedNode.Parent.Tag) & "\" & e.Label
         End If
         'Create the sub-directory
-        System.IO.Directory.CreateDirectory(CStr(tv.SelectedNode.Tag))
+        Try
+            System.IO.Directory.CreateDirectory(CStr(tv.SelectedNode.Tag))
+        Catch ex As Exception
+            MsgBox("The folder could not be created: " & ex.Message)
+            e.CancelEdit = True
+            e.Node.Remove()
+        End Try
     End Sub
 
 End Class
