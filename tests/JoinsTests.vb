@@ -735,4 +735,33 @@ Public Class JoinsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub TaskCalls_AfterTheLastTaskIsRemovedFindNoTaskAndLeaveTheListFree()
+        NewForm()
+        Dim gone As Integer = GLobals.AddtoTaskList("Joins last task", "JOINS", "NORMAL")
+        For Each t As GLobals.TaskStuff In GLobals.Tasks.ToArray()
+            GLobals.RemoveFromTaskList(t.taskid)
+        Next
+        Assert.Equal(GLobals.TaskStatuses.unknown, GLobals.GetTaskStatus(gone))
+        Assert.Null(GLobals.GetTaskLogFile(gone))
+        Assert.False(GLobals.TaskBusy)
+    End Sub
+
+    <Fact>
+    Public Sub AddtoTaskList_GivesDistinctIdsWhenTheSeedCannotBeSaved()
+        NewForm()
+        Dim key As String = GLobals.AppRegParmPath
+        GLobals.AppRegParmPath = key & "\Missing"
+        Dim one, two As Integer
+        Try
+            one = GLobals.AddtoTaskList("Joins seed one", "JOINS", "NORMAL")
+            two = GLobals.AddtoTaskList("Joins seed two", "JOINS", "NORMAL")
+        Finally
+            GLobals.AppRegParmPath = key
+        End Try
+        GLobals.RemoveFromTaskList(one)
+        GLobals.RemoveFromTaskList(two)
+        Assert.NotEqual(one, two)
+    End Sub
+
 End Class
