@@ -41,6 +41,7 @@ Public Class frmQueryAD
 
     End Sub
     Private DoingDomains As Boolean = False
+    Private WhereParseFailed As Boolean = False
     Private Sub FrmInit()
         Initialized = True
         Me.ListView1.Items.Clear()
@@ -201,7 +202,7 @@ Public Class frmQueryAD
         Dim f As GlInUse
         ' GlobalInUse guards the shared GLobals collections. This waits, with DoEvents keeping the
         ' window responsive, until the flag is released and then takes it. It is set back to False
-        ' at the end of this routine.
+        ' at the end of this routine, or with the queue when a where line fails to parse.
         If GLobals.GlobalInUse = True Then
             f = New GlInUse
             f.Show()
@@ -227,6 +228,7 @@ Public Class frmQueryAD
         Next
 
         'where
+        WhereParseFailed = False
         Try
             ' Button5 joins lines with CR LF, so after splitting on CR each later piece still
             ' starts with LF. That LF is cut off just below.
@@ -308,6 +310,9 @@ Public Class frmQueryAD
             GLobals.SearchStuff = tempsearch
         Catch ue As Exception
             MsgBox("Error in Where Statement ")
+            WhereParseFailed = True
+            GLobals.GlobalCollection.Clear()
+            GLobals.GlobalInUse = False
             Exit Sub
         End Try
         GLobals.GlobalInUse = False
@@ -324,7 +329,10 @@ Public Class frmQueryAD
         ' below then overwrites SearchStuff with a version that also carries the class and
         ' property list, so it must stay after this call.
         GetGlobalSelectionsDev(GLobals.DetailedQuery)
-
+        If WhereParseFailed Then
+            Me.Cursor = Cursors.Default
+            Exit Sub
+        End If
 
         Dim tstr As String = ComboBox1.Text
         Dim i As Integer
@@ -347,6 +355,7 @@ Public Class frmQueryAD
             Dim xline As String
             Dim tpos As Integer
             Dim tempsearch As New GLobals.SearchParameters
+            tempsearch.QueryType = GLobals.DetailedQuery
             'add other parameters
             For ind = 0 To lines.Length - 1
                 If lines(ind).Length > 0 Then
@@ -397,23 +406,22 @@ Public Class frmQueryAD
                         .field2 = field2
                         .andoroption = andorpos
                     End With
-                    ' ReDim to Count gives Count + 1 slots. Slot 0 holds the class and slots 1
-                    ' onward hold the selected properties in list order. This is rebuilt on every
-                    ' where line with the same content.
-                    ReDim Preserve tempsearch.OtherParameters(ListBox2.SelectedItems.Count)
-                    tempsearch.OtherParameters(0) = ComboBox1.Text
-                    Dim k As Integer = 1
-                    Dim kj As Integer
-                    For Each kj In ListBox2.SelectedIndices
-                        tempsearch.OtherParameters(k) = ListBox2.Items(kj)
-                        k = k + 1
-                    Next
                     ' Cleared so the next line does not inherit a part this line lacked.
                     F1 = String.Empty
                     op1 = String.Empty
                     field2 = String.Empty
                     y = y + 1
                 End If
+            Next
+            ' ReDim to Count gives Count + 1 slots. Slot 0 holds the class and slots 1
+            ' onward hold the selected properties in list order.
+            ReDim Preserve tempsearch.OtherParameters(ListBox2.SelectedItems.Count)
+            tempsearch.OtherParameters(0) = ComboBox1.Text
+            Dim k As Integer = 1
+            Dim kj As Integer
+            For Each kj In ListBox2.SelectedIndices
+                tempsearch.OtherParameters(k) = ListBox2.Items(kj)
+                k = k + 1
             Next
             GLobals.SearchStuff = tempsearch
         Catch ue As Exception
@@ -437,6 +445,7 @@ Public Class frmQueryAD
         Dim fname As String
 
         Dim searchparams As GLobals.SearchParameters = GetSearchParms2()
+        If WhereParseFailed Then Exit Sub
         Dim i As Integer
         Dim onoffFav() As String
         If ListView1.SelectedItems.Count = 0 Then Exit Sub
@@ -457,7 +466,12 @@ Public Class frmQueryAD
             'build the directory (Containername) name
             directory = fname
             directory = Mid(directory, i + 11, directory.Length)
-            directory = Mid(directory, 1, directory.Length - (frmparts(frmparts.Length - 1).Length + 1))
+            ' A name straight under Favorites, with no folder between, is saved in Favorites itself.
+            If directory.ToUpper <> frmparts(frmparts.Length - 1).ToUpper Then
+                directory = Mid(directory, 1, directory.Length - (frmparts(frmparts.Length - 1).Length + 1))
+            Else
+                directory = DefDir & "Favorites"
+            End If
             fname = frmparts(frmparts.Length - 1)
             'build the fields name
             Dim zarray(ListView1.SelectedItems.Count - 1) As String
@@ -482,6 +496,7 @@ Public Class frmQueryAD
         'make sure the where parameters are saved
         'in case they do not click the add button
         Dim ind As Integer
+        WhereParseFailed = False
         Try
 
             Dim lines() As String = TextBox2.Text.Split(ChrW(13))
@@ -556,6 +571,7 @@ Public Class frmQueryAD
             Return Results
         Catch ue As Exception
             MsgBox("Error in Where Statement ")
+            WhereParseFailed = True
             Exit Function
         End Try
 
