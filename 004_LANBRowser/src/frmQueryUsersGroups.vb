@@ -34,6 +34,7 @@ Public Class frmQueryUsersGroups
     Private SelDeviceList As New Queue
     Private DoingDomains As Boolean = False
     Private SelectionsDone As Boolean = False
+    Private WhereParseFailed As Boolean = False
     ''' <summary>
     ''' Placeholder text for the child added under each unloaded tree node.
     ''' </summary>
@@ -527,8 +528,8 @@ Public Class frmQueryUsersGroups
     End Sub
 
     ''' <summary>
-    ''' removeIndex is never assigned, so it stays 0. Only the item at the first position of
-    ''' SelectedIndices is removed, whatever else is selected.
+    ''' Every selected item is removed, highest index first, so the remaining indices stay
+    ''' valid.
     ''' </summary>
     Private Sub lvRemoveFromSelected()
         Dim x As Integer
@@ -542,7 +543,10 @@ Public Class frmQueryUsersGroups
             selectedindex = ListView2.SelectedIndices(i)
             ListView2Vals(i) = selectedindex
         Next i
-        ListView2.Items(ListView2Vals(removeIndex)).Remove()
+        Array.Sort(ListView2Vals)
+        For removeIndex = ListView2Vals.Length - 1 To 0 Step -1
+            ListView2.Items(ListView2Vals(removeIndex)).Remove()
+        Next removeIndex
     End Sub
 
 
@@ -908,6 +912,7 @@ Public Class frmQueryUsersGroups
 
         faver = New LBFavs()
         Dim params As GLobals.SearchParameters = GetSearchParms2()
+        If WhereParseFailed Then Exit Sub
         Dim faveDir As String
         If ListView2.Items.Count = 0 Then
             Exit Sub
@@ -1122,6 +1127,7 @@ Public Class frmQueryUsersGroups
     Private Function GetSearchParms2() As GLobals.SearchParameters
         Dim x, y As Integer
         Dim sc(), blankstring As String
+        WhereParseFailed = False
         Try
             Dim parms As GLobals.SearchParameters
             Dim Mfield, Mop, mdata, testop As String
@@ -1202,6 +1208,7 @@ Public Class frmQueryUsersGroups
         Catch ex As Exception
 
             MsgBox("Error in Where Statement ")
+            WhereParseFailed = True
             Exit Function
         End Try
     End Function
