@@ -91,9 +91,10 @@ Public Class frmRemfromGroup
 	''' a failed delete is ignored.
 	''' </summary>
 	Private Sub FrmINit()
+		Dim F1 As IO.StreamReader = Nothing
 		Try
 			Dim aline As String
-			Dim F1 As New IO.StreamReader(GroupToAddtoINputfile)
+			F1 = New IO.StreamReader(GroupToAddtoINputfile)
 			Dim fields() As String
 			Dim entry(1) As String
 			Dim lvi As ListViewItem
@@ -122,7 +123,9 @@ Public Class frmRemfromGroup
 			FileIsOk = True
 		Catch ex As Exception
 			FileIsOk = False
+			If F1 IsNot Nothing Then F1.Close()
 		End Try
+		If Domname Is Nothing Then Domname = String.Empty
 		' Index 0 of cbdomains is always the file's domain. GetTrusts only appends trusted domains
 		' after it.
 		cbdomains.Items.Clear()
@@ -193,7 +196,7 @@ Dim lpszNetBIOSDomainName As String
 		PDC = GetDCName(S)
 
 		'Enumerate all trusts 
-		Dim Result As Integer = DsEnumerateDomainTrusts(PDC, DS_DOMAIN_DIRECT_INBOUND, domobj, dcount)
+		Dim Result As Integer = DsEnumerateDomainTrusts(PDC, DS_DOMAIN_DIRECT_INBOUND Or DS_DOMAIN_DIRECT_OUTBOUND, domobj, dcount)
 
 		Const ERROR_SUCCESS As Integer = 0
 		If Result = ERROR_SUCCESS Then
@@ -792,6 +795,8 @@ Dim lpszNetBIOSDomainName As String
 		Return String.Empty
     End Function
 	Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
+		Dim result1 As SearchResultCollection = Nothing
+		Dim result2 As SearchResultCollection = Nothing
 		Try
             Dim m As String = thepath
 
@@ -808,7 +813,7 @@ Dim lpszNetBIOSDomainName As String
             mysearcher.PageSize = 1000
             mysearcher.Filter = "(&(objectCategory=user)(name=" & safeMask & "*))"
             mysearcher.SearchRoot.Path = m
-            Dim result1 As SearchResultCollection = mysearcher.FindAll
+            result1 = mysearcher.FindAll
             uindex = result1.Count
             zindex += uindex
 
@@ -816,7 +821,7 @@ Dim lpszNetBIOSDomainName As String
             mysearcher1.PageSize = 1000
             mysearcher1.Filter = "(&(objectCategory=group)(name=" & safeMask & "*))"
             mysearcher1.SearchRoot.Path = m
-            Dim result2 As SearchResultCollection = mysearcher1.FindAll
+            result2 = mysearcher1.FindAll
             xindex = result2.Count
             zindex += result2.Count
 
@@ -824,6 +829,7 @@ Dim lpszNetBIOSDomainName As String
             ' that user, otherwise the first group is returned. No hits returns an empty string.
             If zindex > 1 Then
                 x1 = New selSearch
+                SearchResponse = String.Empty
                 x1.SearchRoot = thepath
                 x1.SearchFor = SearchMask
                 If x1.ShowDialog(Me) = DialogResult.Cancel Then SearchCancelled = True
@@ -841,6 +847,7 @@ Dim lpszNetBIOSDomainName As String
                     End If
                     MyDesc(1) = thepath
                     MyDesc(2) = de.Properties("description").Value
+                    de.Dispose()
                     Return thepath & "\" & MyDesc(0)
                 Next
 
@@ -857,6 +864,7 @@ Dim lpszNetBIOSDomainName As String
 
                         MyDesc(1) = thepath
                         MyDesc(2) = de.Properties("description").Value
+                        de.Dispose()
                         Return thepath & "\" & MyDesc(0)
 
                     Next
@@ -866,6 +874,10 @@ Dim lpszNetBIOSDomainName As String
             Return String.Empty
         Catch ex As Exception
 			MsgBox("Error during VerifyDomainUser:" & ex.Message)
+			Return String.Empty
+		Finally
+			If result1 IsNot Nothing Then result1.Dispose()
+			If result2 IsNot Nothing Then result2.Dispose()
 		End Try
 	End Function
 	''' <summary>
