@@ -108,7 +108,7 @@ Public Class frmAddToGroup
     ''' </summary>
     Private Sub FrmINit()
         Dim S As String
-        Dim x As IO.StreamReader
+        Dim x As IO.StreamReader = Nothing
         Try
             FileIsOk = False
             x = New IO.StreamReader(GroupToAddtoINputfile)
@@ -144,7 +144,9 @@ Public Class frmAddToGroup
 
         Catch ex As Exception
             FileIsOk = False
+            If x IsNot Nothing Then x.Close()
         End Try
+        If Domname Is Nothing Then Domname = String.Empty
         ' Runs even when reading failed, so the domain list is built from whatever Domname holds.
         cbdomains.Items.Clear()
         cbdomains.Items.Add(Domname)
@@ -220,7 +222,7 @@ Public Class frmAddToGroup
         Dim out As DS_DOMAIN_TRUSTS
         Dim Domains As IntPtr
         Dim Ret As Integer = DsEnumerateDomainTrusts(dcname, _
-                           DS_DOMAIN_DIRECT_INBOUND, _
+                           DS_DOMAIN_DIRECT_INBOUND Or DS_DOMAIN_DIRECT_OUTBOUND, _
                            Domains, theCount)
 
         If Ret = 0 Then
@@ -922,6 +924,8 @@ Public Class frmAddToGroup
     Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
         'returns the ldapdomain\groupname
 
+        Dim d As DirectoryServices.SearchResultCollection = Nothing
+        Dim d2 As DirectoryServices.SearchResultCollection = Nothing
 
         Try
 
@@ -940,7 +944,6 @@ Public Class frmAddToGroup
             SearchTree.Filter = "(&(objectCategory=user)(name=" & EscapeLdapFilter(SearchMask) & "*))"
 
             SearchTree.SearchRoot.Path = thedom
-            Dim d As DirectoryServices.SearchResultCollection
             d = SearchTree.FindAll
             ct1 = d.Count
             uct2 = uct2 + d.Count
@@ -949,7 +952,7 @@ Public Class frmAddToGroup
             SearchTree2.PageSize = 1000
             SearchTree2.Filter = "(&(objectCategory=group)(name=" & EscapeLdapFilter(SearchMask) & "*))"
             SearchTree2.SearchRoot.Path = thedom
-            Dim d2 As DirectoryServices.SearchResultCollection = SearchTree2.FindAll
+            d2 = SearchTree2.FindAll
             ct2 = d2.Count
             uct2 = uct2 + d2.Count
             Debug.Print("Search2:" & SearchTree2.Filter.ToString & " " & ct2.ToString)
@@ -958,6 +961,7 @@ Public Class frmAddToGroup
 
 
                 x1 = New selSearch
+                SearchResponse = String.Empty
                 x1.SearchRoot = thepath
                 x1.SearchFor = SearchMask
 
@@ -984,6 +988,7 @@ Public Class frmAddToGroup
                     End If
                     t(1) = thepath
                     t(2) = dmbr2.Properties("description").Value
+                    dmbr2.Dispose()
 
                     Return (thepath & "\" & t(0))
 
@@ -1005,6 +1010,7 @@ Public Class frmAddToGroup
                         End If
                         t(1) = thepath
                         t(2) = dmbr2.Properties("description").Value
+                        dmbr2.Dispose()
 
                         Return (thepath & "\" & t(0))
 
@@ -1015,6 +1021,10 @@ Public Class frmAddToGroup
             Return String.Empty
         Catch ex As Exception
             MsgBox("Error during VerifyDomainUser:" & ex.Message)
+            Return String.Empty
+        Finally
+            If d IsNot Nothing Then d.Dispose()
+            If d2 IsNot Nothing Then d2.Dispose()
         End Try
     End Function
 
