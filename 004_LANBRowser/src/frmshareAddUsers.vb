@@ -221,9 +221,9 @@ Public Class frmshareAddUsers
         Dim Domain As Object = Me.GetDCName(DomainName)
         Dim myTrusts As DS_DOMAIN_TRUSTS
         Dim TrustStru As IntPtr
-        ' DIRECT_INBOUND returns only domains whose DCs can validate users of this computer's
-        ' domain. Domain is "" when GetDCName failed.
-        Dim result As Integer = DsEnumerateDomainTrusts(Domain, DS_DOMAIN_DIRECT_INBOUND, TrustStru, DomainTrusts)
+        ' DIRECT_OUTBOUND adds the domains this domain trusts, whose users it can validate.
+        ' Domain is "" when GetDCName failed.
+        Dim result As Integer = DsEnumerateDomainTrusts(Domain, DS_DOMAIN_DIRECT_INBOUND Or DS_DOMAIN_DIRECT_OUTBOUND, TrustStru, DomainTrusts)
         Dim i As Integer = 0
         If result = 0 Then
             Dim myTrustStru As IntPtr = TrustStru
@@ -750,7 +750,8 @@ Public Class frmshareAddUsers
         Return value.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
     End Function
     Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
-
+        Dim ures As SearchResultCollection = Nothing
+        Dim gres As SearchResultCollection = Nothing
 
         Try
             Dim mpath As String = thepath
@@ -771,7 +772,6 @@ Public Class frmshareAddUsers
             userSearcher.Filter = "(&(objectCategory=user)(name=" & EscapeLdapFilter(SearchMask) & "*))"
             userSearcher.SearchRoot.Path = mpath
             Dim user As SearchResult
-            Dim ures As SearchResultCollection
             ures = userSearcher.FindAll()
             myusercount = ures.Count
             TuserCount = TuserCount + ures.Count
@@ -780,7 +780,6 @@ Public Class frmshareAddUsers
             groupsearcher.Filter = "(&(objectCategory=group)(name=" & EscapeLdapFilter(SearchMask) & "*))"
             groupsearcher.SearchRoot.Path = mpath
             Dim group As SearchResult
-            Dim gres As SearchResultCollection
             gres = groupsearcher.FindAll()
             groupcount = gres.Count
             TuserCount = TuserCount + gres.Count
@@ -788,6 +787,7 @@ Public Class frmshareAddUsers
             ' SearchResponse.
             If TuserCount > 1 Then
                 x1 = New selSearch
+                SearchResponse = String.Empty
                 x1.SearchRoot = thepath
                 x1.SearchFor = SearchMask
                 If x1.ShowDialog(Me) = DialogResult.Cancel Then
@@ -807,6 +807,7 @@ Public Class frmshareAddUsers
                     End If
                     s(1) = thepath
                     s(2) = CStr(entry2.Properties("description").Value)
+                    entry2.Dispose()
                     Return thepath & "\" & s(0)
                 Next
             ElseIf gres IsNot Nothing Then
@@ -820,6 +821,7 @@ Public Class frmshareAddUsers
                     End If
                     s(1) = thepath
                     s(2) = CStr(entry2.Properties("description").Value)
+                    entry2.Dispose()
                     Return thepath & "\" & s(0)
 
                 Next
@@ -827,7 +829,10 @@ Public Class frmshareAddUsers
             Return String.Empty
         Catch ex As Exception
             MsgBox("Error during VerifyDomainUser:" & ex.Message)
-            Exit Function
+            Return String.Empty
+        Finally
+            If ures IsNot Nothing Then ures.Dispose()
+            If gres IsNot Nothing Then gres.Dispose()
         End Try
 
     End Function
@@ -881,6 +886,7 @@ Public Class frmshareAddUsers
                 End If
             Next
             x1 = New selSearch
+            SearchResponse = String.Empty
             x1.SearchRoot = mtext
             x1.SearchFor = Username
             If x1.ShowDialog(Me) = DialogResult.Cancel Then
