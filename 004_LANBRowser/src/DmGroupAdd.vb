@@ -220,8 +220,8 @@ Public Class DmGroupAdd
         End If
     End Function
     ''' <summary>
-    ''' Adds to ComboBox1 the DNS names of domains that directly trust S
-    ''' (DS_DOMAIN_DIRECT_INBOUND), asking the controller found for S. Failures are only logged,
+    ''' Adds to ComboBox1 the DNS names of domains that directly trust S or that S directly
+    ''' trusts, asking the controller found for S. Failures are only logged,
     ''' which leaves just the own domain in the list.
     ''' </summary>
     Private Sub GetTrusts(ByVal S As String)
@@ -234,7 +234,7 @@ Public Class DmGroupAdd
         Dim tptr As IntPtr
         Dim ptr3 As IntPtr
         Dim trust1 As DS_DOMAIN_TRUSTS
-        res1 = DsEnumerateDomainTrusts(CStr(dmc), DS_DOMAIN_DIRECT_INBOUND, ptr1, c)
+        res1 = DsEnumerateDomainTrusts(CStr(dmc), DS_DOMAIN_DIRECT_INBOUND Or DS_DOMAIN_DIRECT_OUTBOUND, ptr1, c)
 
         If res1 = 0 Then
             ptr3 = ptr1
