@@ -84,7 +84,7 @@ Public Class LoUserAddtoGrp
         Dim DomainCount As Integer
         Dim strGetDC As Object = GetDCName(DomainName)
         Dim its As DS_DOMAIN_TRUSTS
-        Dim flags As Integer = DS_DOMAIN_DIRECT_INBOUND
+        Dim flags As Integer = DS_DOMAIN_DIRECT_INBOUND Or DS_DOMAIN_DIRECT_OUTBOUND
         Dim intRetVal As Integer
         Dim ptrDomInfo As IntPtr
         intRetVal = DsEnumerateDomainTrusts(CStr(strGetDC), flags, ptrDomInfo, DomainCount)
