@@ -272,4 +272,49 @@ Public Class FormsTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub UsersGroupsQuery_RemoveTakesEverySelectedEntry()
+        GLobals.DetailedQuery = "DomainGroups"
+        Dim q As New frmQueryUsersGroups
+        Dim h As IntPtr = q.ListView2.Handle
+        Dim n As String
+        For Each n In {"A", "B", "C"}
+            q.ListView2.Items.Add(New ListViewItem({n, "NT"}))
+        Next
+        q.ListView2.Items(0).Selected = True
+        q.ListView2.Items(2).Selected = True
+        GetType(Button).GetMethod("OnClick", System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.Instance).Invoke(q.bRemove, {EventArgs.Empty})
+        Dim left As String = String.Join(",", q.ListView2.Items.Cast(Of ListViewItem).Select(Function(i) i.Text))
+        q.Dispose()
+        Assert.Equal("B", left)
+    End Sub
+
+    ''' <summary>
+    ''' A where-clause line without a quoted value: Save to Favorites shows the error and asks for
+    ''' no name, so no favorite is saved without its conditions.
+    ''' </summary>
+    <Fact>
+    Public Sub UsersGroupsQuery_BadWhereLine_SavesNoFavorite()
+        Settings()
+        GLobals.DetailedQuery = "DomainGroups"
+        Dim q As New frmQueryUsersGroups
+        q.Show()
+        q.ListView2.Items.Add(New ListViewItem({"CORP", "NT"}))
+        q.TextBox2.Text = "'Name' Equals"
+        Dim asked As Boolean = False
+        Dim drv As New Driver
+        drv.When("frmAddFavs", Sub(f As Form)
+                                   asked = True
+                                   f.Close()
+                               End Sub)
+        Try
+            Dim msgs As List(Of String) = LicTests.Messages(Sub() q.bnFav.PerformClick())
+            Assert.StartsWith("Error in Where Statement", msgs(0))
+            Assert.False(asked)
+        Finally
+            drv.Done()
+            q.Dispose()
+        End Try
+    End Sub
+
 End Class
