@@ -28,8 +28,8 @@ Public Class frmMoveTV
     ''' </summary>
     Dim Dummy As String = "working.."
     ''' <summary>
-    ''' Builds the root node and one level of subfolders; any exception is swallowed, so the
-    ''' tree may be partial or empty.
+    ''' Builds the root node and one level of subfolders; on an exception a message tells so,
+    ''' and the tree may be partial or empty.
     ''' </summary>
     Private Sub Doit()
         Try
@@ -71,6 +71,7 @@ Public Class frmMoveTV
             rn.Expand()
             strt = 0
         Catch ex As Exception
+            MsgBox("Error " & ex.Message & ".  Unable to load favorites")
         End Try
     End Sub
 
