@@ -166,6 +166,8 @@ Partial Public Class frmNewShareBrow
         tv.SelectedNode = TN
         tv.LabelEdit = True
         tv.SelectedNode.Expand()
+        TN.EnsureVisible()
+        TN.BeginEdit()
     End Sub
 
     Private Sub tv_AfterLabelEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.NodeLabelEditEventArgs) Handles tv.AfterLabelEdit
