@@ -317,4 +317,81 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The favourites window under a DefDir of its own (ending in "\", as the settings write it).
+    ''' </summary>
+    Private Shared Function OpenFavourites(ByVal name As String) As frmFavorits
+        Settings()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), name)
+        If Directory.Exists(dir) Then Directory.Delete(dir, True)
+        Directory.CreateDirectory(Path.Combine(dir, "Favorites", "Old"))
+        File.WriteAllText(Path.Combine(dir, "Favorites", "Old", "pings"), "SECTION=Ping")
+        GLobals.DefDir = dir & "\"
+        Dim fv As New frmFavorits
+        fv.Show()
+        Return fv
+    End Function
+
+    ''' <summary>
+    ''' Renaming an open favourites folder lists its files again under the new name, so they can
+    ''' still be run or deleted, and the tree gains no other node.
+    ''' </summary>
+    <Fact>
+    Public Sub Favourites_RenamingAnOpenFolder_ListsItsFilesUnderTheNewName()
+        Dim saved As String = GLobals.DefDir
+        Dim fv As frmFavorits = OpenFavourites("formstests_favren")
+        Dim drv As New Driver
+        Try
+            Dim folder As TreeNode = fv.TreeView1.Nodes(0).Nodes(0)
+            folder.Expand()
+            fv.TreeView1.SelectedNode = folder
+            drv.When("Form", Sub(f As Form)
+                                 f.Controls.OfType(Of TextBox)().First().Text = "New"
+                                 f.Controls.OfType(Of Button)().First(Function(b) b.Text = "OK").PerformClick()
+                             End Sub)
+            fv.Rename_Favs.PerformClick()
+            Assert.Equal(0, drv.Pending)
+            Assert.Equal(1, fv.TreeView1.Nodes.Count)
+            Dim files() As String = folder.Nodes.Cast(Of TreeNode)().Select(Function(n) CStr(n.Tag)).ToArray()
+            Assert.Single(files)
+            Assert.True(File.Exists(files(0)), files(0))
+        Finally
+            drv.Done()
+            fv.Dispose()
+            GLobals.DefDir = saved
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' The folder picker of the favourites window's Move: a folder opened, closed and opened again
+    ''' is read again from disk, so it shows a favourite saved in the meantime.
+    ''' </summary>
+    <Fact>
+    Public Sub FavouritesMove_FolderOpenedAgain_ShowsItsCurrentFiles()
+        Dim saved As String = GLobals.DefDir
+        Dim fv As frmFavorits = OpenFavourites("formstests_favmove")
+        Dim drv As New Driver
+        Dim counts As New List(Of Integer)
+        Try
+            fv.TreeView1.SelectedNode = fv.TreeView1.Nodes(0).Nodes(0)
+            drv.When("frmMoveTV", Sub(f As Form)
+                                      Dim folder As TreeNode = CType(f, frmMoveTV).TreeView1.Nodes(0).Nodes(0)
+                                      folder.Expand()
+                                      counts.Add(folder.Nodes.Count)
+                                      folder.Collapse()
+                                      File.WriteAllText(Path.Combine(GLobals.DefDir.TrimEnd("\"c), "Favorites", "Old", "disks"), "SECTION=Disk")
+                                      folder.Expand()
+                                      counts.Add(folder.Nodes.Count)
+                                      CType(f, frmMoveTV).Button2.PerformClick()
+                                  End Sub)
+            fv.move_favs.PerformClick()
+            Assert.Equal(0, drv.Pending)
+            Assert.Equal({1, 2}, counts.ToArray())
+        Finally
+            drv.Done()
+            fv.Dispose()
+            GLobals.DefDir = saved
+        End Try
+    End Sub
+
 End Class
