@@ -394,4 +394,26 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A favourites folder opened, selected, closed and opened again is read again from disk, so it
+    ''' shows a favourite saved in the meantime.
+    ''' </summary>
+    <Fact>
+    Public Sub Favourites_SelectedFolderOpenedAgain_ShowsItsCurrentFiles()
+        Dim saved As String = GLobals.DefDir
+        Dim fv As frmFavorits = OpenFavourites("formstests_favsel")
+        Try
+            Dim folder As TreeNode = fv.TreeView1.Nodes(0).Nodes(0)
+            folder.Expand()
+            fv.TreeView1.SelectedNode = folder
+            folder.Collapse()
+            File.WriteAllText(Path.Combine(GLobals.DefDir.TrimEnd("\"c), "Favorites", "Old", "disks"), "SECTION=Disk")
+            folder.Expand()
+            Assert.Equal(2, folder.Nodes.Count)
+        Finally
+            fv.Dispose()
+            GLobals.DefDir = saved
+        End Try
+    End Sub
+
 End Class
