@@ -82,7 +82,7 @@ Public Class frmFavorits
             ' Folders are added before loose files, so they list first under the root.
             For Each SubDir In OutArr
                 Application.DoEvents()
-                ThedirArr = SubDir.Split("\")
+                ThedirArr = SubDir.Split("\"c, "/"c)
                 With RootNode.Nodes.Add(ThedirArr(ThedirArr.Length - 1))
                     .Nodes.Add(DUMMY)
                     .Tag = SubDir
@@ -99,7 +99,7 @@ Public Class frmFavorits
             For ii = 0 To Strings.Length - 1
                 Thedir = Strings(ii)
 
-                ThedirArr = Thedir.Split("\")
+                ThedirArr = Thedir.Split("\"c, "/"c)
                 Application.DoEvents()
                 With RootNode.Nodes.Add(ThedirArr(ThedirArr.Length - 1))
                     .Tag = Thedir
@@ -124,7 +124,7 @@ Public Class frmFavorits
         Dim SubDir As String
         For Each SubDir In OutArr
             Application.DoEvents()
-            Tmp = SubDir.Split("\")
+            Tmp = SubDir.Split("\"c, "/"c)
 
             With TreeView1.Nodes.Add(Tmp(Tmp.Length - 1))
                 .Nodes.Add(DUMMY)
@@ -266,7 +266,7 @@ Public Class frmFavorits
 
         For Each Thedir In OutArr
             Theindex = Theindex + 1
-            ThedirArr = Thedir.Split("\")
+            ThedirArr = Thedir.Split("\"c, "/"c)
             With Node.Nodes.Add(ThedirArr(ThedirArr.Length - 1))
                 .ImageIndex = 1
                 .SelectedImageIndex = 1
@@ -392,7 +392,7 @@ Public Class frmFavorits
                     ' Rebuilds the parent folder, with a trailing backslash, from every Tag
                     ' segment but the last. Tag "C:\fav\A\q.txt" gives "C:\fav\A\". The old name
                     ' is the node text, which matches the name on disk.
-                    NewDirs = NewDir.Split("\")
+                    NewDirs = NewDir.Split("\"c, "/"c)
                     For I = 0 To NewDirs.Length - 2
                         str1 = str1 & NewDirs(I) & "\"
                     Next
@@ -410,7 +410,7 @@ Public Class frmFavorits
                     End Try
                 Case 7
                     Dim I As Integer
-                    NewDirs = NewDir.Split("\")
+                    NewDirs = NewDir.Split("\"c, "/"c)
                     For I = 0 To NewDirs.Length - 2
                         str1 = str1 & NewDirs(I) & "\"
                     Next
@@ -615,14 +615,14 @@ Public Class frmFavorits
         Dim X As New LBFavs
         Dim b As String = Thepath
         Dim c1() As String
-        Dim c3 As String = b.Split("\")(b.Split("\").Length - 1)
+        Dim c3 As String = b.Split("\"c, "/"c)(b.Split("\"c, "/"c).Length - 1)
         Dim tmpDevices() As String
         Dim TheRetSearch As GLobals.SearchParameters
         Dim taskname As String
         Dim ReportType As String = GetTypeByFile(Thepath)
         Dim tmp1 As String = Thepath
         Dim Id As Integer
-        Dim path() As String = tmp1.Split("\")
+        Dim path() As String = tmp1.Split("\"c, "/"c)
         tmp1 = Mid(tmp1, 1, tmp1.Length - path(path.Length - 1).Length)
         If X.GetFavorites(ReportType, c3, TheRetSearch, tmpDevices, tmp1) = True Then
             ReDim tmpDevices(Devices.Length - 1)
@@ -646,7 +646,7 @@ Public Class frmFavorits
             Dim X As New LBFavs
             Dim b As String = Thepath
             Dim c1() As String
-            Dim c3 As String = b.Split("\")(b.Split("\").Length - 1)
+            Dim c3 As String = b.Split("\"c, "/"c)(b.Split("\"c, "/"c).Length - 1)
             Dim tmpDevices() As String
             Dim TheRetSearch As GLobals.SearchParameters
             Dim Id As Integer
@@ -654,7 +654,7 @@ Public Class frmFavorits
             Dim tmp1 As String = Thepath
             ' Splits the path into the file name and its folder, with a trailing backslash.
             ' "C:\fav\A\q.txt" gives c3 "q.txt" and tmp1 "C:\fav\A\".
-            Dim path() As String = tmp1.Split("\")
+            Dim path() As String = tmp1.Split("\"c, "/"c)
             tmp1 = Mid(tmp1, 1, tmp1.Length - path(path.Length - 1).Length)
             If X.GetFavorites(ReportType, c3, TheRetSearch, tmpDevices, tmp1) = True Then
                 Id = AddtoTaskListLocal(ReportType & " Query(" & tmpDevices(0) & "..", ReportType)
@@ -880,7 +880,7 @@ Public Class frmFavorits
             If Itype = 1 Or Itype = 2 Then
 
                 Try
-                    Dim tmp() As String = MainTarget.Split("\")
+                    Dim tmp() As String = MainTarget.Split("\"c, "/"c)
                     ' goodTo is joined directly to the item's name, so DestMoveTo has to end with
                     ' a backslash. "C:\fav\B\" and "q.txt" give "C:\fav\B\q.txt".
                     goodTo = goodTo & tmp(tmp.Length - 1)
@@ -893,7 +893,7 @@ Public Class frmFavorits
                     Exit Sub
                 End Try
             Else
-                Dim tmp() As String = MainTarget.Split("\")
+                Dim tmp() As String = MainTarget.Split("\"c, "/"c)
                 Dim nic As String = goodTo & tmp(tmp.Length - 1)
                 Try
                     File.Move(MainTarget, nic)
