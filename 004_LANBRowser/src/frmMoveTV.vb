@@ -58,7 +58,7 @@ Public Class frmMoveTV
                 With asrc
                     ' The last path segment becomes the node text, e.g. "C:\x\favorites\Work"
                     ' shows as "Work".
-                    Dim fn() As String = asrc.Split(New [Char]() {"\"c})
+                    Dim fn() As String = asrc.Split(New [Char]() {"\"c, "/"c})
                     nn = rn.Nodes.Add(fn(fn.Length - 1))
                     nn.Nodes.Add(Dummy)
                     ' Folder Tags end in "\", so CheckFavs and DestMoveTo get a folder path
@@ -97,7 +97,7 @@ Public Class frmMoveTV
         For Each asrc In srcarray
             strt = strt + 1
             With asrc
-                Dim dn() As String = asrc.Split(New [Char]() {"\"c})
+                Dim dn() As String = asrc.Split(New [Char]() {"\"c, "/"c})
                 nn = Node.Nodes.Add(dn(dn.Length - 1))
                 nn.ImageIndex = 1
                 nn.SelectedImageIndex = 1
@@ -111,7 +111,7 @@ Public Class frmMoveTV
         Dim srcarray2() As String = Directory.GetFiles(sfdir)
         For Each asrc In srcarray2
             With asrc
-                Dim fn() As String = asrc.Split(New [Char]() {"\"c})
+                Dim fn() As String = asrc.Split(New [Char]() {"\"c, "/"c})
                 nn2 = Node.Nodes.Add(fn(fn.Length - 1))
                 nn2.ImageIndex = 7
                 nn2.SelectedImageIndex = 7
