@@ -63,7 +63,7 @@ Public Class frmAddFavs
             End With
             For Each Nextdir In myFilesAndDirs
                 System.Windows.Forms.Application.DoEvents()
-                toks = Nextdir.Split(CChar("\"))
+                toks = Nextdir.Split(CChar("\"), CChar("/"))
                 Dim newChild As TreeNode = ParentNode.Nodes.Add(toks(toks.Length - 1))
                 ' The placeholder child gives the folder an expand sign before its contents are
                 ' read. BeforeExpand clears it and loads the real entries.
@@ -80,7 +80,7 @@ Public Class frmAddFavs
             Files = Directory.GetFiles(ThePath)
 
             For Each myFilefullname In Files
-                toks = myFilefullname.Split(CChar("\"))
+                toks = myFilefullname.Split(CChar("\"), CChar("/"))
                 System.Windows.Forms.Application.DoEvents()
 
                 Dim newChild As TreeNode = ParentNode.Nodes.Add(toks(toks.Length - 1))
@@ -181,7 +181,7 @@ Public Class frmAddFavs
             myFilesAndDirs = Directory.GetDirectories(theNodePath)
             For Each theDir In myFilesAndDirs
                 i = i + 1
-                toks = theDir.Split(CChar("\"))
+                toks = theDir.Split(CChar("\"), CChar("/"))
                 thefilediridx = toks(toks.Length - 1)
                 Dim newChild As TreeNode = Node.Nodes.Add(thefilediridx)
                 newChild.ImageIndex = 1
@@ -194,7 +194,7 @@ Public Class frmAddFavs
             Files = Directory.GetFiles(theNodePath)
 
             For Each myfreturn In Files
-                toks = myfreturn.Split(CChar("\"))
+                toks = myfreturn.Split(CChar("\"), CChar("/"))
                 filedirname = toks(toks.Length - 1)
                 Dim newChild As TreeNode = Node.Nodes.Add(filedirname)
                 newChild.ImageIndex = 7
@@ -294,7 +294,7 @@ Public Class frmAddFavs
                     Dim toks() As String
                     Dim path As String
                     Dim i As Integer
-                    toks = thePath.Split(CChar("\"))
+                    toks = thePath.Split(CChar("\"), CChar("/"))
                     For i = 0 To toks.Length - 2
                         path = path + toks(i) + "\"
                     Next
@@ -319,7 +319,7 @@ Public Class frmAddFavs
                     Dim toks() As String
                     Dim path As String
                     Dim i As Integer
-                    toks = thePath.Split(CChar("\"))
+                    toks = thePath.Split(CChar("\"), CChar("/"))
                     For i = 0 To toks.Length - 2
                         path = path + toks(i) + "\"
                     Next
@@ -604,7 +604,7 @@ Public Class frmAddFavs
 
                 Try
                     Dim toks() As String
-                    toks = SaveMovePath.Split(CChar("\"))
+                    toks = SaveMovePath.Split(CChar("\"), CChar("/"))
                     ' DestMoveTo is joined directly to the item name, so it must end in "\". For
                     ' example, "C:\a\favorites\Home\" plus "Work" gives
                     ' "C:\a\favorites\Home\Work".
@@ -620,7 +620,7 @@ Public Class frmAddFavs
             Else
 
                 Dim toks() As String
-                toks = SaveMovePath.Split(CChar("\"))
+                toks = SaveMovePath.Split(CChar("\"), CChar("/"))
                 Dim frompath As String = DestPath & toks(toks.Length - 1)
                 Try
                     File.Move(SaveMovePath, frompath)
