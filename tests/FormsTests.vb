@@ -344,6 +344,7 @@ Public Class FormsTests
         Try
             Dim folder As TreeNode = fv.TreeView1.Nodes(0).Nodes(0)
             folder.Expand()
+            Assert.Equal("Old|pings", folder.Text & "|" & folder.Nodes(0).Text)
             fv.TreeView1.SelectedNode = folder
             drv.When("Form", Sub(f As Form)
                                  f.Controls.OfType(Of TextBox)().First().Text = "New"
