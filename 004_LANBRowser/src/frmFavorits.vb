@@ -425,16 +425,6 @@ Public Class frmFavorits
 
 
             End Select
-            NewDir = CStr(TreeView1.SelectedNode.Tag)
-            If Directory.Exists(NewDir) = False And File.Exists(NewDir) = False Then
-                Try
-                Catch ex As Exception
-                    MsgBox("Error " & ex.Message & ".  Unable to Create Directory " & NewDir & ".  You must follow file naming conventions")
-                End Try
-                Dim NewNode As TreeNode = TreeView1.Nodes.Add(NewName)
-                NewNode.Text = NewName
-                NewNode.Tag = NewDir
-            End If
 
         End If
 
