@@ -1,5 +1,5 @@
 ''' <summary>
-''' Help > About: the program's name, version and copyright, taken from the assembly.
+''' Help > About: the program's name, its version (taken from the assembly) and the machine it runs on.
 ''' </summary>
 Public Class dwAbout
     Inherits System.Windows.Forms.Form
