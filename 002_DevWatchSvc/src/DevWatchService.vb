@@ -3,7 +3,7 @@ Imports System.ServiceProcess
 
 ''' <summary>
 ''' The DevWatch service: loads DWMain.ini, counts every entry down once a second, runs its check
-''' through the checker classes, raises and clears alerts, and answers 004's clients on dwc1. It
+''' through the checker classes, raises and clears alerts, and answers LANBrowser's clients on dwc1. It
 ''' follows DevWatchApp's Form1 (Timer1_Tick, CheckItem, ProcessEntryFail/Success and
 ''' listener_receivedData) without any window: alerts and events are kept in lists and files,
 ''' popups go to popupfile.
@@ -727,7 +727,7 @@ againX:
     End Function
 
     ''' <summary>
-    ''' Parses the 15 fields 004's frmDWAdd sends (as DWDeviceList reads DWMain.ini); Nothing when
+    ''' Parses the 15 fields LANBrowser's frmDWAdd sends (as DWDeviceList reads DWMain.ini); Nothing when
     ''' the count is wrong.
     ''' </summary>
     Private Function LineToEntry(ByVal Line As String) As Object
@@ -832,7 +832,7 @@ againX:
     End Function
 
     ''' <summary>
-    ''' One command from 004's clients (dwc1 hands it over upper-cased); every reply record ends
+    ''' One command from LANBrowser's clients (dwc1 hands it over upper-cased); every reply record ends
     ''' in Chr(27). Same commands and replies as Form1.listener_receivedData.
     ''' </summary>
     Private Sub listener_receivedData(ByVal S As String) Handles Listener.ReceivedData
