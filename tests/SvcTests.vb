@@ -4,8 +4,8 @@ Imports System.Text
 Imports System.Threading
 
 ''' <summary>
-''' 002's service, started as it is run (mono-service on DevWatchSvc.exe) with its settings in
-''' Mono's registry, and talked to on 127.0.0.1:13000 as 004's clients do.
+''' The DevWatch service, started as it is run (mono-service on DevWatchSvc.exe) with its settings in
+''' Mono's registry, and talked to on 127.0.0.1:13000 as LANBrowser's clients do.
 ''' </summary>
 <Collection("DevWatch settings and port 13000")>
 Public Class SvcTests
@@ -91,7 +91,7 @@ Public Class SvcTests
 
             Thread.Sleep(2500)
             Dim f() As String = Send("GETENTRYSTATUS:" & vbTab & "0")(0).Split(vbTab)
-            ' The record after the prefix is 004's 20 fields: status "closed" after the first
+            ' The record after the prefix is the 20 fields LANBrowser reads: status "closed" after the first
             ' check, then the countdown reloaded from "000100" (60 s).
             Assert.Equal(21, f.Length)
             Assert.Equal("closed", f(3))
