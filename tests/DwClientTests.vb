@@ -1,4 +1,4 @@
-' Tests of LANBrowser's DevWatch menu windows against 002's service as it runs (mono-service, started
+' Tests of LANBrowser's DevWatch menu windows against the DevWatch service as it runs (mono-service, started
 ' by SvcTests.StartService) on 127.0.0.1:13000: an entry sent from the add dialog, then read back in
 ' the entries, alarms and events windows as Form1 opens them.
 Imports System.Collections.Generic
