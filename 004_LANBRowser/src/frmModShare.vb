@@ -189,16 +189,16 @@ Public Class frmModShare
             Dim n As Integer = 0
             Dim pass As Integer
             Dim li As ListViewItem
-            For pass = 1 To 0 Step -1
+            For pass = permModule.ACCESS_DENIED_ACE_TYPE To permModule.ACCESS_ALLOWED_ACE_TYPE Step -1
                 For Each li In lvperms.Items
-                    Dim isdeny As Integer = 0
-                    If li.SubItems(1).Text = "Deny" Then isdeny = 1
-                    If isdeny = pass And AccessMask(li) <> 0 Then
+                    Dim acetype As Integer = permModule.ACCESS_ALLOWED_ACE_TYPE
+                    If li.SubItems(1).Text = "Deny" Then acetype = permModule.ACCESS_DENIED_ACE_TYPE
+                    If acetype = pass And AccessMask(li) <> 0 Then
                         ReDim Preserve accts(n)
                         accts(n).AccountName = li.Text
                         accts(n).AccessMask = AccessMask(li)
                         accts(n).AceFlags = 0
-                        accts(n).AceType = CByte(isdeny)
+                        accts(n).AceType = CByte(acetype)
                         accts(n).pSid = 0
                         accts(n).SidPassedByCaller = 0
                         n += 1
