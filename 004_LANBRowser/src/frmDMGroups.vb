@@ -430,7 +430,7 @@ Public Class frmDMGroups
             Try
                 Dim valxy As ActiveDs.LargeInteger
                 valxy = xg.Properties("usnCreated").Value
-                lboriginalUSN.Text = (CLng(valxy.HighPart) * 4294967296L + (CLng(valxy.LowPart) And &HFFFFFFFFL)).ToString()
+                lboriginalUSN.Text = (valxy.HighPart * 4294967296L + (valxy.LowPart And &HFFFFFFFFL)).ToString()
             Catch ex As Exception
                 lboriginalUSN.Text = "N/A"
             End Try
@@ -438,7 +438,7 @@ Public Class frmDMGroups
             Try
                 Dim valx As ActiveDs.LargeInteger
                 valx = xg.Properties("usnChanged").Value
-                lbCurrentUSN.Text = (CLng(valx.HighPart) * 4294967296L + (CLng(valx.LowPart) And &HFFFFFFFFL)).ToString()
+                lbCurrentUSN.Text = (valx.HighPart * 4294967296L + (valx.LowPart And &HFFFFFFFFL)).ToString()
             Catch ex As Exception
                 lbCurrentUSN.Text = "N/A"
             End Try
