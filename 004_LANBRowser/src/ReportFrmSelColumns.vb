@@ -41,16 +41,14 @@ Public Class ReportFrmSelColumns
     End Sub
 
     Private Sub Button1_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button1.Click
-        Dim i, cnt As Integer
+        Dim i As Integer
         If CLB.CheckedItems.Count = 0 Then
             MsgBox("Please select at least one column")
             Exit Sub
         End If
         Dim cols(CLB.CheckedItems.Count - 1) As String
-        cnt = 0
         For i = 0 To CLB.CheckedItems.Count - 1
-            cols(cnt) = CStr(CLB.CheckedItems(i))
-            cnt += 1
+            cols(i) = CStr(CLB.CheckedItems(i))
         Next
         SelectColumns = cols
         Me.DialogResult = DialogResult.OK
