@@ -670,7 +670,6 @@ Public Class FrmServDetails
             If scmhandle < 1 Then Throw New Exception("Unable to open the Services Manager.")
             svhandle = ServicesMod.OpenService(scmhandle, ServiceName, ServicesMod.ACCESS_TYPE.SERVICE_ALL_ACCESS)
             If svhandle < 1 Then Throw New Exception("Unable to open the Service for modification.")
-            hmem = New IntPtr(0)
             Dim cbbuf As Integer
             Dim bytesneeded As Integer
             Dim outofmemory As Integer
