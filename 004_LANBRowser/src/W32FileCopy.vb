@@ -38,7 +38,7 @@ Public Class W32FileCopy
                 Return errors
             End If
             If InStr(line.ToUpper, "FILE=") = 1 Then
-                Dim f() As String = Mid(line, 6).Split(Chr(9))
+                Dim f() As String = Mid(line, 6).Split(ControlChars.Tab)
                 If f.Length >= 5 Then
                     If Not CopyOne(f, taskid) Then errors = errors + 1
                 End If

@@ -12,7 +12,7 @@ Public Class WProcessLocal
 
         If IsThisMachine(Dev) Then
             Try
-                Dim p As Process = Process.Start(Cmd.Trim(Chr(34)), Args)
+                Dim p As Process = Process.Start(Cmd.Trim(ControlChars.Quote), Args)
                 If p Is Nothing Then Return "Process " & CmdLine & " started on " & Dev & "."
                 Return "Process " & CmdLine & " started on " & Dev & ". Process id " & p.Id.ToString
             Catch ex As Exception

@@ -140,9 +140,9 @@ Public Class frmInstallService
         x.Dependents = Nothing
         Dim d As String
         For Each d In tbdepends.Text.Split(";"c)
-            If d.Trim.Length > 0 Then x.Dependents = x.Dependents & d.Trim & Chr(0)
+            If d.Trim.Length > 0 Then x.Dependents = x.Dependents & d.Trim & ControlChars.NullChar
         Next
-        If Not x.Dependents Is Nothing Then x.Dependents = x.Dependents & Chr(0)
+        If Not x.Dependents Is Nothing Then x.Dependents = x.Dependents & ControlChars.NullChar
         If rbthisaccount.Checked Then
             x.Tuser = tbaccount.Text.Trim
             x.TPASS = tbpwd1.Text
