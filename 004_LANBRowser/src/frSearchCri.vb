@@ -253,7 +253,7 @@ Public Class frSearchCri
         Dim mytree As TreeNode
         Dim buf As String
         For Each Domcol In GLobals.Win_WorkGroups
-            buf = CType(Domcol, Object).ToString
+            buf = Domcol.ToString
             mytree = TreeView1.Nodes.Add(buf)
             mytree.Nodes.Add(DUMMY)
             mytree.Tag = mytree.Text
@@ -273,7 +273,7 @@ Public Class frSearchCri
         Next
 
         For Each Domcol In GLobals.AD_DomainList
-            buf = CType(Domcol, Object).ToString
+            buf = Domcol.ToString
             mytree = TreeView1.Nodes.Add(buf)
             mytree.Nodes.Add(DUMMY)
             mytree.Tag = mytree.Text
