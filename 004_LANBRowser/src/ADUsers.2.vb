@@ -251,9 +251,7 @@ Partial Public Class ADUsers
                     Case "MANAGER"
                         UserList(31) = CategoryValues2(j)
                     Case "NAMEPREFIX"
-                        ' PASSWD_NOTREQD is 32, so namePrefix goes to slot 32, between manager
-                        ' (31) and nameSuffix (33).
-                        UserList(PASSWD_NOTREQD) = CategoryValues2(j)
+                        UserList(32) = CategoryValues2(j)
                     Case "NAMESUFFIX"
                         UserList(33) = CategoryValues2(j)
                     Case "PHYSICALDELIVERYOFFICENAME"

@@ -335,9 +335,9 @@ Partial Public Class ADUsers
                         arr(9) = "N/A"
                     End Try
                     Try
-                        arr(LOCKOUT) = WinNTUser.Profile
+                        arr(10) = WinNTUser.Profile
                     Catch exp As Exception
-                        arr(LOCKOUT) = "N/A"
+                        arr(10) = "N/A"
                     End Try
                     Try
                         arr(11) = WinNTUser.MaxStorage
@@ -366,7 +366,7 @@ Partial Public Class ADUsers
                     End Try
                     counter += 1
                     AddTaskinfo(TheNumber, "Processing:" & arr(0))
-                    RaiseEvent UserDetailWinNTbL(arr(0), arr(1), arr(2), arr(3), arr(4), arr(5), arr(6), arr(8), arr(9), arr(LOCKOUT), arr(11), arr(12), arr(13), TheNumber)
+                    RaiseEvent UserDetailWinNTbL(arr(0), arr(1), arr(2), arr(3), arr(4), arr(5), arr(6), arr(8), arr(9), arr(10), arr(11), arr(12), arr(13), TheNumber)
                     If (counter And TaskAndValue) = TaskAndValue Then
                         If GetTaskStatus(TheNumber) = TaskStatuses.terminating Then
                             ZAddtolog("Task " & GetTaskTitle(TheNumber) & " terminated")

@@ -116,12 +116,10 @@ Dim DomainUser As ActiveDs.IADs
         Catch EX8 As Exception
           Names(9) = "N/A"
         End Try
-        ' LOCKOUT is 10, so this writes slot 10. Slot 10 is passed as the LastLogin argument.
-        ' Changing the constant moves both this write and the argument.
         Try
-          Names(LOCKOUT) = CStr(UserObject.LastLogin)                 ' TheLastLogin
+          Names(10) = CStr(UserObject.LastLogin)                 ' TheLastLogin
         Catch EX9 As Exception
-          Names(LOCKOUT) = "N/A"
+          Names(10) = "N/A"
         End Try
         Try
           Names(11) = CStr(UserObject.LastLogoff)
@@ -230,12 +228,10 @@ Dim DomainUser As ActiveDs.IADs
         Catch EX30 As Exception
           Names(31) = "N/A"
         End Try
-        ' PASSWD_NOTREQD is &H20, which is 32, so NamePrefix lands in slot 32. Changing the
-        ' constant moves this write and the matching event argument together.
         Try
-          Names(PASSWD_NOTREQD) = CStr(UserObject.NamePrefix)                 ' TheNamePrefix
+          Names(32) = CStr(UserObject.NamePrefix)                 ' TheNamePrefix
         Catch EX31 As Exception
-          Names(PASSWD_NOTREQD) = "N/A"
+          Names(32) = "N/A"
         End Try
         Try
           Names(33) = CStr(UserObject.NameSuffix)                      ' TheNameSuffix
@@ -306,11 +302,11 @@ Dim DomainUser As ActiveDs.IADs
         ctr = ctr + 1
         AddTaskinfo(TheNumber, "Processing:" & Names(0))
         RaiseEvent UserDetailWinNTb(Names(0), Names(1), Names(2), Names(3), Names(4), Names(5), _
-          Names(6), Names(7), Names(8), Names(9), Names(LOCKOUT), Names(11), _
+          Names(6), Names(7), Names(8), Names(9), Names(10), Names(11), _
           Names(12), Names(13), Names(14), Names(15), Names(16), Names(17), _
           Names(18), Names(19), Names(20), Names(21), Names(22), Names(23), _
           Names(24), Names(25), Names(26), Names(27), Names(28), Names(29), _
-          Names(30), Names(31), Names(PASSWD_NOTREQD), Names(33), Names(34), Names(35), _
+          Names(30), Names(31), Names(32), Names(33), Names(34), Names(35), _
           Names(36), Names(37), Names(38), Names(39), Names(40), Names(41), _
           Names(42), Names(43), Names(44), TheNumber)
         ' Cancellation is polled only when every bit of TaskAndValue is set in ctr. If

@@ -117,12 +117,11 @@ Partial Public Class ADUsers
                         Dim o As Object
                         o = userEntry.Properties("lastLogon").Value
                         If Not o Is Nothing Then
-                            ' LOCKOUT is 10 and is used only as the slot index for lastLogon. If
-                            ' the attribute is absent, the slot stays Nothing rather than "".
-                            userDetailWinNTNew(LOCKOUT) = GetDatefromLarge(o)
+                            ' If lastLogon is absent, the slot stays Nothing rather than "".
+                            userDetailWinNTNew(10) = GetDatefromLarge(o)
                         End If
                     Catch ex As Exception
-                        userDetailWinNTNew(LOCKOUT) = ""
+                        userDetailWinNTNew(10) = ""
                     End Try
 
                     userDetailWinNTNew(11) = ""
@@ -246,11 +245,9 @@ Partial Public Class ADUsers
                         userDetailWinNTNew(31) = ""
                     End Try
                     Try
-                        ' PASSWD_NOTREQD is 32, so namePrefix lives in slot 32. The same constant
-                        ' is the flag mask above, so changing it moves this slot too.
-                        userDetailWinNTNew(PASSWD_NOTREQD) = userEntry.Properties("namePrefix").Value
+                        userDetailWinNTNew(32) = userEntry.Properties("namePrefix").Value
                     Catch ex As Exception
-                        userDetailWinNTNew(PASSWD_NOTREQD) = ""
+                        userDetailWinNTNew(32) = ""
                     End Try
                     Try
                         userDetailWinNTNew(33) = userEntry.Properties("nameSuffix").Value
@@ -340,7 +337,7 @@ Partial Public Class ADUsers
                         ' TheNumber. Slots 11, 13, 18, 20, 22, 25, 26 and 27 are filled but not
                         ' passed on, so adding a field means changing the event signature and
                         ' every handler.
-                        RaiseEvent UserDetailWinNTbS(userDetailWinNTNew(0), userDetailWinNTNew(1), userDetailWinNTNew(2), userDetailWinNTNew(3), userDetailWinNTNew(4), userDetailWinNTNew(5), userDetailWinNTNew(6), userDetailWinNTNew(7), userDetailWinNTNew(8), userDetailWinNTNew(9), userDetailWinNTNew(LOCKOUT), userDetailWinNTNew(12), userDetailWinNTNew(14), userDetailWinNTNew(15), userDetailWinNTNew(16), userDetailWinNTNew(17), userDetailWinNTNew(19), userDetailWinNTNew(21), userDetailWinNTNew(23), userDetailWinNTNew(24), userDetailWinNTNew(28), userDetailWinNTNew(29), userDetailWinNTNew(30), userDetailWinNTNew(31), userDetailWinNTNew(PASSWD_NOTREQD), userDetailWinNTNew(33), userDetailWinNTNew(34), userDetailWinNTNew(35), userDetailWinNTNew(36), userDetailWinNTNew(37), userDetailWinNTNew(38), userDetailWinNTNew(39), userDetailWinNTNew(40), userDetailWinNTNew(41), userDetailWinNTNew(42), userDetailWinNTNew(43), userDetailWinNTNew(44), TheNumber)
+                        RaiseEvent UserDetailWinNTbS(userDetailWinNTNew(0), userDetailWinNTNew(1), userDetailWinNTNew(2), userDetailWinNTNew(3), userDetailWinNTNew(4), userDetailWinNTNew(5), userDetailWinNTNew(6), userDetailWinNTNew(7), userDetailWinNTNew(8), userDetailWinNTNew(9), userDetailWinNTNew(10), userDetailWinNTNew(12), userDetailWinNTNew(14), userDetailWinNTNew(15), userDetailWinNTNew(16), userDetailWinNTNew(17), userDetailWinNTNew(19), userDetailWinNTNew(21), userDetailWinNTNew(23), userDetailWinNTNew(24), userDetailWinNTNew(28), userDetailWinNTNew(29), userDetailWinNTNew(30), userDetailWinNTNew(31), userDetailWinNTNew(32), userDetailWinNTNew(33), userDetailWinNTNew(34), userDetailWinNTNew(35), userDetailWinNTNew(36), userDetailWinNTNew(37), userDetailWinNTNew(38), userDetailWinNTNew(39), userDetailWinNTNew(40), userDetailWinNTNew(41), userDetailWinNTNew(42), userDetailWinNTNew(43), userDetailWinNTNew(44), TheNumber)
                         count = count + 1
                         ' Progress and the cancel check run only when every bit of TaskAndValue is
                         ' set in count. If it were 15, they would run at counts 15, 31, 47 and so
