@@ -479,9 +479,9 @@ Partial Public Class ADUsers2
                     End Try
 
                     Try
-                        Stuff(LOCKOUT) = MyADSUser.Profile
+                        Stuff(10) = MyADSUser.Profile
                     Catch ex As Exception
-                        Stuff(LOCKOUT) = "N/A"
+                        Stuff(10) = "N/A"
                     End Try
 
                     Try
@@ -516,7 +516,7 @@ Partial Public Class ADUsers2
                     End Try
                     mycounter = mycounter + 1
                     AddTaskinfo(TheNumber, "Processing:" + Stuff(0))
-                    RaiseEvent UserDetailWinNTbL(Stuff(0), Stuff(1), Stuff(2), Stuff(3), Stuff(4), Stuff(5), Stuff(6), Stuff(8), Stuff(9), Stuff(LOCKOUT), Stuff(11), Stuff(12), Stuff(13), TheNumber)
+                    RaiseEvent UserDetailWinNTbL(Stuff(0), Stuff(1), Stuff(2), Stuff(3), Stuff(4), Stuff(5), Stuff(6), Stuff(8), Stuff(9), Stuff(10), Stuff(11), Stuff(12), Stuff(13), TheNumber)
 
 
                     If (mycounter And TaskAndValue) = TaskAndValue Then

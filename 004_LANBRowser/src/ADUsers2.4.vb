@@ -257,9 +257,9 @@ Partial Public Class ADUsers2
                     End Try
 
                     Try
-                        MyAccountList(PASSWD_NOTREQD) = CObj(Usr).NamePrefix
+                        MyAccountList(32) = CObj(Usr).NamePrefix
                     Catch Ex As Exception
-                        MyAccountList(PASSWD_NOTREQD) = "N/A"
+                        MyAccountList(32) = "N/A"
                     End Try
 
                     Try
@@ -357,7 +357,7 @@ Partial Public Class ADUsers2
                     ' Listeners receive the fields in array order 0 to 44, followed by the task
                     ' number. The handler's parameter order must match these indices. An exception
                     ' thrown by a handler reaches the outer Catch and stops the enumeration.
-                    RaiseEvent UserDetailWinNTb(MyAccountList(0), MyAccountList(1), MyAccountList(2), MyAccountList(3), MyAccountList(4), MyAccountList(5), MyAccountList(6), MyAccountList(7), MyAccountList(8), MyAccountList(9), MyAccountList(10), MyAccountList(11), MyAccountList(12), MyAccountList(13), MyAccountList(14), MyAccountList(15), MyAccountList(16), MyAccountList(17), MyAccountList(18), MyAccountList(19), MyAccountList(20), MyAccountList(21), MyAccountList(22), MyAccountList(23), MyAccountList(24), MyAccountList(25), MyAccountList(26), MyAccountList(27), MyAccountList(28), MyAccountList(29), MyAccountList(30), MyAccountList(31), MyAccountList(PASSWD_NOTREQD), MyAccountList(33), MyAccountList(34), MyAccountList(35), MyAccountList(36), MyAccountList(37), MyAccountList(38), MyAccountList(39), MyAccountList(40), MyAccountList(41), MyAccountList(42), MyAccountList(43), MyAccountList(44), TheNumber)
+                    RaiseEvent UserDetailWinNTb(MyAccountList(0), MyAccountList(1), MyAccountList(2), MyAccountList(3), MyAccountList(4), MyAccountList(5), MyAccountList(6), MyAccountList(7), MyAccountList(8), MyAccountList(9), MyAccountList(10), MyAccountList(11), MyAccountList(12), MyAccountList(13), MyAccountList(14), MyAccountList(15), MyAccountList(16), MyAccountList(17), MyAccountList(18), MyAccountList(19), MyAccountList(20), MyAccountList(21), MyAccountList(22), MyAccountList(23), MyAccountList(24), MyAccountList(25), MyAccountList(26), MyAccountList(27), MyAccountList(28), MyAccountList(29), MyAccountList(30), MyAccountList(31), MyAccountList(32), MyAccountList(33), MyAccountList(34), MyAccountList(35), MyAccountList(36), MyAccountList(37), MyAccountList(38), MyAccountList(39), MyAccountList(40), MyAccountList(41), MyAccountList(42), MyAccountList(43), MyAccountList(44), TheNumber)
 
                     ' The status check runs only when the count has every bit of TaskAndValue set.
                     ' For example, with a mask of 3 it would run at 3, 7, 11 and so on, which

@@ -70,7 +70,7 @@ Partial Public Class ADUsers2
                     GLobals.AddTaskinfo(TheNumber, "Processing" & ":" & s(0))
                     ' The account is reported before the cancel check. An account that was already
                     ' read is always delivered, even when the task is stopping.
-                    RaiseEvent UserDetailWinNTb(s(0), s(1), s(2), s(3), s(4), s(5), s(6), s(7), s(8), s(9), s(LOCKOUT), s(11), s(12), s(13), s(14), s(15), s(16), s(17), s(18), s(19), s(20), s(21), s(22), s(23), s(24), s(25), s(26), s(27), s(28), s(29), s(30), s(31), s(PASSWD_NOTREQD), s(33), s(34), s(35), s(36), s(37), s(38), s(39), s(40), s(41), s(42), s(43), s(44), TheNumber)
+                    RaiseEvent UserDetailWinNTb(s(0), s(1), s(2), s(3), s(4), s(5), s(6), s(7), s(8), s(9), s(10), s(11), s(12), s(13), s(14), s(15), s(16), s(17), s(18), s(19), s(20), s(21), s(22), s(23), s(24), s(25), s(26), s(27), s(28), s(29), s(30), s(31), s(32), s(33), s(34), s(35), s(36), s(37), s(38), s(39), s(40), s(41), s(42), s(43), s(44), TheNumber)
 
                     ' The task status is read only when every bit of the mask is set in the
                     ' counter. For example, with a mask of 15 it is checked at counts 15, 31, 47,
@@ -183,9 +183,9 @@ Partial Public Class ADUsers2
 
                     End Try
                     Try
-                        s(LOCKOUT) = objUserPath.LastLogin
+                        s(10) = objUserPath.LastLogin
                     Catch ex As Exception
-                        s(LOCKOUT) = "N/A"
+                        s(10) = "N/A"
 
                     End Try
                     Try
@@ -311,9 +311,9 @@ Partial Public Class ADUsers2
                         s(31) = "N/A"
                     End Try
                     Try
-                        s(PASSWD_NOTREQD) = objUserPath.NamePrefix
+                        s(32) = objUserPath.NamePrefix
                     Catch ex As Exception
-                        s(PASSWD_NOTREQD) = "N/A"
+                        s(32) = "N/A"
                     End Try
                     Try
                         s(33) = objUserPath.NameSuffix
@@ -387,7 +387,7 @@ Partial Public Class ADUsers2
 
 
                     GLobals.AddTaskinfo(TheNumber, "Processing" & ":" & s(0))
-                    RaiseEvent UserDetailWinNTb(s(0), s(1), s(2), s(3), s(4), s(5), s(6), s(7), s(8), s(9), s(LOCKOUT), s(11), s(12), s(13), s(14), s(15), s(16), s(17), s(18), s(19), s(20), s(21), s(22), s(23), s(24), s(25), s(26), s(27), s(28), s(29), s(30), s(31), s(PASSWD_NOTREQD), s(33), s(34), s(35), s(36), s(37), s(38), s(39), s(40), s(41), s(42), s(43), s(44), TheNumber)
+                    RaiseEvent UserDetailWinNTb(s(0), s(1), s(2), s(3), s(4), s(5), s(6), s(7), s(8), s(9), s(10), s(11), s(12), s(13), s(14), s(15), s(16), s(17), s(18), s(19), s(20), s(21), s(22), s(23), s(24), s(25), s(26), s(27), s(28), s(29), s(30), s(31), s(32), s(33), s(34), s(35), s(36), s(37), s(38), s(39), s(40), s(41), s(42), s(43), s(44), TheNumber)
 
                     If (counter And GLobals.TaskAndValue) = GLobals.TaskAndValue Then
                         If GLobals.GetTaskStatus(TheNumber) = GLobals.TaskStatuses.terminating Then

@@ -91,12 +91,12 @@ Partial Public Class ADUsers2
             Try
                 Dim Tx02 As Object = Ds1.Properties("lastLogon").Value
                 If (Tx02 IsNot Nothing) Then
-                    ' Index 10 equals the LOCKOUT constant; slot 10 holds the last logon date. If
-                    ' lastLogon is Nothing, the slot stays Nothing.
-                    ss(LOCKOUT) = GetDatefromLarge(Tx02)
+                    ' Slot 10 holds the last logon date. If lastLogon is Nothing, the slot stays
+                    ' Nothing.
+                    ss(10) = GetDatefromLarge(Tx02)
                 End If
             Catch ex As Exception
-                ss(LOCKOUT) = ""
+                ss(10) = ""
             End Try
             Try
                 Dim Tx03 As Object = Ds1.Properties("lastLogoff").Value
