@@ -1,11 +1,6 @@
 Imports System.DirectoryServices
 Partial Public Class ADUsers
     ''' <summary>
-    ''' Index in the detail array that holds the profile path.
-    ''' </summary>
-    Private Const LOCKOUT As Integer = 10
-
-    ''' <summary>
     ''' Writes one tab-separated line per person account under the LDAP container: name, container,
     ''' description, first name, disabled flag.
     ''' </summary>
