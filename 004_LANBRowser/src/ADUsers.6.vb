@@ -362,10 +362,10 @@ Partial Public Class ADUsers
             ' The event carries the domain, the error text in the second field, blank strings for
             ' every detail and the task number.
             RaiseEvent UserDetailWinNTbS(TheDevOrDomain, "ERROR " & Ex.Message, _
-                CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), _
-                CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), _
-                CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), _
-                CStr(""), CStr(""), CStr(""), CStr(""), CStr(""), thenumber)
+                "", "", "", "", "", "", "", "", "", "", _
+                "", "", "", "", "", "", "", "", "", "", _
+                "", "", "", "", "", "", "", "", "", "", _
+                "", "", "", "", "", thenumber)
             GLobals.ZAddtolog("Error EnumerateAccoutnsDetailed: " & Ex.Message)
         End Try
     End Sub
