@@ -202,7 +202,7 @@ Partial Public Class ADUsers
                 Dim temptime As Date
                 temptime = System.DateTime.FromFileTimeUtc(pwdlast2)
                 tz1 = System.TimeZone.CurrentTimeZone
-                temptime = CDate(DateAdd(DateInterval.Day, -1, CDate(temptime)))
+                temptime = DateAdd(DateInterval.Day, -1, temptime)
                 timein = tz1.ToLocalTime(temptime)
                 Temparr(16) = timein.Month.ToString + "/" + timein.Day.ToString + "/" + timein.Year.ToString
             Catch e As Exception
