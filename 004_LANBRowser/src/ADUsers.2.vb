@@ -84,7 +84,7 @@ Partial Public Class ADUsers
                         i2 = Val(CategoryValues2(j))
                         ' Bit 0x2 is the account-disabled flag, e.g. 514 = 512 + 2 gives "YES" and
                         ' 512 gives "NO". Val turns non-numeric text into 0, which gives "NO".
-                        If (i2 And 2) Then UserList(4) = "YES" Else UserList(4) = "NO"
+                        If (i2 And ACCOUNTDISABLE) Then UserList(4) = "YES" Else UserList(4) = "NO"
 
                 End Select
             Next
@@ -196,11 +196,11 @@ Partial Public Class ADUsers
                         UserList(7) = CategoryValues2(j)
                     Case "USERACCOUNTCONTROL"
                         i2 = Val(CategoryValues2(j))
-                        If (i2 And 2) Then UserList(8) = "Yes" Else UserList(8) = "No"
+                        If (i2 And ACCOUNTDISABLE) Then UserList(8) = "Yes" Else UserList(8) = "No"
                         ' 0x10 is the lockout bit; slot 8 is disabled (0x2), slot 9 locked out,
                         ' and slot 19 password not required (0x20).
                         If (i2 And &H10) Then UserList(9) = "Yes" Else UserList(9) = "No"
-                        If (i2 And 32) Then UserList(19) = "Yes" Else UserList(19) = "No"
+                        If (i2 And PASSWD_NOTREQD) Then UserList(19) = "Yes" Else UserList(19) = "No"
                     Case "LASTLOGON"
                         UserList(10) = CategoryValues2(j)
                     Case "LASTLOGOFF"

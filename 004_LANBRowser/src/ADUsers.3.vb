@@ -77,7 +77,7 @@ Partial Public Class ADUsers
                 End With
                 ' Bit value 2 of userAccountControl is the account-disabled flag, so "YES" here
                 ' means disabled, not locked out.
-                If (numLocks And 2) Then Locked = "YES" Else Locked = "NO"
+                If (numLocks And ACCOUNTDISABLE) Then Locked = "YES" Else Locked = "NO"
 
                 'CREATE A LINE
                 Number += 1

@@ -101,7 +101,7 @@ Partial Public Class ADUsers
                 ' as "No".
                 Dim uncvalue As Long = Val(theuncvalueas)
                 ' Bit 2 is the account-disabled flag.
-                If uncvalue And 2 Then
+                If uncvalue And ACCOUNTDISABLE Then
                     objProps(8) = "Yes"
                 Else
                     objProps(8) = "No"

@@ -96,7 +96,7 @@ Partial Public Class ADUsers
                 ' throws, slots 8, 9 and 19 stay Nothing and become empty strings before raising.
                 flags = Val(tempvalue)
                 ' Bit 2 of userAccountControl is the account-disabled flag.
-                If (flags And 2) Then
+                If (flags And ACCOUNTDISABLE) Then
                     Temparr(8) = "Yes"
                 Else
                     Temparr(8) = "No"

@@ -93,7 +93,7 @@ Partial Public Class ADUsers
                         Dim i As Long
                         i = Val(o)
                         ' userAccountControl bit 2 marks the account as disabled.
-                        If (i And 2) Then
+                        If (i And ACCOUNTDISABLE) Then
                             userDetailWinNTNew(8) = "Yes" 'Disabled
                         Else
                             userDetailWinNTNew(8) = "No"
