@@ -127,7 +127,7 @@ Partial Public Class ADUsers2
                         'User account flags may come in a stream. we can also filter 
                         'here to select only unlocked , enabled accounts
                         useraccountcontrol = Val(valpropertiesa(idx))
-                        If (useraccountcontrol And 2) Then
+                        If (useraccountcontrol And ACCOUNTDISABLE) Then
                             Aus(4) = "YES"
                         Else
                             Aus(4) = "NO"
@@ -253,7 +253,7 @@ Partial Public Class ADUsers2
                     Case "USERACCOUNTCONTROL" ' (Aus(8) = enabledd, aus(9) = "lockedout", aus(19), pwd not req)
                         'User account flags may come in a stream.
                         useraccountcontrol = Val(valpropertiesa(idx))
-                        If (useraccountcontrol And 2) Then
+                        If (useraccountcontrol And ACCOUNTDISABLE) Then
                             Aus(8) = "Yes"
                         Else
                             Aus(8) = "No"

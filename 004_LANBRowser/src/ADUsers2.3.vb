@@ -110,7 +110,7 @@ Partial Public Class ADUsers2
                     mylocktest = olditem
                 Next
 
-                If (mylocktest And 2) <> 0 Then
+                If (mylocktest And ACCOUNTDISABLE) <> 0 Then
                     myLockout = "YES"
                 Else
                     myLockout = "NO"

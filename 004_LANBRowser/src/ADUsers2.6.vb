@@ -69,12 +69,12 @@ Partial Public Class ADUsers2
                 Dim objProperty = Ds1.Properties("userAccountControl").Value
                 flags = Val(objProperty)
                 'Flags is Value of property
-                If (flags And 2) Then
+                If (flags And ACCOUNTDISABLE) Then
                     ss(8) = "Yes"
                 Else
                     ss(8) = "No"
                 End If
-                If (flags And &H10) Then
+                If (flags And LOCKOUT_FLAG) Then
                     ss(9) = "Yes"
                 Else
                     ss(9) = "No"

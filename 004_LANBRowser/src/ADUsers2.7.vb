@@ -166,21 +166,21 @@ Partial Public Class ADUsers2
                     Case "ACCOUNTDISABLE"
                         ' The flags are tested as bit masks on userAccountControl: 2 is account
                         ' disabled, &H10 is lockout and &H20 is password not required.
-                        If (uac And 2) <> 0 Then
+                        If (uac And ACCOUNTDISABLE) <> 0 Then
                             propvalues(i) = "Yes"
                         Else
                             propvalues(i) = "No"
                         End If
 
                     Case "LOCKEDOUT"
-                        If (uac And &H10) <> 0 Then
+                        If (uac And LOCKOUT_FLAG) <> 0 Then
                             propvalues(i) = "Yes"
                         Else
                             propvalues(i) = "No"
                         End If
 
                     Case "PASSWORDNOTREQUIRED"
-                        If (uac And &H20) <> 0 Then
+                        If (uac And PASSWD_NOTREQD) <> 0 Then
                             propvalues(i) = "Yes"
                         Else
                             propvalues(i) = "No"

@@ -120,7 +120,7 @@ Partial Public Class ADUsers2
                         liStuff = mydomain.Properties("userAccountControl").Value
                         liValue = CLng(Val(liStuff))
                         ' Bit value 2 of userAccountControl is the disabled flag.
-                        If (liValue And 2) Then
+                        If (liValue And ACCOUNTDISABLE) Then
                             TheInfo(8) = "Yes"
                         Else : TheInfo(8) = "No"
                         End If
