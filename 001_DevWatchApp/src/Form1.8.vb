@@ -507,7 +507,7 @@ Partial Public Class Form1
                 If Val(DWMain.Entries(Entryid).param1) <= Val(CpuUtiliz) Then
                     Dim s(0) As String
                     s(0) = "CPU utilization on " & Devname & " is at " & CpuUtiliz
-                    ProcessEntryFail(CInt(Entryid), dw, s)
+                    ProcessEntryFail(Entryid, dw, s)
                     ListView1.Items(i).ImageIndex = AlertIcon()
                 Else
                     ListView1.Items(i).ImageIndex = NormalIcon()
@@ -525,7 +525,7 @@ Partial Public Class Form1
                 If Val(DWMain.Entries(Entryid).param1) <= Val(CpuUtiliz) Then
                     Dim s(0) As String
                     s(0) = "CPU utilization on " & Devname & " is at " & CpuUtiliz
-                    ProcessEntryFail(CInt(Entryid), dw, s)
+                    ProcessEntryFail(Entryid, dw, s)
                     ListView1.Items(i).ImageIndex = AlertIcon()
                 Else
                     ListView1.Items(i).ImageIndex = NormalIcon()
