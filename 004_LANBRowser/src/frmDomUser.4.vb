@@ -451,12 +451,11 @@ Partial Public Class frmDomUser
                         ' ObjectType is uppercased before the comparison, so PASSWORD_GUID must be
                         ' held in uppercase in the same text form.
                         If aceobjtype2 = PASSWORD_GUID Then
-                            ' AceType 6 is an access-denied object ACE. Trustee names are compared
-                            ' as exact strings.
-                            If ace.Trustee = "Everyone" And ace.AceType = 6 Then
+                            ' Trustee names are compared as exact strings.
+                            If ace.Trustee = "Everyone" And ace.AceType = ADS_ACETYPE_ACCESS_DENIED_OBJECT Then
                                 PO2000 = True
                             End If
-                            If ace.Trustee = "NT AUTHORITY\SELF" And ace.AceType = 6 Then
+                            If ace.Trustee = "NT AUTHORITY\SELF" And ace.AceType = ADS_ACETYPE_ACCESS_DENIED_OBJECT Then
                                 PO3 = True
 
                             End If
@@ -510,8 +509,7 @@ Partial Public Class frmDomUser
             End If
 
 
-            ' Flag 2 is the account-disabled bit.
-            If (UserFlags And 2) <> 0 Then
+            If (UserFlags And ADS_UF_ACCOUNTDISABLE) <> 0 Then
                 clbAccountOptions.SetItemChecked(4, True)
             Else
                 clbAccountOptions.SetItemChecked(4, False)

@@ -354,10 +354,9 @@ Partial Public Class frmDomUser
         If svUserAccountDisabled <> clbAccountOptions.GetItemChecked(4) Then
             Dim usrAccountCon As Integer = coMputerPath.Invoke("Get", New Object() {"userAccountControl"})
             If clbAccountOptions.GetItemChecked(4) Then
-                ' 2 is the ACCOUNTDISABLE bit of userAccountControl.
-                usrAccountCon = usrAccountCon Or 2
+                usrAccountCon = usrAccountCon Or ADS_UF_ACCOUNTDISABLE
             Else
-                usrAccountCon = usrAccountCon And Not 2
+                usrAccountCon = usrAccountCon And Not ADS_UF_ACCOUNTDISABLE
             End If
             coMputerPath.Invoke("Put", New Object() {"userAccountControl", usrAccountCon})
             coMputerPath.CommitChanges()
