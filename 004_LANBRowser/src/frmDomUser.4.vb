@@ -790,7 +790,7 @@ Partial Public Class frmDomUser
             If (RasInfo.bfPrivilege2 And 1) <> 0 Then
                 rbca.Checked = True
             Else
-                If (RasInfo.bfPrivilege And 8) <> 0 Then
+                If (RasInfo.bfPrivilege And RASPRIV_DialinPrivilege) <> 0 Then
                     rbdia.Checked = True
                 Else
                     rbdid.Checked = True
@@ -800,15 +800,15 @@ Partial Public Class frmDomUser
             ' Callback bits are tested in the order 4 (caller sets), 2 (administrator sets), 1 (no
             ' callback). The first bit found wins. The number box is editable only for the
             ' administrator-set case.
-            If (RasInfo.bfPrivilege And 4) <> 0 Then
+            If (RasInfo.bfPrivilege And RASPRIV_CallerSetCallback) <> 0 Then
                 rbsc.Checked = True
                 tbac.Enabled = False
                 tbac.Text = RasInfo.szphonenumber
-            ElseIf (RasInfo.bfPrivilege And 2) <> 0 Then
+            ElseIf (RasInfo.bfPrivilege And RASPRIV_AdminSetCallback) <> 0 Then
                 rbac.Checked = True
                 tbac.Enabled = True
                 tbac.Text = RasInfo.szphonenumber
-            ElseIf (RasInfo.bfPrivilege And 1) <> 0 Then
+            ElseIf (RasInfo.bfPrivilege And RASPRIV_NoCallback) <> 0 Then
                 rbnc.Checked = True
                 tbac.Enabled = False
             Else

@@ -149,10 +149,10 @@ Partial Public Class frmDomUser
         ' Order matters here: this line assigns 8 while the next three OR their bits in, so moving
         ' it below them would wipe any bit they set. Example: rbdia and rbac both checked gives 8
         ' Or 2 = 10.
-        If rbdia.Checked Then DialOutAccess1 = 8
-        If rbsc.Checked Then DialOutAccess1 = DialOutAccess1 Or 4
-        If rbac.Checked Then DialOutAccess1 = DialOutAccess1 Or 2
-        If rbnc.Checked Then DialOutAccess1 = DialOutAccess1 Or 1
+        If rbdia.Checked Then DialOutAccess1 = RASPRIV_DialinPrivilege
+        If rbsc.Checked Then DialOutAccess1 = DialOutAccess1 Or RASPRIV_CallerSetCallback
+        If rbac.Checked Then DialOutAccess1 = DialOutAccess1 Or RASPRIV_AdminSetCallback
+        If rbnc.Checked Then DialOutAccess1 = DialOutAccess1 Or RASPRIV_NoCallback
 
         DialoutNumber = tbac.Text
         svHomeDrive = cbhdd.Text()

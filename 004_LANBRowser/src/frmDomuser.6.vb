@@ -789,19 +789,19 @@ Partial Public Class frmDomUser
             End If
             If tempdia = 0 Then
                 If rbdia.Checked = True Then
-                    tempprev = tempprev Or 8
+                    tempprev = tempprev Or RASPRIV_DialinPrivilege
                 End If
             End If
             If rbnc.Checked = True Then
                 ' 1, 2 and 4 are the callback choices and 8 allows dial-in, as in the bfPrivilege
                 ' field of RAS_USER_1. For example, rbdia plus rbac gives 8 Or 2 = 10.
-                tempprev = tempprev Or 1
+                tempprev = tempprev Or RASPRIV_NoCallback
             End If
             If rbac.Checked = True Then
-                tempprev = tempprev Or 2
+                tempprev = tempprev Or RASPRIV_AdminSetCallback
             End If
             If rbsc.Checked = True Then
-                tempprev = tempprev Or 4
+                tempprev = tempprev Or RASPRIV_CallerSetCallback
             End If
 
             ' Any difference in the privilege bits, the second flag or the phone number (ignoring
