@@ -197,12 +197,12 @@ Partial Public Class frmLoUser
         End If
 
         If intdialoutpermbit2 = 0 Then
-            If rbdia.Checked = True Then intdialoutperm = intdialoutperm Or 8
+            If rbdia.Checked = True Then intdialoutperm = intdialoutperm Or RASPRIV_DialinPrivilege
         End If
 
-        If rbnc.Checked = True Then intdialoutperm = intdialoutperm Or 1
-        If rbac.Checked = True Then intdialoutperm = intdialoutperm Or 2
-        If rbsc.Checked = True Then intdialoutperm = intdialoutperm Or 4
+        If rbnc.Checked = True Then intdialoutperm = intdialoutperm Or RASPRIV_NoCallback
+        If rbac.Checked = True Then intdialoutperm = intdialoutperm Or RASPRIV_AdminSetCallback
+        If rbsc.Checked = True Then intdialoutperm = intdialoutperm Or RASPRIV_CallerSetCallback
 
         ' The baseline uses the same bit values in SaveCurrentSettings; both must encode alike, or
         ' every save counts as a change. The number is compared without regard to case.
@@ -484,10 +484,10 @@ Partial Public Class frmLoUser
         DialOutAccess1 = 0
         dialoutaccess2 = 0
         If rbca.Checked = True Then dialoutaccess2 = 1
-        If rbdia.Checked = True Then DialOutAccess1 = 8
-        If rbsc.Checked = True Then DialOutAccess1 = DialOutAccess1 Or 4
-        If rbac.Checked = True Then DialOutAccess1 = DialOutAccess1 Or 2
-        If rbnc.Checked = True Then DialOutAccess1 = DialOutAccess1 Or 1
+        If rbdia.Checked = True Then DialOutAccess1 = RASPRIV_DialinPrivilege
+        If rbsc.Checked = True Then DialOutAccess1 = DialOutAccess1 Or RASPRIV_CallerSetCallback
+        If rbac.Checked = True Then DialOutAccess1 = DialOutAccess1 Or RASPRIV_AdminSetCallback
+        If rbnc.Checked = True Then DialOutAccess1 = DialOutAccess1 Or RASPRIV_NoCallback
         DialoutNumber = tbac.Text
 
         'save home directory setttings

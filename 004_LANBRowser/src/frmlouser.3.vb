@@ -220,20 +220,20 @@ Partial Public Class frmLoUser
             ' Dialouut
             If (lout.bfPrivilege2 And 1) <> 0 Then
                 rbca.Checked = True
-            ElseIf (lout.bfPrivilege And 8) <> 0 Then
+            ElseIf (lout.bfPrivilege And RASPRIV_DialinPrivilege) <> 0 Then
                 rbdia.Checked = True
             Else ' deny dial inn users remote access permission
                 rbdid.Checked = True
             End If
             ' callback
-            If (lout.bfPrivilege And 4) <> 0 Then
+            If (lout.bfPrivilege And RASPRIV_CallerSetCallback) <> 0 Then
                 rbsc.Checked = True
 
                 tbac.Text = lout.szphonenumber
-            ElseIf (lout.bfPrivilege And 2) <> 0 Then
+            ElseIf (lout.bfPrivilege And RASPRIV_AdminSetCallback) <> 0 Then
                 rbac.Checked = True
                 tbac.Text = lout.szphonenumber
-            ElseIf (lout.bfPrivilege And 1) <> 0 Then
+            ElseIf (lout.bfPrivilege And RASPRIV_NoCallback) <> 0 Then
                 rbnc.Checked = True
             Else
                 ZAddtolog("BfPrivilege = " & lout.bfPrivilege.ToString)
