@@ -626,9 +626,9 @@ Partial Public Class frmDomUser
 
                     timestyle = InStr(datestr, " ")
                     If timestyle > 0 Then
-                        tbexpireson.Text = Mid(datestr.ToString, 1, timestyle - 1)
+                        tbexpireson.Text = Mid(datestr, 1, timestyle - 1)
                     Else
-                        tbexpireson.Text = datestr.ToString
+                        tbexpireson.Text = datestr
                     End If
                 End If
             Catch ex As Exception
