@@ -125,7 +125,7 @@ returnerror:
         End Try
     End Sub
 
-    Private Function CanChangePassword() As Boolean
+    Private Function GetUserCantChangePassword() As Boolean
         Dim nFlags As Integer
         Dim Infilter As ActiveDs.IADsUser
         Try

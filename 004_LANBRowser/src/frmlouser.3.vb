@@ -135,7 +135,7 @@ Partial Public Class frmLoUser
             End Try
             ' USER CANT CHANGE PASSWORD
             Try
-                If CanChangePassword() = False Then
+                If GetUserCantChangePassword() = False Then
                     cbUserCantChangePassword.Checked = False
                 Else
                     cbUserCantChangePassword.Checked = True
