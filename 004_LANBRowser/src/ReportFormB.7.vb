@@ -49,8 +49,8 @@ Partial Public Class ReportFormB
             Dim b As Integer
             b = MsgBox("Are you sure you want to delete the selected users?", _
                     MsgBoxStyle.YesNoCancel, "Warning")
-            ' MsgBox returns 6 only for Yes, so both No and Cancel leave everything unchanged.
-            If b <> 6 Then Exit Sub
+            ' Only Yes goes on, so both No and Cancel leave everything unchanged.
+            If b <> MsgBoxResult.Yes Then Exit Sub
             'determine whether the selections are domian users or not looking at host name
             If IsDomainUser() = True Then
                 fr = New frmResponse
@@ -172,7 +172,7 @@ Partial Public Class ReportFormB
             Dim b As Integer
             b = MsgBox("Are you sure you want to delete the selected groups?", _
                     MsgBoxStyle.YesNoCancel, "Warning")
-            If b <> 6 Then Exit Sub
+            If b <> MsgBoxResult.Yes Then Exit Sub
             'determine whether the selections are domian users or not looking at host name
             If IsDomainUser() = True Then
                 fr = New frmResponse
