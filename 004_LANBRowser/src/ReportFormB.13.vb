@@ -53,8 +53,8 @@ Partial Public Class ReportFormB
         End If
 
         Dim fSel As New FrmselOU
-        ' A result of 1 is DialogResult.OK. Any other result leaves every object where it is.
-        If fSel.ShowDialog(Me) <> 1 Then 'OK
+        ' Any result other than OK leaves every object where it is.
+        If fSel.ShowDialog(Me) <> DialogResult.OK Then
             Exit Sub
         End If
         ' An empty Browsetarget after the dialog ends the move before any object is touched.
@@ -327,7 +327,7 @@ Partial Public Class ReportFormB
             mDomainGroup.Domain = Domain
             Dim G As frmDMGroups = New frmDMGroups
 
-            If G.ShowDialog(Me) = 1 Then
+            If G.ShowDialog(Me) = DialogResult.OK Then
 
             End If
 
@@ -437,7 +437,7 @@ Partial Public Class ReportFormB
         ' ServiceStartDevice is taken from the first selected row before the dialog opens.
         ServiceStartDevice = ListView1.SelectedItems.Item(0).Text
         Dim f As New frmInstallService()
-        If f.ShowDialog(Me) <> 1 Then Exit Sub
+        If f.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
 
         'Install the service
         Dim ServiceNo As Integer = 0
@@ -582,7 +582,7 @@ Partial Public Class ReportFormB
         Try
             Dim ns As New frmNewShare
             ns.DeviceName = ListView1.SelectedItems.Item(0).Text
-            If ns.ShowDialog(Me) = 1 Then 'OK
+            If ns.ShowDialog(Me) = DialogResult.OK Then
 
             End If
         Catch ex As Exception
