@@ -24,7 +24,7 @@ Partial Public Class ReportFormB
         Dim strlogin As String
         Dim tstr As String
         Dim strline As String
-        Dim GroupLDapPath As String
+        Dim UserLDAPPath As String
         Dim llvs As ListView
         Dim Ub As Boolean
 
@@ -68,11 +68,11 @@ Partial Public Class ReportFormB
                 fr = New frmResponse
                 UserChanges = New Users_FromFrmMods
                 For Each gg In llvs.SelectedIndices
-                    GroupLDapPath = GetUserLDAPPathfromIndex(gg)
+                    UserLDAPPath = GetUserLDAPPathfromIndex(gg)
                     tstr = llvs.Items(gg).Text
                     strline = strProfilepath
                     If Ub Then strline = ReplaceUsername(strProfilepath, tstr)
-                    MyResult = UserChanges.LocalUserChgProfile(GroupLDapPath, strline)
+                    MyResult = UserChanges.LocalUserChgProfile(UserLDAPPath, strline)
                 Next gg
                 fr.Show()
 
@@ -92,7 +92,7 @@ Partial Public Class ReportFormB
         Dim ALDAPPath As String
         Dim j As Integer
         Dim gg As Integer
-        Dim GroupLDapPath As String
+        Dim UserLDAPPath As String
         Dim MyResult As Boolean
         Dim llvs As ListView
 
@@ -119,10 +119,10 @@ Partial Public Class ReportFormB
                 UserChanges = New Users_FromFrmMods
 
                 For Each gg In llvs.SelectedIndices
-                    GroupLDapPath = GetUserLDAPPathfromIndex(gg)
+                    UserLDAPPath = GetUserLDAPPathfromIndex(gg)
 
 
-                    MyResult = UserChanges.ChangeLocalUserScript(GroupLDapPath, strScript)
+                    MyResult = UserChanges.ChangeLocalUserScript(UserLDAPPath, strScript)
                 Next gg
                 fr.Show()
             End If
