@@ -149,8 +149,7 @@ Partial Public Class ReportFormB
 
         Dim coloffset(NumberOfCols - 1) As Integer
         For colcount = 0 To coloffset.Length - 1
-            Dim tstr As Integer = colcount
-            If tstr = 0 Then
+            If colcount = 0 Then
                 coloffset(colcount) = 0
             Else
                 coloffset(colcount) = colWidth * colcount
@@ -164,7 +163,6 @@ Partial Public Class ReportFormB
             ' then down.
             For colnum = 0 To NumberOfCols - 1
 
-                Dim tstr As String = doc.text(doc.offset)
                 e.Graphics.DrawString(doc.text(doc.offset), printFont, Brushes.Black, coloffset(colnum), topMargin)
                 doc.offset += 1
             Next
