@@ -405,7 +405,7 @@ Partial Public Class ReportFormB
 #Region "Form Control"
 
 
-    Private Sub MenuItem14_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbRefresh.Click
+    Private Sub lbRefresh_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles lbRefresh.Click
         Try
             If isRefreshAvailable(MyReportID) Then
                 ' This is set before closing. CloseDown reads it to keep the refresh file while
