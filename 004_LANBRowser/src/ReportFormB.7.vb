@@ -472,9 +472,6 @@ Partial Public Class ReportFormB
     End Sub
     Private Sub ShowFileCompare()
         Me.Text = "File Comparison Results"
-        Dim vlist As ListView
-        vlist = ListView1
-        vlist = ListView2
         ListView1.View = View.Details
         ListView1.FullRowSelect = True
         ListView1.LabelEdit = False
@@ -487,9 +484,6 @@ Partial Public Class ReportFormB
     End Sub
     Private Sub DisplayTERMSERV0()
         Me.Text = "Terminal Services Report"
-        Dim vlist As ListView
-        vlist = ListView1
-        vlist = ListView2
         ListView1.View = View.Details
         ListView1.FullRowSelect = True
         ListView1.LabelEdit = False
