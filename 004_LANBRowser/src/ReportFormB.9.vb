@@ -702,7 +702,6 @@ Partial Public Class ReportFormB
                 End If
             Next
             For iCount = 0 To ListView1.Items.Count - 1
-                newitem = New ListViewItem
                 ' The clone is needed because a ListViewItem can belong to only one ListView.
                 ' Adding ListView1's own item to ListView2 would throw.
                 newitem = CType(ListView1.Items(iCount).Clone(), ListViewItem)
