@@ -437,7 +437,7 @@ Partial Public Class Form1
 
     End Sub
     Private Sub ListView1_KeyUp(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles ListView1.KeyUp
-        If e.KeyValue = 45 Then
+        If e.KeyValue = Keys.Insert Then
             'insert key
             InsertDevice()
         End If
