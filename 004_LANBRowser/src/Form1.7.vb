@@ -407,14 +407,14 @@ Partial Public Class Form1
         GLobals.DetailedQuery = "Eventlog"
 
         ' One selection opens Event Viewer on that machine. Otherwise a query dialog drives a
-        ' background task, and 1 is DialogResult.OK.
+        ' background task.
         If ListView1.SelectedItems.Count = 1 Then
             Me.Tools_Eventlogs()
         Else
             Dim frm As New frmDetailedQuery3
             result = frm.ShowDialog(Me)
 
-            If result = 1 Then
+            If result = DialogResult.OK Then
                 ShowTaskList(GLobals.DetailedQuery)
                 Me.StartTimerIfNeeded()
                 Dim nt As New System.Threading.Thread(AddressOf EventlogThread)
