@@ -118,11 +118,9 @@ Partial Public Class Form1
         Dim FullInfo() As String
         If Not showpwdage Then
             Dim x() As String = {Devname, Location, Memory, Cpus, CPUCOUnt, OSVer, SPVer, Drivesinfo, Volsinfo, serialnum}
-            ReDim FullInfo(x.Length)
             FullInfo = x
         Else
             Dim x() As String = {Devname, Location, Memory, Cpus, CPUCOUnt, OSVer, SPVer, Drivesinfo, Volsinfo, serialnum, pwdage}
-            ReDim FullInfo(x.Length - 1)
             FullInfo = x
         End If
         Dim i As Integer
