@@ -48,7 +48,7 @@ Partial Public Class Form1
         line1 = sr.ReadLine
         sr.Close()
         Dim cmdnumber As Integer = 0
-        Dim refreshfilename As String = Refreshdir & "\refresh" & strTaskID.ToString
+        Dim refreshfilename As String = Refreshdir & "\refresh" & strTaskID
         Dim opnumber As Integer = 0
         Dim parmnumber As Integer = 0
         Dim REFIL As StreamReader = New StreamReader(refreshfilename)
