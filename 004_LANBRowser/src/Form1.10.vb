@@ -373,7 +373,6 @@ Partial Public Class Form1
     ''' Unfiltered counterpart of ADU_UserInfoz: every row is appended to the task log.
     ''' </summary>
     Private Sub ADU_UserInfoz1(ByVal Username As String, ByVal Domain As String, ByVal usercomment As String, ByVal fullname As String, ByVal isdisabled As String, ByVal tasknumber As Integer)
-        Dim lvi As ListViewItem
         Dim astringofitems(4) As String
         Dim i As Integer
         Dim ado As Object
@@ -384,7 +383,6 @@ Partial Public Class Form1
         astringofitems(2) = usercomment
         astringofitems(3) = fullname
         astringofitems(4) = isdisabled
-        lvi = New ListViewItem(astringofitems)
         ado = GetTaskLogFile(tasknumber)
         Try
             MYFILE = New FileStream(ado, FileMode.Append)
@@ -405,7 +403,6 @@ Partial Public Class Form1
 
     Private Sub ADU_UserInfoz(ByVal Username As String, ByVal Domain As String, ByVal usercomment As String, ByVal fullname As String, ByVal isdisabled As String, ByVal tasknumber As Integer) Handles ADU.UserInfoz
         Dim sp As SearchParameters
-        Dim lvi As ListViewItem
         Dim astringofitems(4) As String
         Dim i As Integer
         Dim ado As Object
@@ -424,7 +421,6 @@ Partial Public Class Form1
                 Exit Sub
             End If
         End If
-        lvi = New ListViewItem(astringofitems)
         ado = GetTaskLogFile(tasknumber)
         Try
             MYFILE = New FileStream(ado, FileMode.Append)
