@@ -108,7 +108,7 @@ Partial Public Class Form1
         End Try
 
         ' The first option's andoroption is never read; its own result seeds the combination.
-        Dim result = CBool(opbits(0))
+        Dim result = opbits(0)
         ' Options combine strictly left to right with no precedence. A 2 can only raise the result
         ' to True, a 1 can only lower it to False, and a 0 leaves it unchanged. Example: results
         ' True, False, True with codes 1, 2 give True, then False, then True.
