@@ -283,10 +283,8 @@ Partial Public Class Form1
         homedir, LoginScript, workstations, profile, maxstorage, adspath, manager, _
                                                 nameprefix, namesuffix, officelocations, picture, postaladdress, postalcodes, telephonemobile, _
                                                 telephonenumber, telephonehome, telephonePager, Title, uHomedir, groups}
-        Dim test2 = GetTaskSearchParms(myNumber, MySearchParms)
-        If test2 = True Then
-            Dim test = SearchOk(MySearchParms, arr)
-            If test = False Then Exit Sub
+        If GetTaskSearchParms(myNumber, MySearchParms) = True Then
+            If SearchOk(MySearchParms, arr) = False Then Exit Sub
         End If
         Dim mylogfilename = GetTaskLogFile(myNumber)
         Dim sDataFS As FileStream
