@@ -128,7 +128,7 @@ Partial Public Class Form1
             ' task's run.
             GlobalCollection.Clear()
             cpar = SearchStuff
-            other = CType(cpar.OtherParameters(0), String)
+            other = cpar.OtherParameters(0)
             SetTaskSearchParms(tnum, cpar)
             ' Every read of GlobalCollection and SearchStuff in this sub happens above this line,
             ' so new reads of them belong above it too.
@@ -195,7 +195,7 @@ Partial Public Class Form1
             GlobalInUse = False
             If (Debugging) Then ZAddtolog("task " & tnum & " started.")
             ' The search text comes from the local cpar taken before the shared flag was cleared.
-            other = CType(cpar.OtherParameters(0), String)
+            other = cpar.OtherParameters(0)
             CreateRefreshFile(tnum, "SEARCHFORHOTFIX", l, cpar)
             SetTaskStatus(tnum, TaskStatuses.running)
             l = Nothing
