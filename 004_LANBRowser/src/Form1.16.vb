@@ -274,12 +274,12 @@ Partial Public Class Form1
 
     Private Sub MenuItem22_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem22.Click
         Dim tt As Integer
-        tt = W32MapDrives.WNetConnectionDialog(Me.Handle.ToInt32, 1)
+        tt = W32MapDrives.WNetConnectionDialog(Me.Handle.ToInt32, CEnumDomains.RESOURCE_TYPE.RESOURCETYPE_DISK)
 
     End Sub
     Private Sub MenuItem23_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem23.Click
         Dim tp As Integer
-        tp = W32MapDrives.WNetDisconnectDialog(Me.Handle.ToInt32, 1)
+        tp = W32MapDrives.WNetDisconnectDialog(Me.Handle.ToInt32, CEnumDomains.RESOURCE_TYPE.RESOURCETYPE_DISK)
     End Sub
 
     Private Sub disShares_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles disShares.Click
