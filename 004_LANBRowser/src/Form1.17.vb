@@ -524,7 +524,6 @@ Partial Public Class Form1
         Dim args As String
         Dim dev As String
         Dim sargs As Integer
-        Dim p As System.Diagnostics.Process
         Try
             CmdToRun = GetToolToRun(tName)
 
@@ -571,7 +570,6 @@ Partial Public Class Form1
                     End If
 
                 End If
-                p = New System.Diagnostics.Process()
                 ' One process is started for each selected device. An exception from any start
                 ' ends the loop with a single message.
                 System.Diagnostics.Process.Start(cmd, args)
