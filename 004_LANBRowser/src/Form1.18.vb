@@ -403,7 +403,7 @@ Partial Public Class Form1
 
         Next
 
-        strmo.WriteLine("" & adq)
+        strmo.WriteLine(adq)
 
         strmo.Close()
 
