@@ -10,7 +10,6 @@ Partial Public Class Form1
     Private Sub viewentries_devwatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles viewentries_devwatch.Click
         Try
             Dim nhwnd As IntPtr
-            nhwnd = New IntPtr
             ' Reading Handle throws when frmen is Nothing or was closed and disposed. The Catch
             ' then builds and shows a fresh form, so only one entries window is kept in the field.
             nhwnd = frmen.Handle
@@ -33,7 +32,6 @@ Partial Public Class Form1
     Private Sub Log_devwatch_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Log_devwatch.Click
         Try
             Dim nhwnd As IntPtr
-            nhwnd = New IntPtr
             ' Same reuse pattern as the entries window. A missing or disposed frmlog is recreated
             ' in the Catch.
             nhwnd = frmlog.Handle
@@ -518,7 +516,6 @@ Partial Public Class Form1
     Private Sub MenuItem16_Click_1(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MenuItem16.Click
         Try
             Dim nhwnd As IntPtr
-            nhwnd = New IntPtr
             ' Same reuse pattern. A missing or disposed chlogview is recreated in the Catch.
             nhwnd = chlogview.Handle
             If chlogview.Visible = False Then
