@@ -251,11 +251,10 @@ Partial Public Class Form1
         SomeData(4) = SitePath
         SomeData(5) = status
 
-        Dim OutputData = SomeData
         TAskid = MyNum
         ' With no stored search parameters, every row is written.
         If GetTaskSearchParms(TAskid, searchparms) Then
-            If SearchOk(searchparms, OutputData) = False Then Exit Sub
+            If SearchOk(searchparms, SomeData) = False Then Exit Sub
         End If
         Dim logfile = GetTaskLogFile(TAskid)
         Dim fs As FileStream
@@ -265,12 +264,12 @@ Partial Public Class Form1
             fs = New FileStream(logfile, FileMode.Create)
         End Try
         Dim sr As New StreamWriter(fs)
-        Dim devline As String = OutputData(0)
+        Dim devline As String = SomeData(0)
         Dim Item As Integer
 
         ' The fields are joined with tabs into one log line per site.
-        For Item = 1 To OutputData.Length - 1
-            devline &= Chr(9) & OutputData(Item)
+        For Item = 1 To SomeData.Length - 1
+            devline &= Chr(9) & SomeData(Item)
         Next
         sr.WriteLine(devline)
 
