@@ -347,8 +347,8 @@ Partial Public Class Form1
                 Application.DoEvents()
             End While
             GLobals.GlobalInUse = True
-            For Each mideviceType As Integer In ListView1.SelectedIndices
-                GLobals.GlobalCollection.Enqueue("\\" + ListView1.Items(mideviceType).Text)
+            For Each idx As Integer In ListView1.SelectedIndices
+                GLobals.GlobalCollection.Enqueue("\\" + ListView1.Items(idx).Text)
             Next
             EnumJobs_ent()
         Else
