@@ -639,7 +639,7 @@ againX:
     End Function
     ''' <summary>
     ''' Joins the item text (the date) and sub-items 1 to 4 with a tab after each, so the result
-    ''' ends in a tab: the Date, Time, Service, Node and Text columns of 004's frmDWAlarms.
+    ''' ends in a tab: the Date, Time, Service, Node and Text columns of LANBrowser's frmDWAlarms.
     ''' </summary>
     Private Function AlarmToString(ByVal index As Integer) As String
         Dim i As Integer = 0
