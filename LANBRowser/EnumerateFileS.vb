@@ -207,7 +207,7 @@ Friend Class EnumerateFileS
             Return True
         End If
 
-        For i = 0 To CInt(Exclusions.GetUpperBound(0))
+        For i = 0 To Exclusions.GetUpperBound(0)
             If InStr(Exclusions(i).ToUpper, TheString.ToUpper) > 0 Then
                 Return False
             End If
@@ -217,7 +217,7 @@ Friend Class EnumerateFileS
         ' The last segment is also tested, e.g. "docs\old" is excluded by any entry containing
         ' "old".
         filename = a(a.GetUpperBound(0))
-        For i = 0 To CInt(Exclusions.GetUpperBound(0))
+        For i = 0 To Exclusions.GetUpperBound(0)
             If InStr(Exclusions(i).ToUpper, filename.ToUpper) > 0 Then
                 Return False
             End If
