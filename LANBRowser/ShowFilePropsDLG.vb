@@ -57,7 +57,7 @@ Public Class ShowFilePropsDLG
             .lpFile = FN
         End With
         Dim Retv As Boolean
-        Retv = CBool(ShellExecuteEx(SEI))
+        Retv = ShellExecuteEx(SEI)
         If Not Retv Then
             ' LastDllError holds the code ShellExecuteEx set on failure; read it before any other
             ' API call can replace it.
