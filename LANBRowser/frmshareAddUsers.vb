@@ -548,7 +548,7 @@ Public Class frmshareAddUsers
 
         ' &H80000000 is the sign bit of an Integer. For example, &H80000002 (-2147483646) yields "
         ' Security  Global ".
-        If (Gtype And CType(&H80000000, Integer)) <> 0 Then
+        If (Gtype And &H80000000) <> 0 Then
             S1 = S1 + " Security "
         Else
             S1 = S1 + " Distribution "
