@@ -603,7 +603,7 @@ Public Class WMIQuery1
         For I = 0 To ListView2.Items.Count - 1
             ' Only device names from the first column are queued, added after whatever the queue
             ' already holds.
-            GLobals.GlobalCollection.Enqueue(ListView2.Items(CInt(I)).Text)
+            GLobals.GlobalCollection.Enqueue(ListView2.Items(I).Text)
         Next I
         GLobals.SearchStuff.QueryType = GLobals.DetailedQuery
         GLobals.GlobalInUse = False
@@ -644,8 +644,8 @@ Public Class WMIQuery1
             TAR = TextBox2.Text.Split(CType(vbCr, Char))
             LT = 0
             For I = 0 To TAR.Length - 1
-                If TAR(CInt(I)).Length > 0 Then
-                    S = TAR(CInt(I))
+                If TAR(I).Length > 0 Then
+                    S = TAR(I)
                     K = InStr(S, vbLf)
                     If K > 0 Then S = Mid(S, K + 1, S.Length)
                     S = Trim(S)
@@ -911,7 +911,7 @@ Public Class WMIQuery1
         Dim lookin As String
 
         I = ComboBox1.SelectedIndex
-        lookin = CStr(ComboBox1.Items(CInt(I)))
+        lookin = CStr(ComboBox1.Items(I))
 
         GetExact = New SelectQuery(lookin)
 
@@ -1039,8 +1039,8 @@ Public Class WMIQuery1
             TAR = TextBox2.Text.Split(CType(vbCr, Char))
             LT = 0
             For I = 0 To TAR.Length - 1
-                If TAR(CInt(I)).Length > 0 Then
-                    S = TAR(CInt(I))
+                If TAR(I).Length > 0 Then
+                    S = TAR(I)
                     O = InStr(S, vbLf)
                     If O > 0 Then S = Mid(S, O + 1, S.Length)
                     S = Trim(S)
@@ -1205,7 +1205,7 @@ Public Class WMIQuery1
         ReDim CNames(ListView2.Items.Count - 1)
         ' The device names go to SaveFavorites directly, not through GlobalCollection.
         For I = 0 To ListView2.Items.Count - 1
-            CNames(CInt(I)) = ListView2.Items(CInt(I)).Text
+            CNames(I) = ListView2.Items(I).Text
         Next I
         If [myClass].SaveFavorites("WMI", CNames, SParms, lvname, SParms.OtherParameters, OtherInfo) = False Then
             MsgBox("Save Favorites Failed")
