@@ -6,16 +6,11 @@ Module TServMod
     ''' "N/A" if connecting or querying fails.
     ''' </summary>
     Function IsTSInstalled(ByVal DevName As String, ByVal ClassName As String, ByVal Prop As String) As Object
-        Dim thepath, s As String
         Dim pro As System.Management.ConnectionOptions = New ConnectionOptions
         Dim W As System.Management.ManagementScope
         If WMIGlobals.UseAuthentication = True Then
-            Dim user As String
-            Dim pw As String
             Try
-                user = WMIGlobals.Username
-                pw = WMIGlobals.UserPass
-                pro.Username = user
+                pro.Username = WMIGlobals.Username
                 pro.Password = WMIGlobals.UserPass
                 pro.Timeout = New TimeSpan(120)
                 W = New ManagementScope("\\" & DevName & "\root\cimv2", pro)
@@ -30,8 +25,6 @@ Module TServMod
 
         Else
             Try
-                Dim user As String = "UserName=" & Chr(34)
-                Dim pw As String = "Password=" & Chr(34)
                 pro.Timeout = New TimeSpan(120)
                 pro.Username = ""
                 pro.Password = ""
@@ -44,8 +37,6 @@ Module TServMod
             End Try
         End If
 
-        Dim dev As Object = DevName
-        Dim num As Long = 0
         Dim result As String = String.Empty
         Try
         Catch ex As Exception
