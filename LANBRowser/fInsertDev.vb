@@ -211,28 +211,18 @@ Public Class fInsertDev
         'get role
         Dim objScope As System.Management.ManagementScope
         Dim sco As System.Management.ConnectionOptions
-        Dim msg As String
         sco = New System.Management.ConnectionOptions
         ' Credentials are passed only when authentication is switched on. Otherwise the
         ' connection runs as the current user.
         If WMIGlobals.UseAuthentication Then
-            msg = "UserName=" & GLobals.zUserName
-            Dim pwd, SRefKey As String
-            pwd = "Password=" & GLobals.zPassWord
             sco.Username = GLobals.zUserName
             sco.Password = GLobals.zPassWord
             objScope = New System.Management.ManagementScope("\\" & Devname & "\root\cimv2", sco)
         Else
-            msg = "UserName=" & Chr(34)
-            Dim pwd, SRefKey As String
-            pwd = "Password=" & Chr(34)
             sco.Username = ""
             sco.Password = ""
             objScope = New System.Management.ManagementScope("\\" & Devname & "\root\cimv2")
         End If
-        Dim stype
-        stype = Devname
-        Dim count As Long = 0
         Dim objQuery As New System.Management.SelectQuery("Win32_ComputerSystem")
         Try
             ' An unreachable host or refused login gives "N/A" here. Errors from GetInstances
@@ -283,26 +273,16 @@ Public Class fInsertDev
     Private Function GetWMIDeviceInfo(ByVal Devname As String, ByVal PropToGet As String) As String
         Dim objScope As System.Management.ManagementScope
         Dim sco As System.Management.ConnectionOptions
-        Dim msg As String
         sco = New System.Management.ConnectionOptions
         If WMIGlobals.UseAuthentication Then
-            msg = "UserName=" & GLobals.zUserName
-            Dim pwd, SRefKey As String
-            pwd = "Password=" & GLobals.zPassWord
             sco.Username = GLobals.zUserName
             sco.Password = GLobals.zPassWord
             objScope = New System.Management.ManagementScope("\\" & Devname & "\root\cimv2", sco)
         Else
-            msg = "UserName=" & Chr(34)
-            Dim pwd, SRefKey As String
-            pwd = "Password=" & Chr(34)
             sco.Username = ""
             sco.Password = ""
             objScope = New System.Management.ManagementScope("\\" & Devname & "\root\cimv2")
         End If
-        Dim stype
-        stype = Devname
-        Dim count As Long = 0
         Dim objQuery As New System.Management.SelectQuery("Win32_ComputerSystem")
         Try
             objScope.Connect()
