@@ -694,39 +694,39 @@ Friend Class frmDWAdd
         ' not change and no field may hold a tab. Example: node "srv1", PING, active, TTL 128,
         ' timeout 5, no alerts, no action, default schedule gives
         ' "ADDENTRY:<tab>srv1<tab>PING<tab>Y<tab>128<tab>5<tab><tab><tab>N<tab>-<tab>-<tab>-<tab>000500<tab>000000<tab>000000<tab>SUNMONTUEWEDTHUFRISAT".
-        Dim sMsgOut As String = "ADDENTRY:" & Chr(9)
+        Dim sMsgOut As String = "ADDENTRY:" & ControlChars.Tab
 
-        sMsgOut &= dw.node & Chr(9)
-        sMsgOut &= dw.service & Chr(9)
+        sMsgOut &= dw.node & ControlChars.Tab
+        sMsgOut &= dw.service & ControlChars.Tab
         Dim a As String
         If dw.Isactive = True Then
             a = "Y"
         Else
             a = "N"
         End If
-        sMsgOut &= a & Chr(9)
-        sMsgOut &= dw.param1 & Chr(9)
-        sMsgOut &= dw.param2 & Chr(9)
-        sMsgOut &= dw.param3 & Chr(9)
+        sMsgOut &= a & ControlChars.Tab
+        sMsgOut &= dw.param1 & ControlChars.Tab
+        sMsgOut &= dw.param2 & ControlChars.Tab
+        sMsgOut &= dw.param3 & ControlChars.Tab
 
-        sMsgOut &= dw.Description & Chr(9)
+        sMsgOut &= dw.Description & ControlChars.Tab
         If dw.popup = True Then
-            sMsgOut &= "Y" & Chr(9)
+            sMsgOut &= "Y" & ControlChars.Tab
         Else
-            sMsgOut &= "N" & Chr(9)
+            sMsgOut &= "N" & ControlChars.Tab
         End If
         ' An empty notify target, mail list or action goes out as "-", so those three fields are
         ' never blank in the message.
         If dw.SendMsgTo = "" Then dw.SendMsgTo = "-"
-        sMsgOut &= dw.SendMsgTo & Chr(9)
+        sMsgOut &= dw.SendMsgTo & ControlChars.Tab
         If dw.mailuser = "" Then dw.mailuser = "-"
-        sMsgOut &= dw.mailuser & Chr(9)
+        sMsgOut &= dw.mailuser & ControlChars.Tab
 
         If dw.action = "" Then dw.action = "-"
-        sMsgOut &= dw.action & Chr(9)
-        sMsgOut &= dw.interval.ToString & Chr(9)
-        sMsgOut &= dw.starttime & Chr(9)
-        sMsgOut &= dw.endtime & Chr(9)
+        sMsgOut &= dw.action & ControlChars.Tab
+        sMsgOut &= dw.interval.ToString & ControlChars.Tab
+        sMsgOut &= dw.starttime & ControlChars.Tab
+        sMsgOut &= dw.endtime & ControlChars.Tab
 
         sMsgOut &= dw.DaysOfWeek
 
