@@ -747,7 +747,7 @@ Public Class frmshareAddUsers
         End If
         ' The backslash must be replaced first, or the "\" added by later replacements would be
         ' escaped again. For example, "a(b)" becomes "a\28b\29". "*" is left as is.
-        Return value.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
+        Return value.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(ControlChars.NullChar, "\00")
     End Function
     Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
         Dim ures As SearchResultCollection = Nothing
