@@ -195,14 +195,14 @@ Public Class frmFileCompare
         If GetGlobalSelectionsDev(DetailedQuery) Then
             ' DialogResult is set only when validation passes, so the form stays open after a
             ' message box.
-            DialogResult = vbOK
+            DialogResult = DialogResult.OK
         End If
     End Sub
 
     Private Sub Button7_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Button7.Click
         ' Closing the form this way still runs the Closing handler, so the settings are saved on
         ' Cancel too.
-        DialogResult = vbCancel
+        DialogResult = DialogResult.Cancel
     End Sub
 
 
