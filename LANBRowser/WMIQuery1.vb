@@ -641,7 +641,7 @@ Public Class WMIQuery1
             ' Button2_Click writes each condition line as "'Property' operator 'value'". Every
             ' line after the first starts with "AND " or "OR ". Splitting on CR alone leaves the
             ' LF of each CRLF at the start of the next piece, and the next lines cut it off.
-            TAR = TextBox2.Text.Split(CType(vbCr, Char))
+            TAR = TextBox2.Text.Split(ControlChars.Cr)
             LT = 0
             For I = 0 To TAR.Length - 1
                 If TAR(I).Length > 0 Then
@@ -961,7 +961,7 @@ Public Class WMIQuery1
             Dim LT As Integer
             Dim O, K As Integer
             Dim Temp As GLobals.SearchParameters
-            TAR = TextBox2.Text.Split(CType(vbCr, Char))
+            TAR = TextBox2.Text.Split(ControlChars.Cr)
             LT = 0
             For I As Integer = 0 To TAR.Length - 1
                 If TAR(I).Length > 0 Then
@@ -1036,7 +1036,7 @@ Public Class WMIQuery1
         Dim I, J As Integer
 
         Try
-            TAR = TextBox2.Text.Split(CType(vbCr, Char))
+            TAR = TextBox2.Text.Split(ControlChars.Cr)
             LT = 0
             For I = 0 To TAR.Length - 1
                 If TAR(I).Length > 0 Then
