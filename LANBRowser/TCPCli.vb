@@ -61,13 +61,13 @@ Friend Class TCPCli
             End While
 
             ' Process the data sent by the client.
-            Dim NullChar As Char = ChrW(27)
+            Dim EscChar As Char = ChrW(27)
             While clientmsg.Length > 0 'for each string buffer..
                 Dim Mypos As Int32
                 Dim strCmd As String
                 ' Records are separated by ChrW(27); InStr is 1-based, so Mid(…, 1, Mypos - 1)
                 ' takes the text before the separator.
-                Mypos = InStr(clientmsg, NullChar) ' is there an eot character in the string buffer?
+                Mypos = InStr(clientmsg, EscChar) ' is there an ESC character in the string buffer?
                 If Mypos > 0 Then
                     strCmd = Mid(clientmsg, 1, Mypos - 1) 'yes trim it out
                     If Mypos = clientmsg.Length Then
