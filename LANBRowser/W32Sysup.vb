@@ -13,7 +13,7 @@ Public Class W32Sysup
             Using myGetSystemTime As New System.Diagnostics.PerformanceCounter("System", "System Up Time", "", Devname)
             Dim n As New TimeSpan
             Dim t As New TimeSpan
-            Dim Seconds As Long = 0
+            Dim TicksLeft As Long = 0
             Dim Days As Integer = 0
             Dim Hours As Integer = 0
             Dim Minutes As Integer = 0
@@ -27,58 +27,58 @@ Public Class W32Sysup
             System.Threading.Thread.Sleep(100)
             t = TimeSpan.FromSeconds(myGetSystemTime.NextValue)
 
-            ' Seconds holds ticks, 10,000,000 per second, despite its name.
-            Seconds = t.Ticks
+            ' TicksLeft holds ticks, 10,000,000 per second.
+            TicksLeft = t.Ticks
 
             '1 day = 86400 seconds = 864000000000 ticks
             Dim xxo As String
-            If Seconds > 864000000000 Then
+            If TicksLeft > 864000000000 Then
                 ' Keeping only the digits before the point truncates the quotient, e.g. 1.5 days
                 ' gives 1.
-                xxo = (Seconds / 864000000000.0).ToString
+                xxo = (TicksLeft / 864000000000.0).ToString
                 Myxy = InStr(xxo, ".")
                 If Myxy > 0 Then
                     xxo = Mid(xxo, 1, Myxy - 1)
                 End If
                 Days = CInt(Val(xxo))
-                Seconds = Seconds - (Days * 864000000000)
+                TicksLeft = TicksLeft - (Days * 864000000000)
             Else
                 Days = 0
             End If
 
             ' 36,000,000,000 ticks is one hour; 9,000 seconds gives 2 hours with 30 minutes left.
-            If Seconds > 36000000000 Then
-                xxo = (Seconds / 36000000000.0).ToString
+            If TicksLeft > 36000000000 Then
+                xxo = (TicksLeft / 36000000000.0).ToString
                 Myxy = InStr(xxo, ".")
                 If Myxy > 0 Then
                     xxo = Mid(xxo, 1, Myxy - 1)
                 End If
                 Hours = CInt(Val(xxo))
-                Seconds = Seconds - (Hours * 36000000000)
+                TicksLeft = TicksLeft - (Hours * 36000000000)
             Else
                 Hours = 0
             End If
 
-            If Seconds > 600000000 Then
-                xxo = (Seconds / 600000000).ToString
+            If TicksLeft > 600000000 Then
+                xxo = (TicksLeft / 600000000).ToString
                 Myxy = InStr(xxo, ".")
                 If Myxy > 0 Then
                     xxo = Mid(xxo, 1, Myxy - 1)
                 End If
                 Minutes = CInt(Val(xxo))
-                Seconds = Seconds - (600000000L * Minutes)
+                TicksLeft = TicksLeft - (600000000L * Minutes)
             Else
                 Minutes = 0
             End If
 
-            If Seconds > 10000000 Then
-                xxo = (Seconds / 10000000).ToString
+            If TicksLeft > 10000000 Then
+                xxo = (TicksLeft / 10000000).ToString
                 Myxy = InStr(xxo, ".")
                 If Myxy > 0 Then
                     xxo = Mid(xxo, 1, Myxy - 1)
                 End If
                 Secondy = CInt(Val(xxo))
-                Seconds = Seconds - (Secondy * 10000000L)
+                TicksLeft = TicksLeft - (Secondy * 10000000L)
             Else
                 Secondy = 0
             End If
