@@ -26,27 +26,19 @@ Class W32OpenFiles
     Public Function GetOpenFiles(ByVal ZServName As String, ByVal zDevname As String, ByVal zUsername As String, ByVal TaskNum As Integer, ByVal dw As DWGMod.DWEntries) As Integer
         Try
 
-            Dim x(512) As Byte
-            Dim y As Integer
-
             Dim Numread As Integer
             Dim ResumeHandle As Integer
             Dim Ptr As Integer
             Dim BufPtr As Integer
             Dim PrefMaxLen As Integer
             Dim TotalEntr As Integer
-            Dim NewPointer As Integer
-            Dim numbuf As Integer
             Dim PtrPointer As IntPtr
             Dim Errr As Integer
             Dim SerName As String
             Dim Devname As String
             Dim NumOfEntries As Integer = 0
             Dim Username As String
-            Dim retfunc As Integer
-            Dim ratx As Integer
             Dim HasFoundAny As Boolean
-            Dim ThisServName As String
 
             SerName = ZServName
             Devname = zDevname
