@@ -36,7 +36,6 @@ Public Class dwc1
     End Sub
 
     Private Sub StartStuff()
-        Dim i As Integer
         m_Client = New TcpClient
 
         Dim ListenThread As New Thread(AddressOf Listener)
@@ -67,13 +66,6 @@ Public Class dwc1
     End Sub
 
     Private Sub Listener()
-        Dim BytesToSend() As Byte
-        Dim t1 As Integer
-        Dim tcpsender2 As IPEndPoint
-        Dim GetPort As String
-        Dim Port As Integer
-        Dim S As String
-        Dim ServerEndPoint As IPEndPoint
         Dim ServerAddress As IPAddress
         Dim ServerPort As Int32
 
@@ -105,7 +97,6 @@ Public Class dwc1
                     m_Client = TcpListen.AcceptTcpClient()
 
                     buffer = Nothing
-                    Dim arr2() As Byte
                     stream = m_Client.GetStream()
                     i = 0
 
