@@ -175,7 +175,7 @@ Public Class dwc1
                                 Try
                                     blen = Networkstream.Read(RecievBuffer, 0, RecievBuffer.Length())
                                 Catch ex As Exception
-                                    Zaddtolog(String.Format("Error Reading Stream"))
+                                    Zaddtolog("Error Reading Stream")
                                 End Try
                             Else
                                 blen = 0
