@@ -358,7 +358,7 @@ End Enum
             lpsaActions2 = FA.lpsaActions
             ' The scan stops at the first reboot action, because one is enough to require the
             ' privilege.
-            For pi = 0 To 2
+            For pi = 0 To MaxCommandsForService - 1
                 If lpsaActions2(pi).SCActionType = SC_ACTION_TYPE.SC_ACTION_REBOOT Then
                     reboot = True
                     Exit For
@@ -370,7 +370,7 @@ End Enum
                 ' Three SC_ACTION entries of 8 bytes each give a 24-byte unmanaged block. It is
                 ' freed right after ChangeServiceConfig2F, so the pointer must not be kept.
                 ptrActions = Marshal.AllocHGlobal(Marshal.SizeOf(lpsaActions(0)) * MaxCommandsForService)
-                CopyMemory(ptrActions, lpsaActions2, Marshal.SizeOf(lpsaActions(0)) * 3)
+                CopyMemory(ptrActions, lpsaActions2, Marshal.SizeOf(lpsaActions(0)) * MaxCommandsForService)
                 ' The pointer is stored as a 32-bit Integer. ToInt32 throws OverflowException if
                 ' the address does not fit, so this module assumes a 32-bit process.
                 FAS.lpsaActions = ptrActions.ToInt32
