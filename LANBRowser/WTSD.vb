@@ -327,7 +327,7 @@ Public Class WTSD
             ' The Boolean result goes through CInt, which turns True into -1, so only False gives
             ' 0.
             q = CInt(WTSSetUserConfig(T_Servname, T_uname, configclass, _
-                                CType(T_value, String), L))
+                                T_value, L))
 
             If q = 0 Then
                 MsgBox("Error setting " & configclass.ToString & "  for user " & Uname & " " & Err.LastDllError)
@@ -345,7 +345,7 @@ Public Class WTSD
 
         Dim T_Servname As String = Servername
         Dim T_uname As String = Uname
-        Dim T_ProfilePath As String = CType(ProfPath, String)
+        Dim T_ProfilePath As String = ProfPath
         ' This runs outside the Try, so a ProfPath of Nothing throws to the caller. L is a
         ' character count.
         Dim L As Integer = T_ProfilePath.Length  ' need to offset as 1 byte = 2 Bytes of unicode data i.e. nullchar.
@@ -456,7 +456,7 @@ Public Class WTSD
         End If
         If sessioncount > 0 Then
             ReDim si(sessioncount - 1)
-            For i = 0 To CInt(si.Length - 1)
+            For i = 0 To si.Length - 1
                 ' Each session record sits right after the previous one, so entry i starts si_size
                 ' * i bytes in. With 4-byte pointers si_size is 12 (Integer, pointer, Integer), so
                 ' entry 2 starts 24 bytes past ppSessions.
@@ -470,7 +470,7 @@ Public Class WTSD
         ' array can be freed before the strings are used.
         WTSFreeMemory(ppSessions)
 
-        For i = 0 To CInt(si.Length - 1)
+        For i = 0 To si.Length - 1
             MessageBox.Show(String.Format("Name: {0}{3}SessionID: {1}{3}State: {2}", _
                    si(i).pWinStationName, si(i).SessionID, si(i).state, Environment.NewLine))
         Next
