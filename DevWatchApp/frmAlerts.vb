@@ -13,7 +13,7 @@ Public Class frmAlerts
     End Sub
 
     Private Sub ShowStatus()
-        StatusBar1.Panels(0).Text = "Total Alerts:" & CInt(lvAlerts.Items.Count)
+        StatusBar1.Panels(0).Text = "Total Alerts:" & lvAlerts.Items.Count
     End Sub
 
     ''' <summary>
