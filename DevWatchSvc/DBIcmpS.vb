@@ -257,7 +257,7 @@ Friend Class DBIcmpS
                 'now test if there are any non-numbers in zline
                 For i As Integer = 1 To zline.Length
                     Dim mychar As String
-                    mychar = CStr(Mid(zline, i, 1))
+                    mychar = Mid(zline, i, 1)
 
                     If (InStr("0123456789", mychar) = 0) Then
                         Return False
