@@ -509,7 +509,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
                 Dim iidx As Integer = 0
                 Dim strs, strt As String
                 strt = CStr(TreeView1.SelectedNode.Tag)
-                iidx = CInt(TreeView1.SelectedNode.ImageIndex)
+                iidx = TreeView1.SelectedNode.ImageIndex
                 Dim bfound As Boolean = False
                 Dim i As Integer
                 For i = ListView2.Items.Count - 1 To 0 Step -1
