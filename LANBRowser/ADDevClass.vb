@@ -577,7 +577,7 @@ endd:
         ' Set up the options
         Dim options As New System.Management.ConnectionOptions
         With options
-            Dim pass, ty2 As String
+            Dim ty2 As String
             Dim myscope As ManagementScope
             ' A five-second timeout bounds the connect attempt to an unreachable host.
             .Timeout = New TimeSpan(0, 0, 5)
@@ -590,7 +590,6 @@ endd:
                 Try
 
                     ty2 = WMIGlobals.Username
-                    pass = WMIGlobals.UserPass
 
                     options.Username = ty2
                     options.Password = WMIGlobals.UserPass
@@ -601,8 +600,6 @@ endd:
                 End Try
             Else
                 Try
-                    ty2 = "UserName=" & Chr(34)
-                    pass = "Password=" & Chr(34)
                     options.Username = ""
                     options.Password = ""
                     options.Impersonation = System.Management.ImpersonationLevel.Impersonate
@@ -612,8 +609,6 @@ endd:
                     Return False
                 End Try
             End If
-            Dim queryScope As Object = DevName
-            Dim timeout As Long = 0
             Try
                 myscope.Connect()
                 If myscope.IsConnected Then
@@ -793,14 +788,12 @@ dError:
     ''' </summary>
     Public Function GetDEVTYPEWMI(ByVal DEVNAme As String, ByVal ouOrDomain As String) As String
         Dim options As New System.Management.ConnectionOptions
-        Dim pass As String
         Dim ty2 As String
         Dim myscope As ManagementScope
         Dim mySearch As New SelectQuery("Win32_ComputerSystem")
         If WMIGlobals.UseAuthentication Then
             Try
                 ty2 = WMIGlobals.Username
-                pass = WMIGlobals.UserPass
                 options.Username = ty2
                 options.Password = WMIGlobals.UserPass
                 myscope = New ManagementScope("\\" & DEVNAme & "\root\cimv2", options)
@@ -809,8 +802,6 @@ dError:
             End Try
         Else
             Try
-                ty2 = "UserName=" & Chr(34)
-                pass = "Password=" & Chr(34)
                 options.Username = ""
                 options.Password = ""
                 options.Impersonation = System.Management.ImpersonationLevel.Impersonate
@@ -820,8 +811,6 @@ dError:
                 Return "N/A"
             End Try
         End If
-        Dim queryScope As Object = DEVNAme
-        Dim timeout As Long = 0
         Try
             myscope.Connect()
         Catch ex As Exception
