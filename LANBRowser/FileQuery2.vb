@@ -949,14 +949,14 @@ Public Class FileQuery2
             ' CR leaves the LF of each CRLF at the start of the next piece, and the next step
             ' drops it. That example yields andoroption 1, op1 "is greater than", field2 "1000"
             ' and Field1 12, the position of "Filesize" in Where1.
-            str = TextBox2.Text.Split(Chr(13))
+            str = TextBox2.Text.Split(ControlChars.Cr)
             Dim J As Integer = 0
 
             For V = 0 To str.GetUpperBound(0)
 
                 If str(V).Length > 0 Then
                     Tempstr = str(V)
-                    Dim L2 As Integer = InStr(Tempstr, Chr(10))
+                    Dim L2 As Integer = InStr(Tempstr, ControlChars.Lf)
                     If L2 > 0 Then Tempstr = Mid(Tempstr, L2 + 1, Tempstr.Length)
                     Tempstr = Trim(Tempstr)
                     Dim parmValue As Int32 = 0
