@@ -810,7 +810,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
             For i = 0 To DevString.Length - 1
                 If DevString(i).Length > 0 Then
                     sx = DevString(i)
-                    J = InStr(sx, Chr(10))
+                    J = InStr(sx, ControlChars.Lf)
                     If J > 0 Then sx = Mid(sx, J + 1, sx.Length)
                     sx = Trim(sx)
                     pos = 0
@@ -1011,7 +1011,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
             For i = 0 To DevString.Length - 1
                 If DevString(i).Length > 0 Then
                     sx = DevString(i)
-                    j1 = InStr(sx, Chr(10))
+                    j1 = InStr(sx, ControlChars.Lf)
                     If j1 > 0 Then sx = Mid(sx, j1 + 1, sx.Length)
                     sx = Trim(sx)
                     pos = 0
