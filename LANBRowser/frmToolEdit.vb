@@ -83,7 +83,7 @@ Public Class frmToolEdit
             'Do we need to enclose the filename in quote marks to allow for embedded spaces?
             If InStr(fd.FileName, " ") > 0 Then
                 ' Quoting keeps a path like C:\Program Files\x.exe together as one quoted token.
-                tbcmd.Text = Chr(34) & fd.FileName & Chr(34)
+                tbcmd.Text = ControlChars.Quote & fd.FileName & ControlChars.Quote
             Else
                 tbcmd.Text = fd.FileName
             End If
