@@ -16,7 +16,6 @@ Public Class frmMyTools
         Dim strFilename As String
         Dim rowctr As Integer = 0
         Dim a As Integer
-        Dim ErrMsg As String
         strFilename = DWMain.DEFDir & "DWTools.ini"
         Try
             'without this test, the StreamReader constructor throws an error
@@ -138,7 +137,6 @@ Public Class frmMyTools
     Private Sub bnRemove_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnRemove.Click
         Dim si() As Integer
         If ListView1.SelectedItems.Count = 0 Then Return
-        Dim ctr As Integer
         Dim i As Integer = 0
         ' The backward pass below relies on these indices arriving in ascending order.
         For Each ct As Integer In ListView1.SelectedIndices
