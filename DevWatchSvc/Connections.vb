@@ -76,16 +76,9 @@ Class Connections
     ''' </summary>
     Default Public ReadOnly Property DELConnection(ByVal server As String, ByVal Machine As String, ByVal user As String, ByVal DelUser As Boolean) As Integer
         Get
-            Dim Cname As Integer
-            Dim numopens As Integer
-            Dim sesstime As Integer
-            Dim idltime As Integer
-            Dim FLAGS As Integer
 
-            Dim i As Integer
             Dim iError As Integer
             Dim lResume As Integer
-            Dim lTotal As Integer
             Dim iTotal As Integer
             Dim strDevice As String
             Dim strMachine As String
