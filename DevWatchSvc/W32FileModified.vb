@@ -11,7 +11,6 @@ Friend Class W32FileModified
     <System.Diagnostics.DebuggerStepThrough()> _
     Sub CheckFileMod()
         Dim mfile As String
-        Dim ModResult As System.IO.FileAttributes
         Try
             If Devname.ToUpper = DWGlobals.ThisMachine.ToUpper Then
                 mfile = Filename
