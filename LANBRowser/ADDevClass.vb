@@ -192,7 +192,6 @@ Public Class ADDevClass
 
     Public Sub GetDirectoryDevs(ByVal StartingOU As String, ByVal S As Boolean, ByVal W As Boolean, ByVal WI As Boolean, ByVal IncludeSubs As Boolean)
         Dim OS As String
-        Dim tmpName As String
         Dim MyDirOU As DirectoryServices.DirectoryEntry
         Dim RetOU As String
         Dim mDevName As String
@@ -201,7 +200,6 @@ Public Class ADDevClass
         Dim PingOk As Boolean
         Dim DVer As String
         Dim DevType As String
-        Dim IsaDev As Boolean
         Dim DD As Integer
         Dim CDev As DirectoryEntry
         Dim class1 As String
@@ -360,18 +358,13 @@ endd:
 
     ' Begin Attempt to optimize functions
     Public Sub GetDirectoryDevsO(ByVal StartingOU As String, ByVal S As Boolean, ByVal W As Boolean, ByVal WI As Boolean, ByVal IncludeSubs As Boolean)
-        Dim OS As String
-        Dim tmpName As String
         Dim MyDirOU As DirectoryServices.DirectoryEntry
         Dim RetOU As String
         Dim mDevName As String
         Dim UOK As Boolean
         Dim StartString As Boolean
-        Dim PingOk As Boolean
         Dim DVer As String
         Dim DevType As String
-        Dim IsaDev As Boolean
-        Dim DD As Integer
         Dim CDev As DirectoryEntry
         Dim class1 As String
 
