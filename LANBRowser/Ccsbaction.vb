@@ -95,7 +95,7 @@ Public Class clsRunCmd2
     Private Function SetPriv(ByVal comp As String, ByVal priv As String) As Boolean
         Dim hdlProcessHandle As Integer
         Dim hdlTokenHandle As Integer
-        Dim tkp As TP, tkpNewButIgnored As TP
+        Dim tkp As TP
         Dim lBufferNeeded As Integer
         Dim r As Integer
 
@@ -319,7 +319,6 @@ Public Class CEnumDomains
         Dim ptrHEnum As IntPtr
         Dim i, StatusX As Integer
         Dim BufferEntries As Integer = 0
-        Dim temp As String
         ' Only one WNetEnumResource call is made, so only the entries that fit in these 16384
         ' bytes are examined.
         Dim BufferSize As Integer = 16384
