@@ -49,11 +49,8 @@ Friend Class Connections
 	Default Public ReadOnly Property DELConnection(ByVal server As String, ByVal Machine As String, ByVal user As String, ByVal DelUser As Boolean) As Integer
 		Get
 			Dim error_Renamed As Integer
-			Dim lError As Integer
-			Dim idx As Integer
 			Dim Result As Integer
 			Dim datencount As Integer
-			Dim Level As Integer
 			Dim Svrstr As String
 			Dim Zstr As String
 			Dim Qlstr As String
@@ -73,7 +70,6 @@ Friend Class Connections
 				Qlstr = ""
 			End If
 			' - Get the Session information.
-			Dim dmyvar As String
 			datencount = 0
 			Result = 0
 			error_Renamed = NetSessionDel(Svrstr, Zstr, Qlstr)
