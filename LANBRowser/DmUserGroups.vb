@@ -133,19 +133,15 @@ Public Class DmUserGroups
         Dim rs As Recordset
         Dim trs As Recordset
         Dim strUserName As String
-        Dim Userpath As String
         Dim strSQL As String
         Dim vtMember As Object
         Dim pMem As Object
-        Dim prv As ActiveDs.IADsPropertyValue
-        Dim trv As ActiveDs.IADsPropertyValue
         Dim primgroup As Object
         Dim tokengroup As Object
         Dim sellist(1) As String
         Dim itm As ListViewItem
 
         Dim DisplayString As String
-        Dim MCtr As String
         Dim allallow As Object
         Dim strtemp As String
         Dim strdomain As String
@@ -154,7 +150,6 @@ Public Class DmUserGroups
         Dim gpos As Integer
         Dim str(1) As String
         Dim itxt As ListViewItem
-        Dim tRes As Integer
 
 
         ListView2.Items.Clear()
@@ -293,8 +288,6 @@ Public Class DmUserGroups
         Dim sellist(1) As String
         Dim itm As ListViewItem
         Dim catts As ResultPropertyCollection
-        Dim cin1 As Object
-        Dim cin2 As Object
         Dim GrpType As Object
         Dim PDisp As String
         Dim cindex As Integer
@@ -302,7 +295,6 @@ Public Class DmUserGroups
         Dim cdist As String
         Dim StrGroup As String
         Dim cpath As String
-        Dim pos As Integer
         Dim pdomain As String
         Dim groups As Object
         Dim imems As Object
@@ -424,7 +416,6 @@ Public Class DmUserGroups
     End Function
 
     Private Sub ComboBox1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles ComboBox1.SelectedIndexChanged
-        Dim ind As Integer
         Dim s As String = ComboBox1.Text
         Doit2()
 
@@ -549,7 +540,6 @@ Public Class DmUserGroups
         If pos = 0 Then
             Exit Sub
         Else
-            Dim dg As String
             Label4.Text = DomUserGroups
             ' "CN=User1,OU=Staff,DC=ad,DC=local" becomes "AD.LOCAL", which is passed on to get the
             ' NetBIOS name.
