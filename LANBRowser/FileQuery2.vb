@@ -777,7 +777,6 @@ Public Class FileQuery2
 
     Private Sub TreeView1_AfterSelect(ByVal Sender As System.Object, ByVal E As System.Windows.Forms.TreeViewEventArgs)
 
-        Dim V As Int32
         Select Case E.Node.ImageIndex
 
             Case 1
@@ -825,7 +824,6 @@ Public Class FileQuery2
     Private Sub bnFav_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnFav.Click
         Dim FF As New LBFavs
         Dim SaveX As SearchParameters = GetSearchParms2()
-        Dim i As Int32
 
         If ListView2.Items.Count = 0 Then Exit Sub
         Dim FavDlg As New frmAddFavs
@@ -857,7 +855,6 @@ Public Class FileQuery2
         End If
 
         name = (str(str.Length - 1))
-        Dim otherparms As Object()
         Dim V As Int32
         Dim selarr(ListView2.Items.Count - 1) As String
 
@@ -1104,9 +1101,6 @@ Public Class FileQuery2
         Dim incFileREG As String
         Dim incFilePath As String
         Dim Increcurse As String
-        Dim incpath As String
-        Dim incval As String
-        Dim increccount As String
         Dim path As String = String.Empty
         Dim reccount As String
 
@@ -1161,10 +1155,7 @@ Public Class FileQuery2
         Dim incFilePath As String
         Dim Increcurse As String
         Dim incpath As String
-        Dim incval As String
         Dim increccount As String
-        Dim path As String
-        Dim reccount As String
         Dim irc As Integer
 
         Select Case DetailedQuery.ToUpper
@@ -1219,7 +1210,6 @@ Public Class FileQuery2
     Private Function ReadRegval(ByVal Valu As String) As String
         Dim Regd As RegistryKey = Registry.LocalMachine.OpenSubKey(AppRegParmPath, False)
         Dim regval As String
-        Dim k As String
         Try
             regval = CType(Regd.GetValue(Valu), String)
         Catch ex As Exception
