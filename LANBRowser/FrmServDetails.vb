@@ -64,7 +64,7 @@ Public Class FrmServDetails
         Dim changed As Boolean
         Dim objService As ActiveDs.IADsService
         Dim objItem As IADs
-        Dim clsObject, ServiceName As String
+        Dim ServiceName As String
         Dim exit_sub As Boolean
         writeComplete = False
         Try
@@ -299,7 +299,6 @@ Public Class FrmServDetails
         Dim sc As ServiceProcess.ServiceController
 
         Dim inc As Integer = 0
-        Dim ctr As Integer
         For Each sc In myResults
             ReDim Preserve myResults2(inc)
             myResults2(inc) = sc
@@ -311,7 +310,6 @@ Public Class FrmServDetails
         Dim startpos As Integer = 0
         Dim endIndex As Integer = inc
         Dim strServices As String = String.Empty
-        Dim newsvc As ServiceProcess.ServiceController
 
         Return myResults2
     End Function
@@ -410,7 +408,6 @@ Public Class FrmServDetails
             Dim objMachine = GetObject("WinNT://" & TheServ.MachineName)
             Dim objService As ActiveDs.IADsService
             Dim objItem As IADs
-            Dim clsObject, ServiceName As String
             For Each objItem In objMachine
                 If objItem.Class.ToUpper = "SERVICE" Then
                     If objItem.Name.ToUpper = TheServ.ServiceName.ToUpper Then
@@ -560,7 +557,6 @@ Public Class FrmServDetails
             Dim objMachine = GetObject("WinNT://" & TheServ.MachineName)
             Dim objService As ActiveDs.IADsService
             Dim objItem As IADs
-            Dim clsObject, ServiceName As String
             For Each objItem In objMachine
                 If objItem.Class.ToUpper = "SERVICE" Then
                     If objItem.Name.ToUpper = TheServ.ServiceName.ToUpper Then
@@ -649,19 +645,13 @@ Public Class FrmServDetails
         Dim svhandle As Integer
         Dim actions() As ServicesMod.SC_ACTION = New ServicesMod.SC_ACTION(2) {}
         Dim hfd As IntPtr = New IntPtr(0)
-        Dim sd As ServicesMod.SERVICE_DESCRIPTION
         Dim sfa As ServicesMod.SERVICE_FAILURE_ACTIONS
-        Dim sf As ServicesMod.SERVICE_FAILURE_ACTIONS
         Dim actAddr As Integer
         Dim cmd As String
-        Dim comline As String
         Dim sfaptr As Integer
         Dim ze As String
         Dim comline2 As String
-        Dim resultcomline As String
         Dim resetafter As Integer
-        Dim sdesc As String
-        Dim result As Integer
 
         Dim hmem As IntPtr = New IntPtr(0)
         Try
