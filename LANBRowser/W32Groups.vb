@@ -169,8 +169,6 @@ Public Class W32Groups
     ''' </summary>
     Public Function GetADGroupsO2(ByVal ThePath As String, ByVal TaskNumber As Integer) As Integer
 
-        Dim grp2 As DirectoryEntry
-        Dim cont2 As DirectoryEntry
 
         Dim mystr_path As String
         Dim theSearcher As DirectorySearcher
