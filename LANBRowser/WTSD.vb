@@ -392,7 +392,6 @@ Public Class WTSD
                                  ByRef ClassName As WTS_CONFIG_CLASS) As Boolean
         Dim buff As IntPtr
         Dim L As Integer
-        Dim s As String
         ' A failed query makes the function return False.
         If WTSQueryUserConfig(Servname, Uname, ClassName, buff, L) Then
             Dim v As Integer = Marshal.ReadInt32(buff)
