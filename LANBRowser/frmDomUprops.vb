@@ -102,7 +102,7 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
 
     End Sub
     Private Sub RefreshAllDevs()
-        Dim J As Integer, cc, i As Integer
+        Dim J As Integer, i As Integer
         If DoingDomains Then
             Select Case ddbDomains.SelectedIndex
                 Case 0
@@ -462,7 +462,6 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
     Private Sub Startit()
         Dim Z As CEnumDomains
         Dim i As Int32, strname, stnb As String
-        Dim j As Short
         Z = New CEnumDomains
         TreeView1.Nodes.Clear()
         For i = 0 To NT_DomainList.Count - 1
@@ -657,10 +656,8 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
         ListView1.Items.Clear()
         Dim i, j As Integer
         Dim ujd As ADDevClass
-        Dim devexclude As String
 
         If DoingDomains Then
-            Dim sdomain As String
             ' Index 0 lists every domain. Any other index lists only the NT and AD domains whose
             ' shown name matches the chosen text, ignoring case, at most one from each list.
             Select Case ddbDomains.SelectedIndex
@@ -796,8 +793,8 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
             End If
         Next i
         Try
-            Dim I1 As Integer, J As Integer, L As Integer, op1 As String
-            Dim field2 As String, Field1 As String, s As String
+            Dim I1 As Integer, J As Integer, op1 As String
+            Dim Field1 As String, s As String
             Dim sx As String, andoror As Integer, pos As Integer
             Dim j1 As Integer
             ' Under Option Strict Off the CrLf string narrows to its first character, so lines
@@ -985,19 +982,14 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
         'This is used to set the basic structure for saving favorites,
         'building mainform where statement as well
         Dim s As SearchParameters
-        Dim ANdOr As AndOrOptions
 
-        Dim CB As Control
 
-        Dim bfound As Boolean
-        Dim ss As Object, k As Long, J As Long
         Dim I As Integer
         Try
             ' Same CR-only split as in GetGlobalSelectionsDev; the LF left at the start of each
             ' later line is stripped below.
             Dim DevString() As String = TextBox2.Text.Split(ControlChars.CrLf)
             Dim s4 As Integer
-            Dim i2 As Integer
             Dim op1 As String
             Dim field2 As String
             Dim Field1 As String
