@@ -276,7 +276,6 @@ Public Class frmServices
     Private Function StopServ(ByVal Serv As ServiceProcess.ServiceController) As Boolean
         'Stops the service
         Dim counter As Integer
-        Dim started As Boolean
         ' Already stopped counts as success, so Stop is never called on a stopped service.
         If Serv.Status = ServiceProcess.ServiceControllerStatus.Stopped Then Return True
         Serv.Stop()
@@ -301,7 +300,6 @@ Public Class frmServices
     Private Function StartServ(ByVal Serv As ServiceProcess.ServiceController) As Boolean
         'Starts the service
         Dim counter As Integer
-        Dim started As Boolean
         ' Already running counts as success, so Start is never called on a running service.
         If Serv.Status = ServiceProcess.ServiceControllerStatus.Running Then Return True
         Serv.Start()
@@ -429,7 +427,6 @@ Public Class frmServices
         Dim thecomponent As ServiceProcess.ServiceController()
 
         thecomponent = ServiceProcess.ServiceController.GetServices(ServiceDevName)
-        Dim startedor As Boolean
 
         For Each xC In thecomponent
             If xC.DisplayName = xc1 Then 'Get service
@@ -519,7 +516,6 @@ Public Class frmServices
         Dim thecomponent As ServiceProcess.ServiceController()
 
         thecomponent = ServiceProcess.ServiceController.GetServices(ServiceDevName)
-        Dim startedor As Boolean
 
         Try
             For Each xC In thecomponent
@@ -706,7 +702,6 @@ Public Class frmServices
             Dim xComp As ServiceProcess.ServiceController
 
             thecomponent = ServiceProcess.ServiceController.GetServices(ServiceDevName)
-            Dim caststarted As Boolean
 
             Dim counter As Integer
             For Each xComp In thecomponent
