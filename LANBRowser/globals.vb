@@ -1193,7 +1193,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
 
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
@@ -1220,7 +1220,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer, j As Integer, Newone As Integer, k As Integer
+        Dim i As Integer, j As Integer, Newone As Integer, k As Integer
         Try
             Newone = 0
             For i = 0 To Tasks.Length - 1
@@ -1268,7 +1268,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
         Dim tempt() As TaskStuff
         Dim s As Integer
         Try
@@ -1308,7 +1308,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim ue As Integer
         ' Getseed falls back to 2 when the registry read fails, is never below the last id issued
         ' in this run, and wraps past 1,000,000 to 1.
         Getseed()
@@ -1390,7 +1390,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
         Dim t1 As String
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
@@ -1408,8 +1408,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
-        Dim t1 As String
+        Dim i As Integer
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = Tasknumber Then
@@ -1427,7 +1426,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
         Dim t1 As String
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
@@ -1450,7 +1449,7 @@ Module GLobals
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer, t1 As String
+        Dim i As Integer
         If Not Tasks Is Nothing Then
 
             For i = 0 To Tasks.Length - 1
@@ -1485,7 +1484,7 @@ skip1:
         End While
         TaskBusy = True
 
-        Dim ue As Integer, i As Integer, t1 As String
+        Dim i As Integer
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = TheNumber Then
@@ -1505,7 +1504,7 @@ skip1:
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
 
         If Tasks Is Nothing = False Then
             For i = 0 To Tasks.Length - 1
@@ -1532,8 +1531,7 @@ skip1:
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue, i, p, lu As Integer
-        Dim et As String
+        Dim i, p As Integer
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
             If Tasks(i).taskid = tasknumber Then
@@ -1559,8 +1557,7 @@ skip1:
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue, i, p, lu As Integer
-        Dim et As String
+        Dim i, p As Integer
         If Tasks Is Nothing = False Then
 
             For i = 0 To Tasks.Length - 1
@@ -1590,7 +1587,7 @@ skip1:
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
         Dim t1 As String
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
@@ -1644,7 +1641,7 @@ skip1:
 
             Return TaskStatuses.terminating
         End If
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
         Dim t1 As TaskStatuses
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
@@ -1704,7 +1701,7 @@ skip1:
             Application.DoEvents()
         End While
         TaskBusy = True
-        Dim ue As Integer, i As Integer
+        Dim i As Integer
         Dim t1 As String
         If Not Tasks Is Nothing Then
         For i = 0 To Tasks.Length - 1
