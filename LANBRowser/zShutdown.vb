@@ -188,6 +188,5 @@ Public Class zShutdown
     End Function
 
     Private Sub showmsg(ByRef s As String)
-        Dim sb As Short
     End Sub
 End Class
