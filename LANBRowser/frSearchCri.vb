@@ -696,7 +696,7 @@ Public Class frSearchCri
                     smp = subde.Name
                     ' Starting at character 4 drops the three-character prefix of the relative
                     ' name, so "OU=Sales" is shown as "Sales".
-                    smp = CStr(Mid(smp, 4, smp.Length))
+                    smp = Mid(smp, 4, smp.Length)
                     Dim newnode As TreeNode = nod.Nodes.Add(smp)
                     adp = nod.Tag & "/" & smp
                     newnode.Tag = Mid(subde.Path, 8, subde.Path.Length)
@@ -853,7 +853,7 @@ Public Class frSearchCri
             ' "corp,DC=local" and then "corp.local".
             If InStr(dhostname.ToUpper, "DC=") = 1 Then
                 'This is not a name, but a distinguished path name for the ou
-                dhostname = CStr(Mid(dhostname, 4, dhostname.Length))
+                dhostname = Mid(dhostname, 4, dhostname.Length)
                 dhostname = dhostname.Replace(",DC=", ".")
             Else
                 ' For a container the domain part is cut off at the first ",DC=". For example
