@@ -279,7 +279,7 @@ Public Class frmAddFavs
         'use the basic input box and get the rename
 
         Dim thePath As String = CStr(TreeView1.SelectedNode.Tag)
-        Dim theFilename As String = CStr(TreeView1.SelectedNode.Text)
+        Dim theFilename As String = TreeView1.SelectedNode.Text
         Dim Newname As String = InputBox("Enter New Name")
 
         ' InputBox returns an empty string on Cancel, so an empty entry is treated as no rename.
