@@ -53,7 +53,7 @@ Public Class frmInstallSrv1
             TN1.ImageIndex = 1
             TN1.SelectedImageIndex = 2
             TN.Nodes.Add(TN1)
-            TN1.Tag = CStr(Spath & "\" & DR.Name)
+            TN1.Tag = Spath & "\" & DR.Name
 
         Next
 
