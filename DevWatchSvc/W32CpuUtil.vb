@@ -38,7 +38,6 @@ Class W32CpuUtil
         Dim zp1, zp2, zt1, zt2 As String
 
         Dim zoptions As ConnectionOptions
-        Dim Z1, Z2 As String
         Dim scope As ManagementScope
 
         Try
@@ -52,8 +51,6 @@ Class W32CpuUtil
             FileName = "Win32_PerfRawData_PerfOS_Processor"
 
             Try
-                Z1 = "UserName=" & Chr(34)
-                Z2 = "Password=" & Chr(34)
                 zoptions.Username = ""
                 zoptions.Password = ""
                 zoptions.Impersonation = System.Management.ImpersonationLevel.Impersonate
