@@ -670,9 +670,9 @@ againX:
                 Zaddtolog("Running " & sCmd & " locally")
                 Dim parms As String = String.Empty
                 sCmd = Trim(sCmd)
-                If InStr(sCmd, Chr(34)) = 1 AndAlso InStr(2, sCmd, Chr(34)) > 0 Then
-                    parms = Mid(sCmd, InStr(2, sCmd, Chr(34)) + 1)
-                    sCmd = Mid(sCmd, 2, InStr(2, sCmd, Chr(34)) - 2)
+                If InStr(sCmd, ControlChars.Quote) = 1 AndAlso InStr(2, sCmd, ControlChars.Quote) > 0 Then
+                    parms = Mid(sCmd, InStr(2, sCmd, ControlChars.Quote) + 1)
+                    sCmd = Mid(sCmd, 2, InStr(2, sCmd, ControlChars.Quote) - 2)
                 ElseIf InStr(sCmd, " ") > 0 Then
                     parms = Mid(sCmd, InStr(sCmd, " ") + 1)
                     sCmd = Mid(sCmd, 1, InStr(sCmd, " ") - 1)
@@ -818,11 +818,11 @@ againX:
 
     Private Function AlarmToString(ByVal index As Integer) As String
         Dim a() As String = CType(Alerts(index), String())
-        Return a(0) & Chr(9) & a(1) & Chr(9) & a(2) & Chr(9) & a(3) & Chr(9) & a(4) & Chr(9)
+        Return a(0) & ControlChars.Tab & a(1) & ControlChars.Tab & a(2) & ControlChars.Tab & a(3) & ControlChars.Tab & a(4) & ControlChars.Tab
     End Function
 
     Private Function EventToString(ByVal index As Integer) As String
-        Return String.Join(Chr(9), CType(EventRows(index), String())) & Chr(9)
+        Return String.Join(ControlChars.Tab, CType(EventRows(index), String())) & ControlChars.Tab
     End Function
 
     Private Function MakeRandomFileName() As String
