@@ -56,7 +56,7 @@ Public Class frmToolEdit
         If fd.ShowDialog() = DialogResult.OK Then
             ' A path with spaces is quoted, so RunMyTools takes it as one command.
             If InStr(fd.FileName, " ") > 0 Then
-                tbcmd.Text = Chr(34) & fd.FileName & Chr(34)
+                tbcmd.Text = ControlChars.Quote & fd.FileName & ControlChars.Quote
             Else
                 tbcmd.Text = fd.FileName
             End If
