@@ -1517,7 +1517,7 @@ Public Class CNetEnum
         Dim RegotDC As Integer
         Dim pdcinfo As IntPtr
 
-        ss = s & Chr(0)
+        ss = s & ControlChars.NullChar
         domDC = ""
         RegotDC = NetGetDCName(domDC, ss, pdcinfo)
         If RegotDC = 0 Then

@@ -268,7 +268,7 @@ Public Class NBUsers
 
 
 
-            sServer = sPDCName & Chr(0)
+            sServer = sPDCName & ControlChars.NullChar
 
 
             If InStr(sServer, "\\") = 1 Then
