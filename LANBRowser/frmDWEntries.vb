@@ -258,7 +258,7 @@ Public Class frmDWEntries
             If pcklen > 0 Then
                 ln = Mid(ln, 1, pcklen - 1)
             End If
-            Dim fld() As String = ln.Split(Chr(9))
+            Dim fld() As String = ln.Split(ControlChars.Tab)
             ' A record must split into exactly 20 tab-separated fields; any other count is
             ' reported in the status bar and no row changes.
             If fld.Length = 20 Then
@@ -370,7 +370,7 @@ Public Class frmDWEntries
             Dim inrec As String
             inrec = infil.ReadLine
             While inrec <> Nothing
-                Dim fld() As String = inrec.Split(Chr(9))
+                Dim fld() As String = inrec.Split(ControlChars.Tab)
                 If fld.Length = 20 Then
                     curEntry.node = fld(0)
                     curEntry.service = fld(1)
@@ -466,14 +466,14 @@ Public Class frmDWEntries
             Dim inrec As String
             inrec = infil.ReadLine
             While inrec IsNot Nothing
-                Dim fld() As String = inrec.Split(Chr(9))
+                Dim fld() As String = inrec.Split(ControlChars.Tab)
                 ' A record with fewer than 20 fields is joined with the following line, without a
                 ' line break. Only one extra line is taken per record.
                 If fld.Length < 20 Then
                     Dim temp As String
                     temp = infil.ReadLine
                     inrec = inrec & temp
-                    fld = inrec.Split(Chr(9))
+                    fld = inrec.Split(ControlChars.Tab)
                 End If
                 If fld.Length = 20 Then
                     curEntry.node = fld(0)

@@ -40,7 +40,7 @@ Public Class frmMyTools
             Dim z As String = ts.ReadLine()
             Dim it As Integer
             While Not z Is Nothing
-                Dim c() As String = z.Split(Chr(9))
+                Dim c() As String = z.Split(ControlChars.Tab)
 
                 Dim scope As String = ""
                 Dim lpprog As String = ""
