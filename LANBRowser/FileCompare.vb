@@ -1020,7 +1020,7 @@ Friend Class FileCompare
         Dim FileToOpen As String
         FileToOpen = filename
         Dim srchd() As String
-        srchd = SearchData.Split((Chr(13)))
+        srchd = SearchData.Split((ControlChars.Cr))
         Dim fstream As IO.StreamReader
         fstream = New IO.StreamReader(FileToOpen)
         Dim stf As Boolean

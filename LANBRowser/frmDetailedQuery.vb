@@ -703,14 +703,14 @@ FinishOff:
         Try
             ' Lines are split on CR only. Every line after the first still starts with the LF of
             ' the CR LF that Button5 inserts, and the step below drops it.
-            SA = TextBox2.Text.Split(Chr(13))
+            SA = TextBox2.Text.Split(ControlChars.Cr)
             SearchParms.QueryType = DetailedQuery
             For X = 0 To SA.Length - 1
                 ' Empty pieces get no Options entry.
                 If SA(X).Length > 0 Then
                     S = SA(X)
                     ' Read until newline
-                    Y = InStr(S, Chr(10))
+                    Y = InStr(S, ControlChars.Lf)
                     If Y > 0 Then
                         S = Mid(S, Y + 1, S.Length)
                     End If
@@ -807,7 +807,7 @@ FinishOff:
         End If
         Dim IsBad As Boolean = False
         Dim S() As String
-        S = TextBox2.Text.Split(Chr(13))
+        S = TextBox2.Text.Split(ControlChars.Cr)
         If S IsNot Nothing Then
             If Trim(S(0)).Length > 0 Then
                 ' The first line must start with the quote of a field name, so it cannot carry AND
@@ -1026,12 +1026,12 @@ FinishOff:
         Dim SInd As Integer
         Try
             WhereFailed = False
-            SA = TextBox2.Text.Split(Chr(13))
+            SA = TextBox2.Text.Split(ControlChars.Cr)
             For I = 0 To SA.Length - 1
                 If SA(I).Length > 0 Then
                     S = SA(I)
                     ' Read until newline
-                    Y = InStr(S, Chr(10))
+                    Y = InStr(S, ControlChars.Lf)
                     If Y > 0 Then
                         S = Mid(S, Y + 1, S.Length)
                     End If

@@ -232,7 +232,7 @@ Public Class frmQueryAD
         Try
             ' Button5 joins lines with CR LF, so after splitting on CR each later piece still
             ' starts with LF. That LF is cut off just below.
-            Dim lines() As String = TextBox2.Text.Split(ChrW(13))
+            Dim lines() As String = TextBox2.Text.Split(ControlChars.Cr)
             Dim y As Integer = 0
             Dim ind As Integer
             Dim andorpos As Integer
@@ -246,7 +246,7 @@ Public Class frmQueryAD
             For ind = 0 To lines.Length - 1
                 If lines(ind).Length > 0 Then
                     xline = lines(ind)
-                    tpos = InStr(xline, ChrW(10))
+                    tpos = InStr(xline, ControlChars.Lf)
                     If tpos > 0 Then xline = Mid(xline, tpos + 1, xline.Length)
                     xline = Trim(xline)
                     Dim qpos As Integer = 0
@@ -345,7 +345,7 @@ Public Class frmQueryAD
 
         'where
         Try
-            Dim lines() As String = TextBox2.Text.Split(ChrW(13))
+            Dim lines() As String = TextBox2.Text.Split(ControlChars.Cr)
             Dim y As Integer = 0
             Dim ind As Integer
             Dim andorpos As Integer
@@ -360,7 +360,7 @@ Public Class frmQueryAD
             For ind = 0 To lines.Length - 1
                 If lines(ind).Length > 0 Then
                     xline = lines(ind)
-                    tpos = InStr(xline, ChrW(10))
+                    tpos = InStr(xline, ControlChars.Lf)
                     If tpos > 0 Then xline = Mid(xline, tpos + 1, xline.Length)
                     xline = Trim(xline)
                     Dim qpos As Integer = 0
@@ -499,7 +499,7 @@ Public Class frmQueryAD
         WhereParseFailed = False
         Try
 
-            Dim lines() As String = TextBox2.Text.Split(ChrW(13))
+            Dim lines() As String = TextBox2.Text.Split(ControlChars.Cr)
             Dim y As Integer = 0
             Dim andorpos As Integer
             Dim F1 As String
@@ -512,7 +512,7 @@ Public Class frmQueryAD
             For ind = 0 To lines.Length - 1
                 If lines(ind).Length > 0 Then
                     xline = lines(ind)
-                    tpos = InStr(xline, ChrW(10))
+                    tpos = InStr(xline, ControlChars.Lf)
                     If tpos > 0 Then xline = Mid(xline, tpos + 1, xline.Length)
                     xline = Trim(xline)
                     Dim qpos As Integer = 0

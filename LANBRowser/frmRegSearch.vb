@@ -799,7 +799,7 @@ Public Class frmRegSearch
         Try
             ' Lines are joined with vbCrLf, so splitting on CR leaves a leading LF on every line
             ' after the first. That LF is cut off below.
-            sbits = TextBox2.Text.Split(Chr(13))
+            sbits = TextBox2.Text.Split(ControlChars.Cr)
             r_ind = 0
             SearchParms.QueryType = DetailedQuery
 
@@ -809,7 +809,7 @@ Public Class frmRegSearch
             For i = 0 To sbits.Length - 1
                 If sbits(i).Length > 0 Then
                     s = sbits(i)
-                    br = InStr(s, Chr(10))
+                    br = InStr(s, ControlChars.Lf)
                     If br > 0 Then
                         s = Mid(s, br + 1, s.Length)
                     End If
@@ -1025,12 +1025,12 @@ Public Class frmRegSearch
         Dim SParms As GLOBALS.SearchParameters
         Dim OtherParams As Object
         Try
-            sbits = TextBox2.Text.Split(Chr(13))
+            sbits = TextBox2.Text.Split(ControlChars.Cr)
             r_ind = 0
             For i = 0 To sbits.Length - 1
                 If sbits(i).Length > 0 Then
                     s = sbits(i)
-                    br = InStr(s, Chr(10))
+                    br = InStr(s, ControlChars.Lf)
                     If br > 0 Then
                         s = Mid(s, br + 1, s.Length)
                     End If
