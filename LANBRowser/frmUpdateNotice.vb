@@ -20,7 +20,6 @@ Public Class frmUpdateNotice
     ''' </summary>
     Private Sub frmUpdateNotice_Closing(ByVal sender As Object, ByVal e As System.ComponentModel.CancelEventArgs) Handles MyBase.Closing
         Try
-            Dim foundit As Boolean = False
             ' DefDir must end with a path separator because "tmp" is appended directly.
             Dim Tdir As String = DefDir & "tmp"
             Dim names() As String
@@ -28,7 +27,6 @@ Public Class frmUpdateNotice
             names = IO.Directory.GetFiles(Tdir, "LBUpdate*.txt")
             For Each nm In names
                 IO.File.Delete(nm)
-                foundit = True
             Next
         Catch ex As Exception
         End Try
