@@ -31,7 +31,6 @@ Public Class frmWMIBuild
         Dim objSWbemObject As Object
         Dim strQuery As String
         Dim fnd As String
-        Dim ret As Boolean = False
         strQuery = classname
         Dim objQuery As New SelectQuery(strQuery)
         objSWBemService = GetObject("winmgmts:\\localhost\root\cimv2")
