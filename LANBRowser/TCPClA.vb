@@ -43,7 +43,6 @@ Friend Class TCPClA
             Dim responseData As String = String.Empty
             ' Read the first batch of the TcpServer response bytes.
             Dim timeout As Int32 = 30000
-            responseData = String.Empty
             ' This polls every 100 ms for up to 30000 ms, which is 300 polls. DoEvents keeps the
             ' window responsive, so other handlers can run meanwhile.
             While stream.DataAvailable = False And Ending = False
