@@ -20,11 +20,9 @@ Public Class ClsNetSend
         Dim nret As Integer
 
         Try
-            Dim FromName As String
-            FromName = Nothing 'not used
             ' Length is in bytes: two per UTF-16 char plus two for the terminating null, so
             ' "Hi" gives 2*2+2 = 6.
-            nret = NetMessageBufferSend(ToServer, UserName, FromName, strmessage, (strmessage.Length * 2) + 2)
+            nret = NetMessageBufferSend(ToServer, UserName, Nothing, strmessage, (strmessage.Length * 2) + 2)
         Catch ex As Exception
             Zaddtolog("Send message to " & ToServer & " failed. " & ex.Message)
         End Try
