@@ -18,7 +18,6 @@ Public Class DwEvents
         Dim ImageIndex As Integer
         Dim lvItem As ListViewItem
         For i = 0 To DWMain.mainFrm.lvEvents.Items.Count - 1
-            lvItem = New ListViewItem
             ' A ListViewItem can belong to only one ListView, so the main list's item is cloned
             ' before being added here.
             lvItem = DWMain.mainFrm.lvEvents.Items.Item(i).Clone
