@@ -53,8 +53,6 @@ Public Class DwEvents
             StatusBar1.Panels(2).Width = Me.Width / 3
         End If
         If Me.Height > 90 Then
-            Dim myheight As Integer
-            myheight = Me.Height
             ' The 90 threshold keeps this height positive and leaves room for the menu and status
             ' bar.
             lvEvents.Height = Me.Height - 90
