@@ -15,7 +15,7 @@ Friend Class W32HTTP
             req.AllowAutoRedirect = False
             Dim res As HttpWebResponse = CType(req.GetResponse(), _
                                                HttpWebResponse)
-            If res.StatusCode = 200 Then
+            If res.StatusCode = HttpStatusCode.OK Then
                 RaiseEvent ShowHttpGet(hServer, "Ok", hIDNum, dWe)
             Else
                 RaiseEvent ShowHttpGet(hServer, "Failed", hIDNum, dWe)
@@ -34,7 +34,7 @@ Friend Class W32HTTP
             req.AllowAutoRedirect = False
             Dim res As HttpWebResponse = CType(req.GetResponse(), _
                                                HttpWebResponse)
-            If res.StatusCode = 200 Then
+            If res.StatusCode = HttpStatusCode.OK Then
                 RaiseEvent ShowHttpGet(Server, "Ok", idNum, dw)
             Else
                 RaiseEvent ShowHttpGet(Server, "Failed", idNum, dw)
