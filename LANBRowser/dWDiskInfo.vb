@@ -185,9 +185,9 @@ Friend Class dWDiskInfo
     ''' result arrives only through the DrivePcnt event.
     ''' </summary>
     Public Sub GetDRSpaceEV2()
-        Dim devname As String = CStr(DServ)
-        Dim Volname As String = CStr(DDrive)
-        Dim TaskId As Integer = CInt(DId)
+        Dim devname As String = DServ
+        Dim Volname As String = DDrive
+        Dim TaskId As Integer = DId
         Dim ldevnames As Integer
         Dim adevname As String
 
@@ -246,9 +246,9 @@ Friend Class dWDiskInfo
                     zpcntfree = CInt(zptotal)
                     ' A drive exactly at DPcnt counts as over the limit.
                     If (100 - zpcntfree) >= DPcnt Then
-                        RaiseEvent DrivePcnt(DId, CStr(CInt(100 - zpcntfree)), True, DW)
+                        RaiseEvent DrivePcnt(DId, CStr(100 - zpcntfree), True, DW)
                     Else
-                        RaiseEvent DrivePcnt(DId, CStr(CInt(100 - zpcntfree)), False, DW)
+                        RaiseEvent DrivePcnt(DId, CStr(100 - zpcntfree), False, DW)
                     End If
                     Exit Sub
                 Else
