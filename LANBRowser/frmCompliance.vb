@@ -346,7 +346,7 @@ Public Class frmCompliance
         UpdateValues()
         Dim SearchStuff As SearchParameters = GetSearchparms()
         For i = 0 To Me.ListView1.Items.Count - 1
-            GLobalCollection.Enqueue(CStr(ListView1.Items(i).Text))
+            GLobalCollection.Enqueue(ListView1.Items(i).Text)
         Next
         SearchStuff.QueryType = DetailedQuery
         Return True
