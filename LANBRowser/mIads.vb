@@ -15,7 +15,7 @@ Module mIADS
         ' step checks Err.Number before its result is used.
         On Error Resume Next
 
-        If CInt(Windows.Forms.Application.OpenForms.Count) > 0 Then
+        If Windows.Forms.Application.OpenForms.Count > 0 Then
             If Windows.Forms.Application.OpenForms.Item("LANBrowserMDIParent") IsNot Nothing Then
                 Windows.Forms.Cursor.Current = Cursors.WaitCursor
             End If
