@@ -1069,7 +1069,7 @@ Public Class DmGroupAdd
     ''' </summary>
     Private Function EscapeLdapValue(ByVal s As String) As String
         If s Is Nothing Then Return s
-        Return s.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
+        Return s.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(ControlChars.NullChar, "\00")
     End Function
     ''' <summary>
     ''' Prefix search of users and groups named SearchMask under thepath. More than one hit in
