@@ -81,7 +81,7 @@ Module IADSModvb
     Private Function EscapeLdapFilterValue(ByVal value As String) As String
         ' Backslash must be escaped first; otherwise the backslashes added for the other
         ' characters would be escaped again, e.g. "*" would end up as "\5c2a" instead of "\2a".
-        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
+        Return value.Replace("\", "\5c").Replace("*", "\2a").Replace("(", "\28").Replace(")", "\29").Replace(ControlChars.NullChar, "\00")
     End Function
 
     Public Function GetLDAPPathGroup(ByVal netbiosusername As String) As String
