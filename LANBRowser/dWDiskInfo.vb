@@ -216,9 +216,9 @@ Friend Class dWDiskInfo
 
             'get the freespace for each drive..There may be at least one and maybe more..
             If Mid(devname, 1, 2) <> "\\" Then
-                adevname = "\\" & Trim(devname) & Chr(0)    'give it  a few slashes infront of it
+                adevname = "\\" & Trim(devname) & ControlChars.NullChar    'give it  a few slashes infront of it
             Else
-                adevname = Trim(devname) & Chr(0)
+                adevname = Trim(devname) & ControlChars.NullChar
             End If
             SetDataFormat(True)
             ' Every pass builds the path from the first letter of DDrive, not from drive i, so the
@@ -291,9 +291,9 @@ Friend Class dWDiskInfo
 
         'get the freespace for each drive..There may be at least one and maybe more..
         If Mid(devname, 1, 2) <> "\\" Then
-            adevname = "\\" & Trim(devname) & Chr(0)    'give it  a few slashes infront of it
+            adevname = "\\" & Trim(devname) & ControlChars.NullChar    'give it  a few slashes infront of it
         Else
-            adevname = Trim(devname) & Chr(0)
+            adevname = Trim(devname) & ControlChars.NullChar
         End If
         SetDataFormat(True)
         For i = 0 To totalDrives - 1
@@ -350,9 +350,9 @@ Friend Class dWDiskInfo
         Dim l As Integer
 
         If Mid(devname, 1, 2) <> "\\" Then
-            adevname = "\\" & Trim(devname) & Chr(0)    'give it  a few slashes infront of it
+            adevname = "\\" & Trim(devname) & ControlChars.NullChar    'give it  a few slashes infront of it
         Else
-            adevname = Trim(devname) & Chr(0)
+            adevname = Trim(devname) & ControlChars.NullChar
         End If
 
         bytesfreetocaller = 0
@@ -405,7 +405,7 @@ Friend Class dWDiskInfo
 
         str255 = New String(" ", 255)
         zvolume = New String(" ", 255)
-        zbuff = zpath & Chr(0)
+        zbuff = zpath & ControlChars.NullChar
 
 
         rvalue = 256
@@ -421,7 +421,7 @@ Friend Class dWDiskInfo
         If Len(Trim(str255)) = 0 Then
             GetVolumeINfo = "N/A"
         Else
-            vOffset = InStr(zvolume, Chr(0))
+            vOffset = InStr(zvolume, ControlChars.NullChar)
             If vOffset > 0 Then zvolume = Mid(zvolume, 1, vOffset - 1)
 
             GetVolumeINfo = Trim(zvolume)
