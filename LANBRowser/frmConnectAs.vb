@@ -103,9 +103,9 @@ Partial Public Class frmConnectAs
 
             netr.RemoteName = "\\" & Trim(dev) & vbNullChar
 
-            Dim password As String = pass & Chr(0)
-            Dim userName As String = usr & Chr(0)
-            If Not String.IsNullOrEmpty(dom) Then userName = dom & "\" & usr & Chr(0)
+            Dim password As String = pass & ControlChars.NullChar
+            Dim userName As String = usr & ControlChars.NullChar
+            If Not String.IsNullOrEmpty(dom) Then userName = dom & "\" & usr & ControlChars.NullChar
 
             Dim result As Long
 
