@@ -1035,7 +1035,7 @@ x:
 
             ' Lines are split on CR only, so every line after the first still starts with the LF
             ' of its CRLF pair. Empty pieces are skipped.
-            Dim farray() As String = TextBox2.Text.Split(Chr(13))
+            Dim farray() As String = TextBox2.Text.Split(ControlChars.Cr)
             Dim u As Integer
             Dim AndOr As Integer
 
@@ -1046,7 +1046,7 @@ x:
 
                     s = farray(i)
                     ' Drops the leading LF left over from the CR split.
-                    u = InStr(s, Chr(10))
+                    u = InStr(s, ControlChars.Lf)
                     If u > 0 Then
                         s = Mid(s, u + 1, s.Length)
                     End If
@@ -1194,7 +1194,7 @@ x:
         End If
         ' Lines are joined with CRLF. GetSearchParms2 splits on the CR and strips the LF.
         If TextBox2.Text.Length > 0 Then
-            TextBox2.Text = TextBox2.Text & Chr(13) & Chr(10) & S
+            TextBox2.Text = TextBox2.Text & ControlChars.CrLf & S
         Else
             TextBox2.Text = S
         End If
