@@ -107,7 +107,7 @@ Public Class frmNewCopy
         Dim i As Integer
         Dim f As Object
         For i = 0 To ListView1.Items.Count - 1
-            f = (ListView1.Items(i).Text + Chr(9) + ListView1.Items(i).SubItems(1).Text)
+            f = (ListView1.Items(i).Text + ControlChars.Tab + ListView1.Items(i).SubItems(1).Text)
             GlobalCollection.Enqueue(f)
         Next
         SearchStuff = GetSearchparms()
@@ -535,7 +535,7 @@ Public Class frmNewCopy
                         If s.Length > 0 Then
                             If InStr(s.ToUpper, "FILE=") = 1 Then
                                 s = Mid(s, 6, s.Length)
-                                Dim temp() As String = s.Split(Chr(9))
+                                Dim temp() As String = s.Split(ControlChars.Tab)
                                 Dim a As ListViewItem = New ListViewItem(temp)
                                 ListView1.Items.Add(a)
 
@@ -595,12 +595,12 @@ Public Class frmNewCopy
             For i = 0 To ListView1.Items.Count - 1
                 Dim temp() As String = _
                 {ListView1.Items(i).Text, _
-                Chr(9) & ListView1.Items(i).SubItems(1).Text, _
-                Chr(9) & ListView1.Items(i).SubItems(2).Text, _
-                Chr(9) & ListView1.Items(i).SubItems(3).Text, _
-                Chr(9) & ListView1.Items(i).SubItems(4).Text, _
-                Chr(9) & ListView1.Items(i).SubItems(5).Text, _
-                Chr(9)}
+                ControlChars.Tab & ListView1.Items(i).SubItems(1).Text, _
+                ControlChars.Tab & ListView1.Items(i).SubItems(2).Text, _
+                ControlChars.Tab & ListView1.Items(i).SubItems(3).Text, _
+                ControlChars.Tab & ListView1.Items(i).SubItems(4).Text, _
+                ControlChars.Tab & ListView1.Items(i).SubItems(5).Text, _
+                ControlChars.Tab}
 
                 s = String.Concat(temp)
                 sw.WriteLine("FILE=" & s)
