@@ -478,8 +478,8 @@ Module permModule
 
         ShareName1 = Servername
 
-        snam = Servername & Chr(0)
-        whatfor = sharename & Chr(0)
+        snam = Servername & ControlChars.NullChar
+        whatfor = sharename & ControlChars.NullChar
 
         ' Level 502 returns SHARE_INFO_502, the only level read here that carries the security
         ' descriptor pointer.
@@ -632,10 +632,10 @@ Module permModule
                     rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, Snem, mast, slen, lepeUse)
                     Marshal.FreeHGlobal(lngAdrOfSid)
                     strExtError = Trim(accdom)
-                    i = InStr(strExtError, Chr(0))
+                    i = InStr(strExtError, ControlChars.NullChar)
                     If i > 0 Then strExtError = Mid(strExtError, 1, i - 1)
                     Stext = Trim(mast)
-                    i = InStr(Stext, Chr(0))
+                    i = InStr(Stext, ControlChars.NullChar)
                     If i > 0 Then Stext = Mid(Stext, 1, i - 1)
 
                     ' Accounts in the BUILTIN domain, or with no domain, are shown by name only;
@@ -759,8 +759,8 @@ Module permModule
 
         ShareName1 = Servername
 
-        snam = Servername & Chr(0)
-        whatfor = sharename & Chr(0)
+        snam = Servername & ControlChars.NullChar
+        whatfor = sharename & ControlChars.NullChar
 
         rc = NetShareGetInfo2(snam, whatfor, 502, bufptr)
         Dim InfoPtr As System.IntPtr
@@ -895,10 +895,10 @@ Module permModule
                     rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, Snem, mast, slen, lepeUse)
                     Marshal.FreeHGlobal(lngAdrOfSid)
                     strExtError = Trim(accdom)
-                    i = InStr(strExtError, Chr(0))
+                    i = InStr(strExtError, ControlChars.NullChar)
                     If i > 0 Then strExtError = Mid(strExtError, 1, i - 1)
                     Stext = Trim(mast)
-                    i = InStr(Stext, Chr(0))
+                    i = InStr(Stext, ControlChars.NullChar)
                     If i > 0 Then Stext = Mid(Stext, 1, i - 1)
 
                     If Stext = "BUILTIN" Or Len(Stext) = 0 Then
@@ -993,7 +993,7 @@ Module permModule
             ' machine.
             RefDevice = ServerName
             Level = 502
-            su = ShareName & Chr(0)
+            su = ShareName & ControlChars.NullChar
             ss = ServerName
             rc = NetShareGetInfo2(ss, su, Level, ShareBuffer)
             If rc <> 0 Then
