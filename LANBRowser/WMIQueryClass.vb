@@ -170,7 +170,7 @@ Public Class WMIQueryClass
                             showline = pvalue(j).ToString
                         ElseIf vtype = VariantType.String Then
                             showline = CStr(pvalue(j))
-                        ElseIf vtype = 8228 Then  'array
+                        ElseIf vtype = (VariantType.Array Or VariantType.UserDefinedType) Then  'array
                             Dim tstr As Object = ""
                             Dim mb As Object
                             If IsArray(pvalue(j)) Then
@@ -204,7 +204,7 @@ Public Class WMIQueryClass
                             Else
                                 showline = Nothing
                             End If
-                        ElseIf vtype = 8192 Or vtype = 8200 Then
+                        ElseIf vtype = VariantType.Array Or vtype = (VariantType.Array Or VariantType.String) Then
                             showline = ""
                             If IsArray(pvalue(j)) Then
                                 Dim tstr As String
