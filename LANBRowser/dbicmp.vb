@@ -219,8 +219,7 @@ Friend Class DBICMP
 
     Function GetIPFromName(ByVal Devname As String) As String
         Try
-            Dim s As String = CResolveit(Devname)
-            Return s
+            Return CResolveit(Devname)
         Catch ex As Exception
             Return ""
         End Try
@@ -229,8 +228,7 @@ Friend Class DBICMP
     ReadOnly Property IPFromHostName(ByVal DevName As String) As String
         Get
             Try
-                Dim ip As String = CResolveit(DevName)
-                Return ip
+                Return CResolveit(DevName)
             Catch ex As Exception
                 Return ""
             End Try
@@ -407,9 +405,7 @@ Friend Class DBICMP
     Function CResolveit2(ByVal hostipaddress As String) As String
         ' works for name or ip address
         Try
-            Dim z As String
-            z = System.Net.Dns.GetHostByName(hostipaddress).AddressList(0).ToString()
-            Return z
+            Return System.Net.Dns.GetHostByName(hostipaddress).AddressList(0).ToString()
         Catch ex As Exception
             Return ""
         End Try
