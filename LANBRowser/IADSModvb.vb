@@ -331,8 +331,7 @@ End Module
         Private Function GetHostIP(ByVal Dev As String) As String
             Try
                 Dim mydnsclass As New DBICMP
-                Dim resip As String = mydnsclass.IPFromHostName(Dev)
-                Return resip
+                Return mydnsclass.IPFromHostName(Dev)
             Catch ex As Exception
                 ' Resolution failures give an empty string instead of an exception.
                 Return String.Empty
