@@ -161,7 +161,7 @@ Class W32Eventlogs
                     If logrec Then
                         ' EventType works as a list, so "Error,Warning" passes both types, since
                         ' only containment is tested.
-                        If InStr(e.ToString.ToUpper, evlog.EntryType.ToString.ToUpper) <> 0 Then
+                        If InStr(e.ToUpper, evlog.EntryType.ToString.ToUpper) <> 0 Then
                             RaiseEvent SendEventLog(Device, evlog.EntryType.ToString, NewDateTime(evlog.TimeGenerated()), NewTime(evlog.TimeWritten()), evlog.Source.ToString, tcartype, evlog.EventID.ToString, evlog.MachineName, evlog.UserName, MMessage, tasknumber, DW)
                         End If
                     End If
@@ -300,7 +300,7 @@ Class W32Eventlogs
                     ' Filter By Eventway
 
                     If logrec Then
-                        If InStr(e.ToString.ToUpper, evlog.EntryType.ToString.ToUpper) <> 0 Then
+                        If InStr(e.ToUpper, evlog.EntryType.ToString.ToUpper) <> 0 Then
                             RaiseEvent SendEventLogSource(device, evlog.EntryType.ToString, NewDateTime(evlog.TimeGenerated()), NewTime(evlog.TimeWritten), evlog.Source.ToString, tcartype, evlog.EventID.ToString, evlog.MachineName, evlog.UserName, MMessage, tasknumber, DW)
                         End If
                     End If
@@ -427,7 +427,7 @@ Class W32Eventlogs
                     ' Filter By Eventway
 
                     If logrec Then
-                        If InStr(e.ToString.ToUpper, evlog.EntryType.ToString.ToUpper) <> 0 Then
+                        If InStr(e.ToUpper, evlog.EntryType.ToString.ToUpper) <> 0 Then
                             RaiseEvent SendEventLog(device, evlog.EntryType.ToString, NewDateTime(evlog.TimeGenerated()), NewTime(evlog.TimeWritten), evlog.Source.ToString, tcartype, evlog.EventID.ToString, evlog.MachineName, evlog.UserName, MMessage, tasknumber, DW)
                         End If
                     End If
