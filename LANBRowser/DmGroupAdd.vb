@@ -1082,8 +1082,8 @@ Public Class DmGroupAdd
         Try
             Dim sr1, sr2 As DirectorySearcher
             Dim ldappath As String = thepath
-            Dim r2cnt As Integer = 0
             Dim r1cnt As Integer = 0
+            Dim r2cnt As Integer = 0
             Dim cnt As Integer = 0
             If InStr(ldappath.ToUpper, "LDAP://") = 0 Then ldappath = "LDAP://" + ldappath
             sr1 = New System.DirectoryServices.DirectorySearcher(ldappath)
@@ -1096,8 +1096,8 @@ Public Class DmGroupAdd
 
             r1 = sr1.FindAll()
 
-            ' r2cnt holds the user count and r1cnt holds the group count.
-            r2cnt = r1.Count
+            ' r1cnt holds the user count and r2cnt holds the group count.
+            r1cnt = r1.Count
 
             cnt = cnt + r1.Count
             sr2 = New System.DirectoryServices.DirectorySearcher(ldappath)
@@ -1108,7 +1108,7 @@ Public Class DmGroupAdd
             sr2.SearchRoot.Path = ldappath
 
             r2 = sr2.FindAll
-            r1cnt = r2.Count
+            r2cnt = r2.Count
             cnt = cnt + r2.Count
             If cnt > 1 Then
                 x1 = New selSearch
@@ -1121,7 +1121,7 @@ Public Class DmGroupAdd
             End If
             ' Reached only with at most one hit in total. A single user is returned here;
             ' otherwise the single group below is returned, if there is one.
-            If r2cnt = 1 Then
+            If r1cnt = 1 Then
                 Dim res As SearchResult
                 For Each res In r1
                     Dim subentry As New DirectoryEntry(res.Path)
