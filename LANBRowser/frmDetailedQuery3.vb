@@ -755,7 +755,7 @@ x:
 
     Private Sub bnOk_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnOk.Click
         Dim eventoptions As String
-        Dim daysback As String
+        Dim evtypes As String
         Dim i As Integer
         ' The main application needs at least one selected name, whatever the query type.
         If ListView2.Items.Count = 0 Then
@@ -804,17 +804,17 @@ x:
             If cbaudf.Checked = True Then GLobals.SearchStuff.OtherParameters(1) = GLobals.SearchStuff.OtherParameters(1) & "audit_failure"
 
             GLobals.SearchStuff.OtherParameters(2) = cbdaysback.Text
-            daysback = ""
+            evtypes = ""
 
-            ' Despite its name, daysback holds the event-type digits that FrmInit reads from
+            ' evtypes holds the event-type digits that FrmInit reads from
             ' EVParm2, not the day range.
-            If cberror.Checked = True Then daysback = daysback & "0"
-            If cbwarning.Checked = True Then daysback = daysback & "1"
-            If cbinfo.Checked = True Then daysback = daysback & "2"
-            If cbauds.Checked = True Then daysback = daysback & "3"
-            If cbaudf.Checked = True Then daysback = daysback & "4"
+            If cberror.Checked = True Then evtypes = evtypes & "0"
+            If cbwarning.Checked = True Then evtypes = evtypes & "1"
+            If cbinfo.Checked = True Then evtypes = evtypes & "2"
+            If cbauds.Checked = True Then evtypes = evtypes & "3"
+            If cbaudf.Checked = True Then evtypes = evtypes & "4"
 
-            GLobals.SetRegValue(GLobals.AppRegParmPath, "EVParm2", daysback)
+            GLobals.SetRegValue(GLobals.AppRegParmPath, "EVParm2", evtypes)
         End If
 
         ' Selections are queued after the search parameters are stored.
