@@ -556,7 +556,7 @@ Public Class CompSysInfo
                     ' VarType reports unsigned integers as UserDefinedType (36), so this branch
                     ' tries each unsigned width. A boxed value unboxes only to its exact type, so
                     ' at most one cast succeeds, and "UDT Type" is shown when none does.
-                    If mytype = 36 Then
+                    If mytype = VariantType.UserDefinedType Then
                         Dim usint64val As UInt64
                         Dim usint16val As UInt16
                         Dim usint32val As UInt32
@@ -583,33 +583,33 @@ Public Class CompSysInfo
                         Else
                             sder = numstr
                         End If
-                    ElseIf mytype = 11 Then
+                    ElseIf mytype = VariantType.Boolean Then
                         Dim myval As Boolean
                         myval = pval(ct)
                         sder = myval.ToString
-                    ElseIf mytype = 17 Then
+                    ElseIf mytype = VariantType.Byte Then
                         sder = Str$(pval(ct))
-                    ElseIf mytype = 1 Then
+                    ElseIf mytype = VariantType.Null Then
                         sder = ""
-                    ElseIf mytype = 18 Then
+                    ElseIf mytype = VariantType.Char Then
                         sder = CStr(pval(ct))
-                    ElseIf mytype = 6 Then
+                    ElseIf mytype = VariantType.Currency Then
                         sder = pval(ct).ToString
-                    ElseIf mytype = 13 Then
+                    ElseIf mytype = VariantType.DataObject Then
                         sder = CStr(pval(ct))
-                    ElseIf mytype = 14 Then
+                    ElseIf mytype = VariantType.Decimal Then
                         sder = Str$(pval(ct))
-                    ElseIf mytype = 5 Then
+                    ElseIf mytype = VariantType.Double Then
                         sder = Str$(pval(ct))
-                    ElseIf mytype = 0 OrElse mytype = 1 Then
+                    ElseIf mytype = VariantType.Empty OrElse mytype = VariantType.Null Then
                         sder = ""
-                    ElseIf mytype = 10 Then
+                    ElseIf mytype = VariantType.Error Then
                         sder = "Error"
-                    ElseIf mytype = 3 OrElse mytype = 20 OrElse mytype = 2 OrElse mytype = 4 Then
+                    ElseIf mytype = VariantType.Integer OrElse mytype = VariantType.Long OrElse mytype = VariantType.Short OrElse mytype = VariantType.Single Then
                         sder = Str$(pval(ct))
-                    ElseIf mytype = 7 Then
+                    ElseIf mytype = VariantType.Date Then
                         sder = pval(ct).ToString
-                    ElseIf mytype = 8 Then
+                    ElseIf mytype = VariantType.String Then
                         sder = CStr(pval(ct))
                     ElseIf mytype = ((VariantType.UserDefinedType + VariantType.Array) And 4294967295) Then
                         Dim ovt5 As Object = ""
