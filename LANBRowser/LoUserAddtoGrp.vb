@@ -267,7 +267,7 @@ Public Class LoUserAddtoGrp
             Dim resCollection As DirectoryServices.SearchResultCollection
             Dim ObjResult As DirectoryServices.SearchResult
             Dim pCollection As DirectoryServices.ResultPropertyCollection
-            Dim adspath, fname, lname As String
+            Dim fname As String
             Dim lt As String
             Dim cn As String
             Dim ee, val As Object
@@ -275,12 +275,9 @@ Public Class LoUserAddtoGrp
             For Each ObjResult In resCollection
 
                 pCollection = ObjResult.Properties
-                adspath = String.Empty
                 fname = String.Empty
-                lname = String.Empty
                 lt = String.Empty
                 cn = String.Empty
-                fname = String.Empty
                 ee = pCollection("distinguishedName")
                 ' Properties are multi-valued collections; the last value wins, and an absent
                 ' property leaves the empty default.
@@ -323,23 +320,18 @@ Public Class LoUserAddtoGrp
             Dim resCollection As DirectoryServices.SearchResultCollection
             Dim ObjResult As DirectoryServices.SearchResult
             Dim pCollection As DirectoryServices.ResultPropertyCollection
-            Dim adspath, fname, lname As String
+            Dim fname As String
             Dim lt As String
             Dim cn As String
             Dim ee As Object
             Dim val As Object
-            Dim Comment As String
             Dim grpType, itmGroupType As Integer
             resCollection = deSearch.FindAll
             For Each ObjResult In resCollection
                 pCollection = ObjResult.Properties
-                adspath = String.Empty
                 fname = String.Empty
-                lname = String.Empty
                 lt = String.Empty
                 cn = String.Empty
-                fname = String.Empty
-                Comment = String.Empty
                 ee = pCollection("distinguishedName")
                 For Each val In CType(ee, IEnumerable)
                     lt = CType(val, String)
