@@ -698,11 +698,11 @@ Public Class frmScheduleTask
         Dim strTime, strHr, strMin, strSec As String
         ' Val reads the leading number in the text. The allowed ranges are 0–23 for the hour and
         ' 0–59 for minutes and seconds.
-        If CDbl(Val(tbhour.Text)) > 23 Or CDbl(Val(tbhour.Text)) < 0 Then
+        If Val(tbhour.Text) > 23 Or Val(tbhour.Text) < 0 Then
             MsgBox("Invalid Hour")
-        ElseIf CDbl(Val(tbmin.Text)) > 59 Or CDbl(Val(tbmin.Text)) < 0 Then
+        ElseIf Val(tbmin.Text) > 59 Or Val(tbmin.Text) < 0 Then
             MsgBox("Invalid minute")
-        ElseIf CDbl(Val(tbsec.Text)) > 59 Or CDbl(Val(tbsec.Text)) < 0 Then
+        ElseIf Val(tbsec.Text) > 59 Or Val(tbsec.Text) < 0 Then
             MsgBox("Invalid second")
         Else
             strHr = tbhour.Text : strMin = tbmin.Text : strSec = tbsec.Text
@@ -872,13 +872,13 @@ Public Class frmScheduleTask
             Dim timestart As Integer = 0
             Dim strTime As String
             Dim strdays As String
-            If CDbl(Val(tbhour.Text)) > 23 Or CDbl(Val(tbhour.Text)) < 0 Then
+            If Val(tbhour.Text) > 23 Or Val(tbhour.Text) < 0 Then
                 MsgBox("Invalid Hour")
                 Exit Function
-            ElseIf CDbl(Val(tbmin.Text)) > 59 Or CDbl(Val(tbmin.Text)) < 0 Then
+            ElseIf Val(tbmin.Text) > 59 Or Val(tbmin.Text) < 0 Then
                 MsgBox("Invalid minute")
                 Exit Function
-            ElseIf CDbl(Val(tbsec.Text)) > 59 Or CDbl(Val(tbsec.Text)) < 0 Then
+            ElseIf Val(tbsec.Text) > 59 Or Val(tbsec.Text) < 0 Then
                 MsgBox("Invalid second")
                 Exit Function
             Else
