@@ -133,7 +133,7 @@ Class W32Services
 					ss4 = CStr(obji.status)
 					' Val turns non-numeric text into 0. Codes not listed here keep their
 					' numeric text.
-					Select Case CDbl(Val(ss4))
+					Select Case Val(ss4)
 						Case 0
 							ss4 = "Unknown"
 						Case 5
@@ -150,7 +150,7 @@ Class W32Services
 
 					ss5 = CStr(obji.starttype)
 					' Start types other than 2, 3 and 4 are passed on as their numeric text.
-					Select Case CDbl(Val(ss5))
+					Select Case Val(ss5)
 						Case 2
 							ss5 = "Automatic"
 						Case 4
