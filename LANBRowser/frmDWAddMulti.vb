@@ -702,7 +702,7 @@ Friend Class frmDWAddMulti
       End While
 
       ' Close everything.
-      sendem = CChar(Chr(27))
+      sendem = Chr(27)
       ' The buffered reply may hold several messages, each ended by an ESC character (Chr(27)).
       ' For example, "A<ESC>B<ESC>" yields "A" and then "B". A trailing part with no ESC is taken
       ' as one last message.
