@@ -674,8 +674,6 @@ Friend Class frmDWAddMulti
       data = Encoding.ASCII.GetBytes(Message)
       Dim stream As NetworkStream = client.GetStream()
       stream.Write(data, 0, data.Length)
-      Dim xctr As Integer
-      xctr = 0
       ' A VB array bound is the upper index, so this buffer holds 2049 bytes.
       data = New [Byte](2048) {}
       Dim retmsg As String
