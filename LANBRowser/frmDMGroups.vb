@@ -89,7 +89,7 @@ Public Class frmDMGroups
 
             lpth = GetADSPathFromWinnt(GTarget.domain, u.Name)
             strAttr = New String(1) {shortcut, objtyp}
-            itm = New ListViewItem(CType(strAttr, String()))
+            itm = New ListViewItem(strAttr)
             Select Case objtyp.ToUpper
                 Case "GROUP"
                     itm.ImageIndex = 1
@@ -673,7 +673,7 @@ Public Class frmDMGroups
         doMem = GetObject(Ugroup)
         For Each doMem In CObj(doMem).Members
             strAttr = New String(1) {doMem.Name, FixAdsPath(doMem.ADsPath)}
-            itm = New ListViewItem(CType(strAttr, String()))
+            itm = New ListViewItem(strAttr)
             Select Case doMem.Class.ToUpper
                 Case "GROUP"
                     itm.ImageIndex = 1
@@ -695,7 +695,7 @@ Public Class frmDMGroups
         Dim strAttr() As String
 
         strAttr = New String(1) {name, FixLDAPPath(Path)}
-        itm = New ListViewItem(CType(strAttr, String()))
+        itm = New ListViewItem(strAttr)
         Select Case Classname.ToUpper
             Case "GROUP"
                 itm.ImageIndex = 0
@@ -716,7 +716,7 @@ Public Class frmDMGroups
         Dim strAttr() As String
 
         strAttr = New String(1) {name, FixLDAPPath(Path)}
-        itm = New ListViewItem(CType(strAttr, String()))
+        itm = New ListViewItem(strAttr)
         Select Case Classname.ToUpper
             Case "GROUP"
                 itm.ImageIndex = 1
