@@ -130,7 +130,7 @@ Public Class CreateUsersAndGroups
             ' WinNT path.
             usr = CType(GetObject(Username & ",user"), ActiveDs.IADs)
             ' With the WinNT provider, PasswordExpired = 1 forces a password change at next logon.
-            usr.Put("PasswordExpired", CType(1, Object))
+            usr.Put("PasswordExpired", 1)
             usr.SetInfo()
             Return True
         Catch ex As Exception
@@ -347,7 +347,7 @@ Public Class CreateUsersAndGroups
                 .SetInfo()
             End With
             If (UAcctControl And 1) = 1 Then
-                newuser.Put("PasswordExpired", CType(1, Object))
+                newuser.Put("PasswordExpired", 1)
                 newuser.SetInfo()
             End If
             If (UAcctControl And 2) = 2 Then
