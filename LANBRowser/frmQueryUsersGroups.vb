@@ -793,7 +793,7 @@ Public Class frmQueryUsersGroups
         Try
             ' Lines are split on CR only, so every piece after the first starts with the LF of the
             ' CRLF that Button5 writes. The LF and anything before it are cut off next.
-            strs = TextBox2.Text.Split(Chr(13))
+            strs = TextBox2.Text.Split(ControlChars.Cr)
             Dim x As Integer
             paramrecs = 0
             parms.QueryType = DetailedQuery
@@ -801,7 +801,7 @@ Public Class frmQueryUsersGroups
             For intx = 0 To strs.Length - 1
                 If strs(intx).Length > 0 Then
                     wherestr = strs(intx)
-                    foundloc = InStr(wherestr, Chr(10))
+                    foundloc = InStr(wherestr, ControlChars.Lf)
                     If foundloc > 0 Then
                         wherestr = Mid(wherestr, foundloc + 1, wherestr.Length)
                     End If
@@ -1142,7 +1142,7 @@ Public Class frmQueryUsersGroups
             For x = 0 To sc.Length - 1
                 If sc(x).Length > 0 Then
                     testop = sc(x)
-                    foundloc = InStr(testop, Chr(10))
+                    foundloc = InStr(testop, ControlChars.Lf)
                     If foundloc > 0 Then
                         testop = Mid(testop, foundloc + 1, testop.Length)
                     End If
@@ -1247,7 +1247,7 @@ Public Class frmQueryUsersGroups
             End If
         End If
         If TextBox2.Text.Length > 0 Then
-            TextBox2.Text = TextBox2.Text + Chr(13) + Chr(10) + ur
+            TextBox2.Text = TextBox2.Text + ControlChars.CrLf + ur
         Else
             TextBox2.Text = ur
 
