@@ -23,13 +23,9 @@ Public Class W32CpuUtil
             Dim percentProcessorTime, prevPercentProcessorTime, timeStamp_Sys100NS, prevTimeStamp_Sys100NS As UInt64
             Dim strClass As String
             Dim mngobj As ManagementBaseObject
-            Dim Ours As String
-            Dim Uname, Pword As String
             Dim scope As ManagementScope
             strClass = "Win32_PerfRawData_PerfOS_Processor"
             Try
-                Uname = "UserName=" & Chr(34)
-                Pword = "Password=" & Chr(34)
                 mgmtopt.Username = ""
                 mgmtopt.Password = ""
                 mgmtopt.Impersonation = System.Management.ImpersonationLevel.Impersonate
@@ -114,13 +110,9 @@ Public Class W32CpuUtil
             Dim percentProcessorTime, prevPercentProcessorTime, timeStamp_Sys100NS, prevTimeStamp_Sys100NS As UInt64
             Dim strClass As String
             Dim mngobj As ManagementBaseObject
-            Dim Ours As String
-            Dim Uname, Pword As String
             Dim scope As ManagementScope
             strClass = "Win32_PerfRawData_PerfOS_Processor"
             Try
-                Uname = "UserName=" & Chr(34)
-                Pword = "Password=" & Chr(34)
                 mgmtopt.Username = ""
                 mgmtopt.Password = ""
                 mgmtopt.Impersonation = System.Management.ImpersonationLevel.Impersonate
