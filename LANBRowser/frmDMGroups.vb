@@ -520,7 +520,7 @@ Public Class frmDMGroups
                     sb.Append("\28")
                 Case ")"c
                     sb.Append("\29")
-                Case Chr(0)
+                Case ControlChars.NullChar
                     sb.Append("\00")
                 Case Else
                     sb.Append(ch)
