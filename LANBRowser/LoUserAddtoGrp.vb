@@ -541,7 +541,7 @@ Public Class LoUserAddtoGrp
         ' The backslash is replaced first so that the escapes added afterwards are not escaped
         ' again. "a(b" becomes "a\28b". "*" is left alone, so a typed asterisk still acts as a
         ' wildcard.
-        Return value.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(Chr(0), "\00")
+        Return value.Replace("\", "\5c").Replace("(", "\28").Replace(")", "\29").Replace(ControlChars.NullChar, "\00")
     End Function
     Private Function verifyDomainUser1(ByVal thepath As String, ByVal SearchMask As String) As String
         Dim cresults As DirectoryServices.SearchResultCollection = Nothing
