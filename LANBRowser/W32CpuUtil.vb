@@ -34,9 +34,6 @@ Public Class W32CpuUtil
             Catch ex As Exception
                 RaiseEvent ShowCpuUtil(Dev, TaskNumber, "ERROR:" & ex.Message)
             End Try
-            Dim tstr As Object, Reply As String
-            tstr = Devname
-            Dim pngee As Long = 0
             Try
                 ' On a connect failure this reports once and leaves without sampling.
                 scope.Connect()
@@ -120,9 +117,6 @@ Public Class W32CpuUtil
             Catch ex As Exception
                 RaiseEvent ShowCpuUtil(Devname, EntryID, ex.Message)
             End Try
-            Dim tstr As Object, Reply As String
-            tstr = Devname
-            Dim pngee As Long = 0
             Try
                 scope.Connect()
             Catch ev As Exception
