@@ -15,8 +15,7 @@ Friend Class W32OpenFiles
     Private Declare Unicode Function NetFileClose Lib "netapi32" Alias "NetFileClose" (ByVal servname As String, ByVal fileid As Integer) As Integer
     Private Declare Auto Function NetFileEnum Lib "netapi32" Alias "NetFileEnum" (ByVal servname As String, ByVal basepath As String, ByVal username As String, ByVal dLevel As Integer, ByRef bufptr As Integer, ByRef prefmaxlen As Integer, ByRef eread As Integer, ByRef totalent As Integer, ByRef vresume As Integer) As Integer
     Function CloseFile(ByVal Servername As String, ByVal fileid As Integer) As Integer
-        Dim l As Integer, tmp As String
-        tmp = Servername
+        Dim l As Integer
         l = NetFileClose(Servername, fileid)
         CloseFile = l
         Exit Function
@@ -37,7 +36,6 @@ Friend Class W32OpenFiles
         Dim bufptr, eread, totalent, vresume, n As Integer
         Dim GoodBufPtr As Integer, fiName As String, UName As String
         Dim FoI3 As FILE_INFO_3
-        Dim CNtr As Integer
 
         Server1 = ZServName
         Dim pathname As String
@@ -46,7 +44,6 @@ Friend Class W32OpenFiles
         Dim dLevel As Integer, prefmaxlen As Integer
         username = zUsername
         GoodBufPtr = 0
-        CNtr = 0
         Do
             j = NetFileEnum(Server1, pathname, username, 3, bufptr, prefmaxlen, eread, totalent, vresume)
             If j = 0 Or j = ERROR_MORE_DATA Then
