@@ -413,14 +413,13 @@ Friend Class DiskInfo
         Dim user As String = New String(" "c, 255)
         Dim reslt As Integer
         Dim hname As String
-        Dim sMaxCCL, sserialnum As Integer
+        Dim sserialnum As Integer
         Dim sMaxLen As Integer
 
         Dim I As Long
         Dim iserial As Long
 
         hname = zpath & vbNullChar
-        sMaxCCL = 256
         reslt = GetVolumeINformation(hname, hasidnfo, Len(hasidnfo), iserial, sMaxLen, sserialnum, user, Len(user))
 
         If Err.LastDllError = 21 Then Return "Drive Not Ready"
@@ -450,14 +449,10 @@ Friend Class DiskInfo
         Dim Sname As String
         Dim DName As String
         Dim Msize As Integer
-        Dim totalsize As Integer
         Dim index As Integer
         Dim lstruct As SHARE_INFO_1
-        Dim Offwd As Long
         Dim DevPtr As String
         Dim Shareptr As String
-        Dim levl As Integer = 0
-        Offwd = 6
         If SharePath = "" Then
             GetShareType = 0
             Exit Function
@@ -465,8 +460,6 @@ Friend Class DiskInfo
         'Get information for share on individual server 
         Shareptr = SharePath
         DevPtr = Devname
-        levl = 0
-        totalsize = 8
         Retcde = NetShareGetInfo(DevPtr, Shareptr, 1, bufptr)
         'Now do some reverse translation
         If Retcde = 0 Then
@@ -509,8 +502,6 @@ Friend Class DiskInfo
         End If
 
         Dim sysname As String
-        Dim servername As String
-        servername = Devicename
         Dim OEM As String
         Dim Drivetype As String
         Dim FreeSpace As String
@@ -609,7 +600,6 @@ Friend Class DiskInfo
         Dim lLen As Integer
         Dim totalsize As Integer
         Dim lclRetcde As Integer
-        Dim lresclRetCde As Integer
         Offwd = 6
         RdriveCount = 0
         Erase rdrives
@@ -629,7 +619,6 @@ Friend Class DiskInfo
             For ndrives = 0 To totalentries - 1
                 Dim ptr1 As New System.IntPtr(lpBuffer)
                 szname = System.Runtime.InteropServices.Marshal.PtrToStringAuto(ptr1)
-                lresclRetCde = 0
 
                 If szname = drive Then
                     ' The buffer must be freed before this early return too.
@@ -676,7 +665,6 @@ Friend Class DiskInfo
         Dim lLen As Integer
         Dim totalsize As Integer
         Dim lclRetcde As Integer
-        Dim lresclRetCde As Integer
         Offwd = 6
 
         If Devicename = "" Then : Exit Sub
@@ -692,7 +680,6 @@ Friend Class DiskInfo
             For ndrives = 0 To totalentries - 1
                 Dim ptr1 As New System.IntPtr(lpBuffer)
                 szname = System.Runtime.InteropServices.Marshal.PtrToStringAuto(ptr1)
-                lresclRetCde = 0
 
                 RaiseEvent ShowDrives(szname)
                 RdriveCount = RdriveCount + 1
@@ -732,7 +719,6 @@ Friend Class DiskInfo
         Dim lLen As Integer
         Dim totalsize As Integer
         Dim lclRetcde As Integer
-        Dim lresclRetCde As Integer
         Offwd = 6
         RdriveCount = 0
         Erase rdrives
@@ -750,7 +736,6 @@ Friend Class DiskInfo
             For ndrives = 0 To totalentries - 1
                 Dim ptr1 As New System.IntPtr(lpBuffer)
                 szname = System.Runtime.InteropServices.Marshal.PtrToStringAuto(ptr1)
-                lresclRetCde = 0
 
                 ' Grows the array one slot per entry, so rdrives(i) is what GetDriveName(i)
                 ' returns.
