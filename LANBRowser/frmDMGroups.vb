@@ -290,7 +290,7 @@ Public Class frmDMGroups
         Dim ds As System.DirectoryServices.DirectorySearcher
         Dim strPath As String
         Dim gtype As Long
-        Dim sgt, grdomusers, members, MemberOf As String
+        Dim sgt, grdomusers As String
         Dim objdom As System.DirectoryServices.DirectoryEntry
         Dim strAttributes() As String
         Dim gtdecode As String
@@ -395,8 +395,6 @@ Public Class frmDMGroups
             gtype = xg.Properties("grouptype").Value
             Call ShowGroupType(gtype)
             sgt = GroupType(gtype)
-            members = String.Empty
-            MemberOf = String.Empty
             System.Windows.Forms.Application.DoEvents()
             EnumGroups()
             PreW2kName = xg.Properties("sAMAccountName").Value
@@ -644,10 +642,9 @@ Public Class frmDMGroups
     End Sub
     Private Function FixAdsPath(ByVal Inpath As String) As String
         Dim result() As String
-        Dim afterstr, beforestr, tempp As String
+        Dim afterstr, tempp As String
         Dim inx As Integer
         tempp = Inpath
-        beforestr = String.Empty
         inx = InStr(tempp, "://")
         If inx > 0 Then
             tempp = Mid(tempp, inx + 3, tempp.Length)
@@ -1239,9 +1236,7 @@ Public Class frmDMGroups
     End Sub
     Private Sub bnClear_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles bnClear.Click
         Dim x As DirectoryServices.DirectoryEntry
-        Dim mbz As Object
         x = New DirectoryServices.DirectoryEntry(Group_LDAP_Path)
-        mbz = String.Empty
         Try
             ' The cleared manager is committed at once, not on Apply or OK.
             x.Properties("managedBy").Clear()
