@@ -85,14 +85,14 @@ Partial Public Class Form1
 
         'Get output file and open it... 
 
-        Dim ozzy As Object = GLobals.GetTaskLogFile(tasknum)
+        Dim logfile As Object = GLobals.GetTaskLogFile(tasknum)
         Dim Appendable As FileStream
         Try
             ' If opening for append throws, a new file is created instead. An exception from
             ' Create is not caught here.
-            Appendable = New FileStream(ozzy, FileMode.Append)
+            Appendable = New FileStream(logfile, FileMode.Append)
         Catch excp As Exception
-            Appendable = New FileStream(ozzy, FileMode.Create)
+            Appendable = New FileStream(logfile, FileMode.Create)
         End Try
         Dim tw As New StreamWriter(Appendable)
 
@@ -227,12 +227,12 @@ Partial Public Class Form1
 
     Private Sub lol_ShowDatab(ByVal Devname As String, ByVal Uname As String, ByVal ldomain As String, ByVal tasknumber As Integer) Handles lol.ShowDataB
         Dim zt As GLobals.SearchParameters
-        Dim zfoo() As String = New String() {Devname, Uname, ldomain}
+        Dim rowfields() As String = New String() {Devname, Uname, ldomain}
         Dim logg As Object = GLobals.GetTaskLogFile(tasknumber)
 
         ' Unlike the connections report, a task with no stored search parameters writes every row
         ' unfiltered. Rows that fail stored parameters are dropped.
-        If GLobals.GetTaskSearchParms(tasknumber, zt) AndAlso Not SearchOk(zt, zfoo) Then Exit Sub
+        If GLobals.GetTaskSearchParms(tasknumber, zt) AndAlso Not SearchOk(zt, rowfields) Then Exit Sub
 
         Dim Appendable As FileStream
         Try
@@ -242,12 +242,12 @@ Partial Public Class Form1
         End Try
         Dim tw As New StreamWriter(Appendable)
 
-        Dim zz As String = zfoo(0)
+        Dim zz As String = rowfields(0)
         Dim o As Integer
 
-        For o = 1 To zfoo.Length - 1
+        For o = 1 To rowfields.Length - 1
             ' This produces device, user and domain separated by tabs.
-            zz = zz + vbTab & zfoo(o)
+            zz = zz + vbTab & rowfields(o)
         Next
         tw.WriteLine(zz)
 
@@ -412,14 +412,14 @@ Partial Public Class Form1
             Exit Sub
         End If
         Try
-            Dim Prutchet As New SaveFileDialog
+            Dim saveDialog As New SaveFileDialog
 
             Dim zDialogResult As DialogResult
-            zDialogResult = Prutchet.ShowDialog(Me)
+            zDialogResult = saveDialog.ShowDialog(Me)
 
             If zDialogResult = DialogResult.OK Then
 
-                Dim lname As String = Prutchet.FileName
+                Dim lname As String = saveDialog.FileName
 
                 Using sw As New StreamWriter(lname)
 
@@ -550,7 +550,7 @@ Partial Public Class Form1
         ADU = New ADUsers
 
         'Get output file and open it... 
-        Dim ozzy As Object = GLobals.GetTaskLogFile(tasknum)
+        Dim logfile As Object = GLobals.GetTaskLogFile(tasknum)
 
         For Each foo In DeviceQueue
             dev = foo
@@ -567,7 +567,7 @@ Partial Public Class Form1
             ElseIf GLobals.IsanNTDomain(ldev) Then
                 ADU.EnumerateAccountsNTDSimple(ldev, tasknum)
             Else
-                ADU.ADUserSimpleSearch(ldev, ozzy, tasknum)
+                ADU.ADUserSimpleSearch(ldev, logfile, tasknum)
             End If
 
             ' Termination is checked only between devices, so the current device always completes.
@@ -699,12 +699,12 @@ Partial Public Class Form1
 
         For j = 0 To ListView1.Items.Count - 1
 
-            Dim Ghela As Boolean = False
+            Dim subnetfound As Boolean = False
             ipstring = ListView1.Items(j).SubItems(4).Text
 
-            Dim baloney() As String = ipstring.Split(".")
-            If baloney.Length < 3 Then Continue For
-            ipstring = baloney(0) & "." & baloney(1) & "." & baloney(2)
+            Dim octets() As String = ipstring.Split(".")
+            If octets.Length < 3 Then Continue For
+            ipstring = octets(0) & "." & octets(1) & "." & octets(2)
             Dim i As Integer
             Dim abc As Integer = 0
             Dim tststr As String
@@ -713,7 +713,7 @@ Partial Public Class Form1
                 tststr = ListView2.Items(i).Text
 
                 If InStr(tststr, ipstring & "(") = 1 Then
-                    Ghela = True
+                    subnetfound = True
                     abc = 0
                     ' Val reads digits after "(" and stops at ")". For example, "192.168.1(3)"
                     ' gives 3, and the item is renamed "192.168.1(4)".
@@ -724,12 +724,12 @@ Partial Public Class Form1
                     Exit For
                 End If
             Next
-            If Ghela = False Then
-                Dim gfoey As ListViewItem
+            If subnetfound = False Then
+                Dim subnetitem As ListViewItem
                 ' The first device of a subnet starts its count at 1.
-                gfoey = ListView2.Items.Add(ipstring & "(1)")
-                gfoey.ImageIndex = 0
-                gfoey = Nothing
+                subnetitem = ListView2.Items.Add(ipstring & "(1)")
+                subnetitem.ImageIndex = 0
+                subnetitem = Nothing
             End If
         Next
 
