@@ -662,27 +662,27 @@ Partial Public Class Form1
 
         ' OtherParameters(0) chooses the mode. With mode 1, entries 1 to 4 are the start address,
         ' end address, ttl and wait. With modes 2 to 4, entry 1 is a file path and entries 2 and 3
-        ' are waits. Any other value leaves sex unset and runs no ping loop.
+        ' are waits. Any other value leaves tasktitle unset and runs no ping loop.
         Dim myname As String = SearchStuff1.OtherParameters(0)
         'whats happening here
         'myname tells us what type of PIng thing it is
 
-        Dim sex As String
+        Dim tasktitle As String
 
         If myname = "1" Then
-            sex = "Ping Range"
+            tasktitle = "Ping Range"
         ElseIf myname = "2" Then
-            sex = "Ping Devices"
+            tasktitle = "Ping Devices"
 
         ElseIf myname = "3" Then
-            sex = "Ping View file"
+            tasktitle = "Ping View file"
         ElseIf myname = "4" Then
-            sex = "Resolve Addresses"
+            tasktitle = "Resolve Addresses"
         End If
 
 
         'start task
-        mytasknumber = AddtoTaskListLocal(sex, "PING UTILITIES")
+        mytasknumber = AddtoTaskListLocal(tasktitle, "PING UTILITIES")
 
 
 
@@ -734,7 +734,7 @@ Partial Public Class Form1
 
             Next
         ElseIf myname = "2" Then   'devices
-            sex = "Ping Devices"
+            tasktitle = "Ping Devices"
             'File
             Dim hwaitms As Integer
             Dim twaitms As Integer
@@ -756,7 +756,7 @@ Partial Public Class Form1
                 Next
             End If
         ElseIf myname = "3" Then
-            sex = "Ping View file"
+            tasktitle = "Ping View file"
             'view file
             Dim twaitms As Integer
             Dim hwaitms As Integer
@@ -776,7 +776,7 @@ Partial Public Class Form1
 
         ElseIf myname = "4" Then
 
-            sex = "Resolve Addresses"
+            tasktitle = "Resolve Addresses"
             Dim twaitms As Integer
             Dim hwaitms As Integer
             twaitms = Val(SearchStuff1.OtherParameters(3))
