@@ -438,7 +438,7 @@ Module permModule
         Dim Dacldef As Integer
         Dim DaclPtr As Integer
         Dim AceReturn As Integer
-        Dim angestept As Integer
+        Dim aceaddr As Integer
         Dim whatfor As String
 #Disable Warning BC42105, BC42106
         Dim AceType As ACE_HEADER
@@ -450,7 +450,7 @@ Module permModule
         Dim slen As Integer
         Dim domaenenname As String
         Dim lngAdrOfSid As IntPtr
-        Dim Snem As Integer
+        Dim namelen As Integer
         Dim accdom As String
 
         Dim mast As String
@@ -579,24 +579,24 @@ Module permModule
 
                     Dim zpntr As New System.IntPtr(AceReturn)
                     AceType = CType(Marshal.PtrToStructure(zpntr, GetType(ACE_HEADER)), ACE_HEADER)
-                    angestept = AceReturn
+                    aceaddr = AceReturn
 
                     ' ACE_HEADER is 4 bytes, so the mask is 4 bytes past the ACE start and the SID
                     ' 8 bytes past it. For an ACE at &H1000, the mask is at &H1004 and the SID at
                     ' &H1008.
-                    angestept = angestept + Len(AceType)
+                    aceaddr = aceaddr + Len(AceType)
 
                     ' CopyMemory4 takes its destination ByRef, so the 4-byte access mask is copied
                     ' straight into AceMaskl.
-                    CopyMemory4(AceMaskl, angestept, Len(AceMaskl))
+                    CopyMemory4(AceMaskl, aceaddr, Len(AceMaskl))
                     whatfor = ""
 
-                    angestept = angestept + Len(angestept)
+                    aceaddr = aceaddr + Len(aceaddr)
                     ' The SID length is read from the ACE itself. The SID is copied into its own
                     ' buffer, which is freed right after the second lookup.
-                    slen = GetLengthSidt(angestept)
+                    slen = GetLengthSidt(aceaddr)
                     lngAdrOfSid = Marshal.AllocHGlobal(slen)
-                    CopyMemory(lngAdrOfSid.ToInt32, angestept, slen)
+                    CopyMemory(lngAdrOfSid.ToInt32, aceaddr, slen)
 
                     ' Types 0 to 3 match ACCESS_ALLOWED, ACCESS_DENIED, SYSTEM_AUDIT and
                     ' SYSTEM_ALARM, and alarm entries are worded like audits. Any other type
@@ -619,17 +619,17 @@ Module permModule
 
                     accdom = Space(255)
                     mast = Space(255)
-                    Snem = 0
+                    namelen = 0
                     slen = 0
                     domaenenname = Servername
                     Dim lepeUse As sid_name_use = 0
                     ' Both sizes start at 0, so the first call only reports the needed lengths.
                     ' The buffers are then resized to those lengths plus one for the terminator,
                     ' and the call is repeated. The name lands in accdom and the domain in mast.
-                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, Snem, mast, slen, lepeUse)
-                    accdom = Space(Snem + 1)
+                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, namelen, mast, slen, lepeUse)
+                    accdom = Space(namelen + 1)
                     mast = Space(slen + 1)
-                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, Snem, mast, slen, lepeUse)
+                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, namelen, mast, slen, lepeUse)
                     Marshal.FreeHGlobal(lngAdrOfSid)
                     strExtError = Trim(accdom)
                     i = InStr(strExtError, ControlChars.NullChar)
@@ -720,7 +720,7 @@ Module permModule
         Dim Dacldef As Integer
         Dim DaclPtr As Integer
         Dim AceReturn As Integer
-        Dim angestept As Integer
+        Dim aceaddr As Integer
         Dim whatfor As String
 #Disable Warning BC42105, BC42106
         Dim AceType As ACE_HEADER
@@ -732,7 +732,7 @@ Module permModule
         Dim slen As Integer
         Dim domaenenname As String
         Dim lngAdrOfSid As IntPtr
-        Dim Snem As Integer
+        Dim namelen As Integer
         Dim accdom As String
 
         Dim mast As String
@@ -855,17 +855,17 @@ Module permModule
 
                     Dim zpntr As New System.IntPtr(AceReturn)
                     AceType = CType(Marshal.PtrToStructure(zpntr, GetType(ACE_HEADER)), ACE_HEADER)
-                    angestept = AceReturn
+                    aceaddr = AceReturn
 
-                    angestept = angestept + Len(AceType)
+                    aceaddr = aceaddr + Len(AceType)
 
-                    CopyMemory4(AceMaskl, angestept, Len(AceMaskl))
+                    CopyMemory4(AceMaskl, aceaddr, Len(AceMaskl))
                     whatfor = ""
 
-                    angestept = angestept + Len(angestept)
-                    slen = GetLengthSidt(angestept)
+                    aceaddr = aceaddr + Len(aceaddr)
+                    slen = GetLengthSidt(aceaddr)
                     lngAdrOfSid = Marshal.AllocHGlobal(slen)
-                    CopyMemory(lngAdrOfSid.ToInt32, angestept, slen)
+                    CopyMemory(lngAdrOfSid.ToInt32, aceaddr, slen)
 
                     If AceType.AceType = 0 Then
                         rights = " granted to"
@@ -885,14 +885,14 @@ Module permModule
 
                     accdom = Space(255)
                     mast = Space(255)
-                    Snem = 0
+                    namelen = 0
                     slen = 0
                     domaenenname = Servername
                     Dim lepeUse As sid_name_use = 0
-                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, Snem, mast, slen, lepeUse)
-                    accdom = Space(Snem + 1)
+                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, namelen, mast, slen, lepeUse)
+                    accdom = Space(namelen + 1)
                     mast = Space(slen + 1)
-                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, Snem, mast, slen, lepeUse)
+                    rc = LookupAccountSidP(domaenenname, lngAdrOfSid.ToInt32, accdom, namelen, mast, slen, lepeUse)
                     Marshal.FreeHGlobal(lngAdrOfSid)
                     strExtError = Trim(accdom)
                     i = InStr(strExtError, ControlChars.NullChar)
