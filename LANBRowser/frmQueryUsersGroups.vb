@@ -921,25 +921,25 @@ Public Class frmQueryUsersGroups
         Dim favef As New frmAddFavs
         favef.DefaultContainer = GLobals.DetailedQuery
         If favef.ShowDialog(Me) <> DialogResult.OK Then Exit Sub
-        Dim bgge As String = LANBmain.SaveFaveName
-        If bgge Is Nothing Then
+        Dim SaveName As String = LANBmain.SaveFaveName
+        If SaveName Is Nothing Then
             Exit Sub
         End If
-        If bgge.Length = 0 Then
+        If SaveName.Length = 0 Then
             Exit Sub
         End If
         Dim facemotor As Integer
         faveDir = String.Empty
-        FaveName = bgge.Split("\")
+        FaveName = SaveName.Split("\")
         ' The chosen path must contain "\Favorites" in any case, or nothing is saved.
-        facemotor = InStr(bgge.ToUpper, "\FAVORITES")
+        facemotor = InStr(SaveName.ToUpper, "\FAVORITES")
         If facemotor = 0 Then
             MsgBox("Error saving favorites.  Invalid path!")
             Exit Sub
         End If
 
 
-        faveDir = bgge
+        faveDir = SaveName
         ' Index arithmetic: "\Favorites" is 10 characters, so facemotor + 11 starts just after its
         ' trailing backslash. Example: "C:\App\Favorites\Disk\MyFav" gives "Disk\MyFav". That
         ' differs from the last segment "MyFav", so the folder becomes "Disk".
@@ -952,7 +952,7 @@ Public Class frmQueryUsersGroups
             faveDir = GLobals.DefDir & "Favorites"
 
         End If
-        bgge = FaveName(FaveName.Length - 1)
+        SaveName = FaveName(FaveName.Length - 1)
 
         ReDim sc(ListView2.Items.Count - 1)
 
@@ -965,155 +965,155 @@ Public Class frmQueryUsersGroups
         Select Case strg
             Case "SERVICES"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
 
             Case "EVENTLOG"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "GROUPS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Case "CONNECTIONS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "DISK INFORMATION"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
 
             Case "SHARES"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "HARDWARE"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "NETINFO"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "OPEN FILES"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "PRIVILEGES"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "INSTALLED PROGRAMS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "SCHEDULED JOBS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "PROCESSES"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Case "REMOTETIME"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Case "SEARCH FOR HOTFIX"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Case "DISPLAY HOTFIX"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Case "SHUTDOWN/RESTART"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
 
             Case "DOMAIN USERS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                            bgge, noItems, faveDir) = False Then
+                            SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             ' This case passes the literal "LOCAL USERS" rather than GLobals.DetailedQuery.
             Case "LOCAL USERS"
                 If faver.SaveFavorites("LOCAL USERS", sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
             Case "DOMAINGROUPS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                      bgge, noItems, faveDir) = False Then
+                      SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
 
             Case "LOCALGROUPS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                      bgge, noItems, faveDir) = False Then
+                      SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
 
 
             Case "LOGGEDONLOCALLY"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                          bgge, noItems, faveDir) = False Then
+                          SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "NTFSPERMS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                      bgge, noItems, faveDir) = False Then
+                      SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "FILEPROPS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                      bgge, noItems, faveDir) = False Then
+                      SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "FILECONTENTS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                      bgge, noItems, faveDir) = False Then
+                      SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "DOMAINCOMPUTERS"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                      bgge, noItems, faveDir) = False Then
+                      SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
             Case "FILECOMPARE"
                 If faver.SaveFavorites(GLobals.DetailedQuery, sc, params, _
-                       bgge, noItems, faveDir) = False Then
+                       SaveName, noItems, faveDir) = False Then
                     MsgBox("Save Favorites Failed")
                 End If
         End Select
