@@ -203,15 +203,15 @@ Public Class NBUsers
         Dim u As Object = GetObject("WinNT://" & zdev)
         Dim p As ActiveDs.IADsUser
         Dim qqq(4) As String
-        Dim ganno As Integer
+        Dim usercount As Integer
 
-        ganno = 0
+        usercount = 0
 
         For Each o As ActiveDs.IADs In CType(u, System.Collections.IEnumerable)
 
             If o.Class = "User" Then
                 p = CType(o, ActiveDs.IADsUser)
-                ganno = ganno + 1
+                usercount = usercount + 1
                 qqq(1) = p.Name
                 qqq(2) = p.Description
                 qqq(3) = p.FullName
@@ -224,7 +224,7 @@ Public Class NBUsers
 
         Next
 
-        Return (ganno)
+        Return (usercount)
 
     End Function
 
