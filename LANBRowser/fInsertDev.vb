@@ -158,9 +158,9 @@ Public Class fInsertDev
     Private Function GetDevVer(ByVal DEVName As String) As String
         ' Any failure, including an unreachable host or a missing property, returns "N/A".
         Try
-            Dim palance
-            palance = GetObject("WinNT://" & DEVName & ",computer")
-            Dim entry As New DirectoryServices.DirectoryEntry(palance)
+            Dim devobj
+            devobj = GetObject("WinNT://" & DEVName & ",computer")
+            Dim entry As New DirectoryServices.DirectoryEntry(devobj)
             Dim DE As DirectoryServices.PropertyCollection = entry.Properties
 
             Dim bigcrap As String
@@ -194,9 +194,9 @@ Public Class fInsertDev
     End Function
     Private Function GDevVersion(ByVal DEVName As String) As String
         Try
-            Dim palance
-            palance = GetObject("WinNT://" & DEVName & ",computer")
-            Dim entry As New DirectoryServices.DirectoryEntry(palance)
+            Dim devobj
+            devobj = GetObject("WinNT://" & DEVName & ",computer")
+            Dim entry As New DirectoryServices.DirectoryEntry(devobj)
             Dim DE As DirectoryServices.PropertyCollection = entry.Properties
 
             Dim bigcrap As String
