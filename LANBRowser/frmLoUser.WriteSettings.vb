@@ -455,8 +455,8 @@ Partial Public Class frmLoUser
                     tmpmins = (Val(workArray(tmpcount)) * 60000)
             End Select
         Next tmpcount
-        Dim rabbit As Long = tmpdays + tmphours + tmpmins
-        GetDateToInt = rabbit.ToString
+        Dim totalms As Long = tmpdays + tmphours + tmpmins
+        GetDateToInt = totalms.ToString
     End Function
 
     ''' <summary>
