@@ -28,7 +28,7 @@ Public Class W32SearchReg
         'Open the Registries
         Dim allchildren() As String
         ' Index into allchildren of the next queued key to visit.
-        Dim robot As Integer = 0
+        Dim nextchild As Integer = 0
 
         'Handle all children of the starting key
         Dim Currentpath As String = Startingpath
@@ -170,15 +170,15 @@ Public Class W32SearchReg
 
             ' With nothing queued the walk ends after the starting key.
             If allchildren Is Nothing Then Exit Do
-            ' The queue keeps growing while it is consumed. The walk ends once robot passes its
+            ' The queue keeps growing while it is consumed. The walk ends once nextchild passes its
             ' last entry.
-            If searchchildren And robot < allchildren.Length Then
-                Currentpath = allchildren(robot)
+            If searchchildren And nextchild < allchildren.Length Then
+                Currentpath = allchildren(nextchild)
             Else
                 Exit Do
             End If
-            robot += 1
-        Loop While robot <= allchildren.Length
+            nextchild += 1
+        Loop While nextchild <= allchildren.Length
         ' Sent after the walk whether or not errors were reported.
         RaiseEvent WHereAmI("Done")
     End Function
