@@ -760,21 +760,21 @@ Public Class frmdomuprops : Inherits System.Windows.Forms.Form
     End Sub
     Private Sub GetGlobalSelectionsDev(ByVal TheRoutine As String)
         Dim i As Integer
-        Dim Tseel As GlInUse
+        Dim GlInUseForm As GlInUse
         SelectionsDone = False
 
         ' GlobalInUse guards GlobalCollection and SearchStuff. This waits, pumping messages, until
         ' the holder clears the flag, and shows GlInUse meanwhile.
         If GlobalInUse Then
-            Tseel = New GlInUse
-            Tseel.Show()
+            GlInUseForm = New GlInUse
+            GlInUseForm.Show()
         End If
         While GlobalInUse
             Application.DoEvents()
         End While
         Try
-            ' Tseel is Nothing when no wait was needed; the resulting exception is absorbed here.
-            If Tseel.Visible Then Tseel.Close()
+            ' GlInUseForm is Nothing when no wait was needed; the resulting exception is absorbed here.
+            If GlInUseForm.Visible Then GlInUseForm.Close()
         Catch ex As Exception
 
         End Try
