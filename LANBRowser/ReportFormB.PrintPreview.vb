@@ -448,9 +448,9 @@ Partial Public Class ReportFormB
             Dim MaxPrintChars As Integer = CInt(pdoc.PrinterSettings.DefaultPageSettings.Bounds.Right / 10)
 
             Dim pagecount As Integer = 1
-            Dim ZorkTemp As String = GLobals.GetTempFileName()
+            Dim pagedfile As String = GLobals.GetTempFileName()
             Dim rdr As New System.IO.StreamReader(tmp)
-            Dim wtr As New System.IO.StreamWriter(ZorkTemp)
+            Dim wtr As New System.IO.StreamWriter(pagedfile)
 
             Dim linec As Integer = 0
             ' buffercount is reset whenever linec reaches MaxPrintLines, so buffer indices stay
@@ -593,7 +593,7 @@ Partial Public Class ReportFormB
                 File.Delete(tmp)
             Catch
             End Try
-            Return ZorkTemp
+            Return pagedfile
         Catch ex As Exception
             MsgBox("Error spooling print job.  Try saving the out put first")
             ' An empty string tells every caller to abandon the preview.
