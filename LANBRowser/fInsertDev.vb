@@ -163,31 +163,31 @@ Public Class fInsertDev
             Dim entry As New DirectoryServices.DirectoryEntry(devobj)
             Dim DE As DirectoryServices.PropertyCollection = entry.Properties
 
-            Dim bigcrap As String
-            bigcrap = DE("operatingsystem").Value
-            Return bigcrap
+            Dim osname As String
+            osname = DE("operatingsystem").Value
+            Return osname
         Catch ex As Exception
             Return "N/A"
         End Try
     End Function
     Private Function GDevDomain(ByVal DEVName As String) As String
         Try
-            Dim palace
-            Dim asylum, domvar As String
-            palace = GetObject("WinNT://" & DEVName & ",computer")
-            For Each asylum In palace.properties
-                domvar = asylum
+            Dim devobj
+            Dim prop, lastprop As String
+            devobj = GetObject("WinNT://" & DEVName & ",computer")
+            For Each prop In devobj.properties
+                lastprop = prop
             Next
-            Dim entry As New DirectoryServices.DirectoryEntry(palace)
+            Dim entry As New DirectoryServices.DirectoryEntry(devobj)
             Dim DE As DirectoryServices.PropertyCollection = entry.Properties
-            Dim bigbird, zpop, bird As String
-            For Each bird In DE.PropertyNames
-                zpop = DE(bird).Value
-                bigbird = zpop
+            Dim lastvalue, propvalue, propname As String
+            For Each propname In DE.PropertyNames
+                propvalue = DE(propname).Value
+                lastvalue = propvalue
             Next
-            Dim bigcrap As String
-            bigcrap = DE("operatingsystem").Value
-            Return bigcrap
+            Dim osname As String
+            osname = DE("operatingsystem").Value
+            Return osname
         Catch ex As Exception
             Return "N/A"
         End Try
@@ -199,9 +199,9 @@ Public Class fInsertDev
             Dim entry As New DirectoryServices.DirectoryEntry(devobj)
             Dim DE As DirectoryServices.PropertyCollection = entry.Properties
 
-            Dim bigcrap As String
-            bigcrap = DE("operatingsystemversion").Value
-            Return bigcrap
+            Dim osversion As String
+            osversion = DE("operatingsystemversion").Value
+            Return osversion
         Catch ex As Exception
             Return "N/A"
         End Try
