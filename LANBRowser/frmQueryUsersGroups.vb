@@ -928,24 +928,24 @@ Public Class frmQueryUsersGroups
         If SaveName.Length = 0 Then
             Exit Sub
         End If
-        Dim facemotor As Integer
+        Dim favpos As Integer
         faveDir = String.Empty
         FaveName = SaveName.Split("\")
         ' The chosen path must contain "\Favorites" in any case, or nothing is saved.
-        facemotor = InStr(SaveName.ToUpper, "\FAVORITES")
-        If facemotor = 0 Then
+        favpos = InStr(SaveName.ToUpper, "\FAVORITES")
+        If favpos = 0 Then
             MsgBox("Error saving favorites.  Invalid path!")
             Exit Sub
         End If
 
 
         faveDir = SaveName
-        ' Index arithmetic: "\Favorites" is 10 characters, so facemotor + 11 starts just after its
+        ' Index arithmetic: "\Favorites" is 10 characters, so favpos + 11 starts just after its
         ' trailing backslash. Example: "C:\App\Favorites\Disk\MyFav" gives "Disk\MyFav". That
         ' differs from the last segment "MyFav", so the folder becomes "Disk".
         ' "C:\App\Favorites\MyFav" gives just "MyFav", so the folder falls back to DefDir &
         ' "Favorites".
-        faveDir = Mid(faveDir, facemotor + 11, faveDir.Length)
+        faveDir = Mid(faveDir, favpos + 11, faveDir.Length)
         If faveDir.ToUpper <> FaveName(FaveName.Length - 1).ToUpper Then
             faveDir = Mid(faveDir, 1, faveDir.Length - (FaveName(FaveName.Length - 1).Length + 1))
         Else
