@@ -295,7 +295,6 @@ Public Class CNetEnum
             Dim pindex As Integer
             Dim tmpservtype As Integer
             Dim hg As Short
-            Dim kaka As Short
             Dim ptr As IntPtr
             If LocalBrowsing = False Then
                 sdevicen = GetDC(sdevicename)
@@ -325,7 +324,6 @@ Public Class CNetEnum
                 End If
                 lidium = lpSvInfo
                 hg = 0
-                kaka = 0
                 ' And binds tighter than Or, so NO_ERROR enters the block even when entriesread is
                 ' 0. The For loop then runs no iterations.
                 If r = NO_ERROR Or r = ERROR_MORE_DATA And entriesread > 0 Then
@@ -390,7 +388,6 @@ Public Class CNetEnum
                         If MCShowWorkstations Then If hdev.Workstation And Not hdev.windows And Not hdev.PrimaryDC And Not hdev.BackupDC Then is_wanted = 1
                         If MCshowServers Then If hdev.server And Not hdev.windows Then is_wanted = 1
                         If MCshowWindows AndAlso hdev.windows Then is_wanted = 1
-                        kaka = 17
                         If hdev.PrimaryDC Then
                             hdev.server_ndc = False
                             hdev.Workstation = False
@@ -495,7 +492,6 @@ Public Class CNetEnum
             MCshowWindows = True
             prefmaxlen = -1
             psvinfo = NetServerGetInfo(Devname, 101, pbuf)
-            Dim kaka As Short
             If psvinfo = 0 Then
                 Dim ptr As IntPtr = New IntPtr(pbuf)
                 psrvinfo = CType(Marshal.PtrToStructure(ptr, GetType(SERVER_info_101)), SERVER_info_101)
@@ -553,7 +549,6 @@ Public Class CNetEnum
                 If psrvinfo.Type And SV_Type_domain_master Then Hdevs.domain_master = True
                 If MCShowWorkstations Then If Hdevs.Workstation And Not Hdevs.windows And Not Hdevs.PrimaryDC And Not Hdevs.BackupDC Then Hdevs.Workstation = True
                 If MCshowServers Then If Hdevs.server And Not Hdevs.windows Then Hdevs.server = True
-                kaka = 17
                 If Hdevs.PrimaryDC Then
                     Hdevs.server_ndc = False
                     Hdevs.Workstation = False
@@ -1210,9 +1205,7 @@ Public Class CNetEnum
         Dim wsadata As wsadata_type
         Dim wsret As Integer
         Dim wsapistr As String
-        Dim unagus As String
         Dim IPaddrstr As String
-        Dim kaka As Integer
         Dim tmppart As String = ""
         Dim partlen As Integer
         Dim is_wanted As Boolean
@@ -1343,7 +1336,6 @@ Public Class CNetEnum
                     ' accesstoavoid True means the machine is appended to CDevices. It is reset
                     ' for every record so one machine's result never carries over.
                     accesstoavoid = False
-                    kaka = 17
                     ' This first filter test reads the raw type bits, before the overrides below
                     ' clear Workstation or server. Moving it after them would change which
                     ' machines are kept.
