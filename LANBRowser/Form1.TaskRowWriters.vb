@@ -734,7 +734,6 @@ Partial Public Class Form1
 
             Next
         ElseIf myname = "2" Then   'devices
-            tasktitle = "Ping Devices"
             'File
             Dim hwaitms As Integer
             Dim twaitms As Integer
@@ -756,7 +755,6 @@ Partial Public Class Form1
                 Next
             End If
         ElseIf myname = "3" Then
-            tasktitle = "Ping View file"
             'view file
             Dim twaitms As Integer
             Dim hwaitms As Integer
@@ -776,7 +774,6 @@ Partial Public Class Form1
 
         ElseIf myname = "4" Then
 
-            tasktitle = "Resolve Addresses"
             Dim twaitms As Integer
             Dim hwaitms As Integer
             twaitms = Val(SearchStuff1.OtherParameters(3))
