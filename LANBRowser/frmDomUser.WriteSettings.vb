@@ -556,9 +556,9 @@ Partial Public Class frmDomUser
         ' already belongs to. The value is a relative ID, not a DN.
         If currentGroupRid <> saveGroupRid Then
             Try
-                Dim goopmouse As New System.DirectoryServices.DirectoryEntry("LDAP://" & TheUserName)
-                goopmouse.Properties("primaryGroupID").Value = currentGroupRid
-                goopmouse.CommitChanges()
+                Dim userentry As New System.DirectoryServices.DirectoryEntry("LDAP://" & TheUserName)
+                userentry.Properties("primaryGroupID").Value = currentGroupRid
+                userentry.CommitChanges()
                 saveGroupRid = currentGroupRid
             Catch excp As Exception
                 MsgBox("Error setting primary Group." & excp.Message)
