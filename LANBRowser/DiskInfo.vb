@@ -50,11 +50,11 @@ Class DiskInfo
     Private Declare Sub NetAPIBufferFree Lib "NetAPI32.dll" Alias "NetApiBufferFree" (ByVal Ptr As Integer)
 #End Region
     ''' <summary>
-    ''' Used percentage is 100 - 100*Rt/RB, so Rt 20 and RB 80 give 75. Returns 0 when Rt is 0,
-    ''' which includes the zeroed state after a failed read.
+    ''' Used percentage is 100 - 100*Rt/RB, so Rt 20 and RB 80 give 75. Returns 0 when RB is 0,
+    ''' the zeroed state after a failed read.
     ''' </summary>
     Public Function GetpercentUsed() As Integer
-        If Rt = 0 Then
+        If RB = 0 Then
             Return 0
         End If
         Return Convert.ToInt32(100 - CDec(100.0 * (Rt / RB)))

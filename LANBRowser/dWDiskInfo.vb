@@ -101,8 +101,8 @@ Friend Class dWDiskInfo
     Public Function GetpercentUsed() As Integer
         Dim Rat As Decimal
 
-        ' A failed read zeroes Rt, so this guard also keeps the division away from RB=0.
-        If Rt = 0 Then
+        ' A failed read zeroes RB, and this guard keeps the division away from it.
+        If RB = 0 Then
             GetpercentUsed = 0
             Exit Function
         End If
