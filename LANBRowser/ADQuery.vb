@@ -181,11 +181,12 @@ Public Class ADQueryClass
                                 End If
                             Next
                         End If
-                    Case VariantType.Object
+                    ' An attribute with several values comes as an array of objects.
+                    Case VariantType.Object, VariantType.Array Or VariantType.Object
                         If IsArray(Falls(i)) Then
                             For Each val As Object In Falls(i)
                                 Dim tStr As String = CType(val, String)
-                                If Pp.Length > 0 Then
+                                If Len(Pp) > 0 Then
                                     Pp = Pp & " " & tStr
                                 Else
                                     Pp = tStr
