@@ -79,6 +79,9 @@ Public Class ADQueryClass
                     Return
                 End If
 
+                ' Each attribute starts with no value, so one that no case fills shows "-" and
+                ' not the previous attribute's value.
+                Pp = Nothing
                 Select Case VarType(TmpClSElm)
                     Case VariantType.UserDefinedType
                         Dim ssVal As String = String.Empty
