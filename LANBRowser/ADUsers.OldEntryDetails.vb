@@ -34,7 +34,7 @@ Partial Public Class ADUsers
     End Function
     ''' <summary>
     ''' Reads one user entry at path s into a fixed array of display strings, each field in its own
-    ''' Try so one missing attribute blanks only its own slot.
+    ''' Try so one missing attribute blanks only its own slot, and raises them as UserDetailWinNTbS.
     ''' </summary>
     Private Sub GetUserDetails2O(ByVal s As String, ByVal TheDevOrDomain As String, ByVal thenumber As Integer)
         Dim thereturn As String
@@ -342,6 +342,12 @@ Partial Public Class ADUsers
                 GLobals.ZAddtolog("Error during user account enumeration. " & ex.Message)
             End Try
             Try
+                RaiseEvent UserDetailWinNTbS(objProps(0), objProps(1), objProps(2), objProps(3), objProps(4), objProps(5), objProps(6), _
+                    objProps(7), objProps(8), objProps(9), objProps(10), objProps(12), objProps(14), objProps(15), _
+                    objProps(16), objProps(17), objProps(19), objProps(21), objProps(23), objProps(24), objProps(28), _
+                    objProps(29), objProps(30), objProps(31), objProps(32), objProps(33), objProps(34), objProps(35), _
+                    objProps(36), objProps(37), objProps(38), objProps(39), objProps(40), objProps(41), objProps(42), _
+                    objProps(43), objProps(44), thenumber)
                 Count = Count + 1
                 ' Progress is written only when Count has every bit of TaskAndValue set. With a
                 ' mask of 3 that happens at counts 3, 7, 11 and so on.
