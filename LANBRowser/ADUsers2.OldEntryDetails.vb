@@ -3,8 +3,9 @@ Imports Microsoft.VisualBasic.Strings
 Partial Public Class ADUsers2
     Private Shared MaxAge As Long
     ''' <summary>
-    ''' Reads one account at path s and fills the detail slots. Each attribute failure is contained
-    ''' in its own block, so one unreadable attribute does not stop the others.
+    ''' Reads one account at path s, fills the detail slots and raises them as UserDetailWinNTbS.
+    ''' Each attribute failure is contained in its own block, so one unreadable attribute does not
+    ''' stop the others.
     ''' </summary>
     Private Sub GetUserDetails2O(ByVal s As String, ByVal TheDevOrDomain As String, ByVal thenumber As Integer)
         Dim Count As Integer = 0
@@ -310,6 +311,10 @@ Partial Public Class ADUsers2
             End Try
 
             Try
+                RaiseEvent UserDetailWinNTbS(ss(0), ss(1), ss(2), ss(3), ss(4), ss(5), ss(6), ss(7), ss(8), ss(9), ss(10), ss(12), ss(14),
+                                             ss(15), ss(16), ss(17), ss(19), ss(21), ss(23), ss(24), ss(28), ss(29), ss(30), ss(31), ss(32),
+                                             ss(33), ss(34), ss(35), ss(36), ss(37), ss(38), ss(39), ss(40), ss(41), ss(42), ss(43), ss(44),
+                                             thenumber)
                 Count = Count + 1
                 If (Count And TaskAndValue) = TaskAndValue Then
                     AddTaskinfo(thenumber, "Processing:" & ss(0) & "(" & Count.ToString & ")")
