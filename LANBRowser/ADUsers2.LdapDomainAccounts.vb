@@ -341,7 +341,7 @@ Partial Public Class ADUsers2
                         ' memberOf does not list the primary group. When memberOf can't be read,
                         ' or NewGroupsS throws, IsMember is False and the primary group is looked
                         ' up below.
-                        TheInfo(44) = mydomain.Properties("memberOf").Value
+                        Dim memberOfValue As Object = mydomain.Properties("memberOf").Value
                         IsMember = True
                         TheInfo(44) = NewGroupsS(TheInfo(0), TheDevOrDomain)
                     Catch ex As Exception

@@ -286,7 +286,7 @@ Partial Public Class ADUsers2
             Try
                 ' memberOf is read only as a probe. If the read or NewGroupsS throws, ok stays
                 ' False and the primary group found by RID is used instead.
-                ss(44) = Ds1.Properties("memberOf").Value
+                Dim memberOfValue As Object = Ds1.Properties("memberOf").Value
                 ok = True
                 ss(44) = NewGroupsS(ss(0), TheDevOrDomain)
             Catch ex As Exception
