@@ -6,12 +6,14 @@ Module LoUserMod
     Friend LoUserForm As frmLoUser
     Public loShowTermServTabs As Boolean
     ''' <summary>
-    ''' Structures use sequential layout by default, so this field order fixes the unmanaged layout
-    ''' that Marshal.SizeOf and PtrToStructure use; reordering the fields changes what is read.
+    ''' RAS_USER_0 of mprapi.h: privilege flags and the callback number (WCHAR[129]), as RAS_USER_1
+    ''' without its second flags byte. The field order fixes the unmanaged layout that
+    ''' Marshal.SizeOf and PtrToStructure use; reordering the fields changes what is read.
     ''' </summary>
+    <StructLayout(LayoutKind.Sequential, CharSet:=CharSet.Unicode)> _
     Public Structure RAS_USER_0
         Dim bfPrivilege As Byte
-        Dim szphonenumber As String
+        <MarshalAs(UnmanagedType.ByValTStr, SizeConst:=129)> Dim szphonenumber As String
     End Structure
     ''' <summary>
     ''' Each flag is a distinct power of two, so they can be combined in bfPrivilege.
@@ -151,7 +153,8 @@ Module LoUserMod
         Dim pras_asset As IntPtr 'pointer desc for hglobal memory alloc
         Dim zsvr As String
         Dim zuser As String
-        Dim zdlevel As Integer = 2 'phone number
+        ' Level 0 makes the API read the RAS_USER_0 layout.
+        Dim zdlevel As Integer = 0
 
         zuser = zusr
 
@@ -175,6 +178,12 @@ Module LoUserMod
         End If
         'GET PRIVILEGE
         pras_asset = Marshal.AllocHGlobal(Marshal.SizeOf(gstruct))
+        zc = MprAdminUserGetInfo(zphone, zuser, zdlevel, pras_asset)
+        If zc <> 0 Then
+            Marshal.FreeHGlobal(pras_asset)
+            MsgBox("Error " & zc & " getting dial-in permissions")
+            Return gstruct
+        End If
         gstruct = Marshal.PtrToStructure(pras_asset, GetType(RAS_USER_0))
         Marshal.FreeHGlobal(pras_asset)
         zbio = ""
