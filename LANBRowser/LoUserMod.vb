@@ -168,8 +168,9 @@ Module LoUserMod
                 Return gstruct
             End If
             ' first param will be a domain name
-            zc = MprAdminGetPDCServer(zsvr, Nothing, zphone)
-            If zc > 0 Then zphone = Mid(zphone, 1, zc)
+            zphone = Space(PDC_NAME_BUFLEN)
+            zc = MprAdminGetPDCServer(zdom, Nothing, zphone)
+            If zc = 0 Then zphone = Mid(zphone, 1, InStr(zphone & vbNullChar, vbNullChar) - 1)
         Else
             ' Removes the leading "\\", so "\\SRV1" becomes "SRV1".
             zphone = Mid(zdom, 3, Len(zdom))
