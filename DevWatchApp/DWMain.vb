@@ -165,7 +165,7 @@ Module DWMain
             End If
 
             MailStuff._mUserName = regkey.GetValue("mUserName")
-            MailStuff._mPassword = regkey.GetValue("mPassword")
+            MailStuff._mPassword = unscramblepw(regkey.GetValue("mPassword", ""))
             regkey.Close()
 
         Catch ex As Exception
@@ -190,7 +190,7 @@ Module DWMain
             End If
 
             regkey.SetValue("mUserName", MailStuff._mUserName)
-            regkey.SetValue("mPassword", MailStuff._mPassword)
+            regkey.SetValue("mPassword", scramblepw(MailStuff._mPassword))
             regkey.Close()
         Catch ex As Exception
             Zaddtolog("Error saving mail settings: " & ex.Message)

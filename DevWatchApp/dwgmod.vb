@@ -122,7 +122,7 @@ Module DWGMod
         Dim i As Integer
         Dim v As Byte
         Dim x As String = s
-        Dim tmp As String
+        Dim tmp As String = String.Empty
         Try
             For i = 1 To x.Length
                 v = Asc(Mid(x, i, 1)) Xor 18

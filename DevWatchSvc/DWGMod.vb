@@ -170,7 +170,8 @@ Module DWGMod
                 MailStuff._mReqAuth = False
             End If
             MailStuff._mUserName = regkey.GetValue("mUserName")
-            MailStuff._mPassword = regkey.GetValue("mPassword")
+            ' Stored scrambled, as the app's options save it; a missing value reads as "".
+            MailStuff._mPassword = unscramblepw(regkey.GetValue("mPassword", ""))
             regkey.Close()
         Catch exp As Exception
 

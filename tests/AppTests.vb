@@ -497,6 +497,24 @@ Public Class AppTests
     End Sub
 
     <Fact>
+    Public Sub Options_MailPassword_IsNotSavedAsItIsTyped_AndIsReadBack()
+        Dim f As Form1 = OpenConsole(NewDir())
+        Dim o As New frmSettings
+        Try
+            o.Show()
+            o.tbMailPwd.Text = "Secret9m"
+            o.bnOK.PerformClick()
+            Assert.NotEqual("Secret9m", Microsoft.Win32.Registry.GetValue("HKEY_LOCAL_MACHINE\" & DWMain.RegPath, "mPassword", Nothing))
+            DWGMod.MailStuff._mPassword = Nothing
+            GetType(Form1).Assembly.GetType("DevWatchApp.DWMain").GetMethod("GetMailRegSettings", BindingFlags.NonPublic Or BindingFlags.Static).Invoke(Nothing, Nothing)
+            Assert.Equal("Secret9m", DWGMod.MailStuff._mPassword)
+        Finally
+            o.Close()
+            CloseConsole(f)
+        End Try
+    End Sub
+
+    <Fact>
     Public Sub Remove_AfterSortingTheList_RemovesTheEntryOfTheSelectedRow()
         Dim f As Form1 = OpenConsole(NewDir(), Entry("host1", "PING", "30"), Entry("host2", "PING", "20"), Entry("host3", "PING", "10"))
         Try
