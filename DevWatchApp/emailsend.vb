@@ -21,6 +21,13 @@ Public Class EmailSend
                 End If
                 .Subject = emailsubj
                 .Body = emailbody
+                ' A server that requires authentication gets the account of the mail settings
+                ' (smtpauthenticate 1 is basic authentication).
+                If MailStuff._mReqAuth Then
+                    .Fields("http://schemas.microsoft.com/cdo/configuration/smtpauthenticate") = 1
+                    .Fields("http://schemas.microsoft.com/cdo/configuration/sendusername") = MailStuff._mUserName
+                    .Fields("http://schemas.microsoft.com/cdo/configuration/sendpassword") = MailStuff._mPassword
+                End If
             End With
 
             ' parameter is 0=text/1=html 

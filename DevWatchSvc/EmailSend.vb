@@ -26,6 +26,13 @@ Public Class EmailSend
 
                 .Subject = emailsubj
                 .Body = emailbody
+                ' A server that requires authentication gets the account of the mail settings
+                ' (smtpauthenticate 1 is basic authentication).
+                If MailStuff._mReqAuth Then
+                    .Fields("http://schemas.microsoft.com/cdo/configuration/smtpauthenticate") = 1
+                    .Fields("http://schemas.microsoft.com/cdo/configuration/sendusername") = MailStuff._mUserName
+                    .Fields("http://schemas.microsoft.com/cdo/configuration/sendpassword") = MailStuff._mPassword
+                End If
             End With
             mm.BodyFormat = MailFormat.Text
             SmtpMail.SmtpServer = SMTPServer
