@@ -829,6 +829,7 @@ Partial Public Class Form1
             ' The file must be closed before W32Compliance reads it.
             sr.Close()
             GlobalCollection.Clear()
+            GlobalInUse = False
             taskid = AddtoTaskListLocal("Compliance", "Compliance")
 
             CreateRefreshFile(taskid, "COMPLIANCE", DevArray, searchstuff1)

@@ -102,7 +102,8 @@ Partial Public Class Form1
         Loop
         REFIL.Close()
         ' The target list and search filters reach the job only through shared globals, so wait
-        ' until no other job holds them. DoEvents keeps the form responsive meanwhile.
+        ' until no other job holds them. DoEvents keeps the form responsive meanwhile. The started
+        ' job releases GlobalInUse once it has copied them.
         Do Until globalinuse = False
             Application.DoEvents()
         Loop
@@ -112,7 +113,6 @@ Partial Public Class Form1
             globalcollection.Enqueue(thedatacollection(i))
         Next
         SearchStuff = searchparms
-        GlobalInUse = False
         ' The started job registers its own task and writes a fresh refresh file, as
         ' DomainUserInfoPropsThread1 shows, so the old entry and file go first to avoid a
         ' duplicate.
@@ -212,8 +212,10 @@ Partial Public Class Form1
                 Dim tthread As New System.Threading.Thread(AddressOf FilePropThread1)
                 tthread.Start()
             Case "FILECOPY", "COPY FILES", "FILE COPY"
-                ' Copy jobs are not given a thread here. SubmitCopyJob runs on the calling thread.
+                ' Copy jobs are not given a thread here. SubmitCopyJob runs on the calling thread
+                ' and has emptied the queue when it returns.
                 SubmitCopyJob()
+                GlobalInUse = False
             Case "FILECONTENTS", "FILE CONTENTS", "FILECONTENT"
                 Dim tthread As New System.Threading.Thread(AddressOf FileContThread1)
                 tthread.Start()
@@ -258,6 +260,7 @@ Partial Public Class Form1
                 End If
                 tthread.Start()
             Case Else
+                GlobalInUse = False
                 MsgBox("RestartTask: Unable to find " & ttype)
         End Select
     End Sub

@@ -74,15 +74,14 @@ Public Class frmCompliance
 
         Dim ex As Exception
         Try
-            ' Flag held while the shared queue is cleared and refilled; it is released on both the
-            ' success and the failure path.
+            ' Flag held while the shared queue is cleared and refilled; on success DoComply releases
+            ' it once it has copied the queue and SearchStuff, on failure it is released here.
             GlobalInUse = True 'take control so that nobody else can write to it
             GLobalCollection.Clear()
             For i = 0 To Me.ListView1.Items.Count - 1
                 myobject = Me.ListView1.Items(i).Text
                 GLobalCollection.Enqueue(myobject)
             Next
-            GlobalInUse = False
             ' Built only after the queue is complete, so SearchStuff and the queue describe the
             ' same selection.
             SearchStuff = GetSearchparms()

@@ -1,9 +1,9 @@
 ' Tests of LANBRowser's start and its device list, through the main window's own menus: File > Save
 ' and Load, Save selected, Remove, Insert a Device (fInsertDev's AddNewDev event), View > By Subnets,
-' Exclusions, Start Here's discovery from the include list, Run a Command on this machine, and
-' LANBmain.main refusing to start without Defdir and reading back the saved workgroups. Dialogs are
-' answered from Application.Idle, which their own message loops raise; Mono's file dialogs through
-' their fields.
+' Exclusions, Start Here's discovery from the include list, Run a Command on this machine, a task's
+' restart, and LANBmain.main refusing to start without Defdir and reading back the saved workgroups.
+' Dialogs are answered from Application.Idle, which their own message loops raise; Mono's file
+' dialogs through their fields.
 Imports System.Collections.Generic
 Imports System.Linq
 Imports System.Reflection
@@ -415,6 +415,33 @@ Public Class StartTests
         f.Close()
         ' Closing writes the list back, so a device the load dropped would be gone from the file.
         Assert.Contains(String.Join(vbTab, PC2) & vbTab & "No" & vbTab & "YES", File.ReadAllLines(inc))
+    End Sub
+
+    <Fact>
+    Public Sub RestartedTask_AndAJobStartedRightAfter_EachKeepTheirOwnDevice()
+        ' A System Uptime task on PC1 restarts, and Tools > System Uptime on the selected PC2 follows
+        ' at once: each new task's refresh file lists its own device only.
+        Dim f As Form1 = MainWindow()
+        GLobals.Refreshdir = GLobals.DefDir & "tmp"
+        Dim task As Integer = GLobals.AddtoTaskList("System Uptime(PC1 ..", "SYSTEM UPTIME", "NORMAL")
+        File.WriteAllLines(Path.Combine(GLobals.DefDir.TrimEnd("\"c), "tmp", "refresh" & task), {"DEVICE=PC1", "QTYPE=SYSTEM UPTIME"})
+        AddDevices(f, PC2)
+        f.ListView1.Items(0).Selected = True
+        GetType(Form1).GetMethod("RestartTask", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Array.FindIndex(GLobals.Tasks, Function(t) t.taskid = task)})
+        f.sysuptime_tools.PerformClick()
+        ' A task is marked running once its refresh file is written.
+        Dim until As Date = Date.Now.AddSeconds(10)
+        Do Until GLobals.Tasks.Count(Function(t) t.taskStatus = GLobals.TaskStatuses.running Or t.taskStatus = GLobals.TaskStatuses.finished Or t.taskStatus = GLobals.TaskStatuses.Completed) = 2 Or Date.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(50)
+        Loop
+        Dim files As String() = Directory.GetFiles(Path.Combine(GLobals.DefDir.TrimEnd("\"c), "tmp"), "refresh*")
+        Dim devices As String() = files.Select(Function(n) String.Join("|", File.ReadAllLines(n).Where(Function(l) l.StartsWith("DEVICE=")))).OrderBy(Function(d) d).ToArray()
+        f.Close()
+        For Each r As ReportFormB In Application.OpenForms.OfType(Of ReportFormB)().ToList()
+            r.Close()
+        Next
+        Assert.Equal({"DEVICE=PC1", "DEVICE=PC2"}, devices)
     End Sub
 
     <Fact>
