@@ -576,8 +576,8 @@ Partial Public Class ReportFormB
     End Sub
 
     ''' <summary>
-    ''' The entry is passed to ChgTermServStartProgram, the same call that TermServ_StartProgram
-    ''' uses.
+    ''' The entry is passed to ChgTermServStartProgramStartin, which sets each account's start
+    ''' program working directory.
     ''' </summary>
     Private Sub TermServ_StartProgramInitialDirectory(ByVal Sender As System.Object, ByVal e As System.EventArgs)
 
@@ -607,7 +607,7 @@ Partial Public Class ReportFormB
                 UserChanges = New Users_FromFrmMods
                 For Each j In llvs.SelectedIndices
                     ALDAPPath = GetUserLDAPPathfromIndex(j)
-                    MyResult = UserChanges.ChgTermServStartProgram(ALDAPPath, strPath)
+                    MyResult = UserChanges.ChgTermServStartProgramStartin(ALDAPPath, strPath)
                     If MyResult Then
                         llvs.Items(j).ImageIndex = 1
                     Else
@@ -620,7 +620,7 @@ Partial Public Class ReportFormB
                 UserChanges = New Users_FromFrmMods
                 For Each j In llvs.SelectedIndices
                     ALDAPPath = GetUserLDAPPathfromIndex(j)
-                    MyResult = UserChanges.ChgTermServStartProgram(ALDAPPath, strPath)
+                    MyResult = UserChanges.ChgTermServStartProgramStartin(ALDAPPath, strPath)
                     If MyResult Then
                         llvs.Items(j).ImageIndex = 1
                     Else

@@ -223,6 +223,28 @@ Public Class ReportTests
         Assert.Equal({"OPTION FIELD1=Drive", "OPTION FIELD1=Label"}, saved.Where(Function(l) l.StartsWith("OPTION FIELD1=")).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub LocalUsers_InitialProgramWorkingDirectory_ChangesTheWorkingDirectory()
+        ' Actions > Terminal Services > Initial Program working directory, answered "C:\work": the
+        ' response window tells of the user's working directory, not of the start program (here the
+        ' user's path cannot be read, so it tells of that failure).
+        Dim rb As ReportFormB = OpenReport("LOCAL USERS", String.Join(vbTab, {"user1", "\\PC1", "User One", "-", "No"}))
+        rb.ListView1.Items(0).Selected = True
+        Dim drv As New FormsTests.Driver
+        drv.When("Form", Sub(f As Form)
+                             f.Controls.OfType(Of TextBox).First().Text = "C:\work"
+                             Click(f, "OK")
+                         End Sub)
+        Dim ts As MenuItem = rb.Actions_Top.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Terminal Services")
+        ts.MenuItems.Cast(Of MenuItem).First(Function(m) m.Text = "Initial Program working directory").PerformClick()
+        drv.Done()
+        Dim fr As frmResponse = Application.OpenForms.OfType(Of frmResponse).Single()
+        Dim response As String = fr.TextBox1.Text
+        fr.Close()
+        rb.Close()
+        Assert.Contains("TS program initial directory", response)
+    End Sub
+
     ''' <summary>
     ''' A blank line in MyTools.ini: the tools after it are still listed and found, with no error.
     ''' </summary>
