@@ -100,10 +100,10 @@ Partial Public Class Form1
                 p = String.Empty
                 n = String.Empty
                 For j = 0 To SA.Length - 1
-                    ' Every field must contain "=". With j1 = 0, Mid gets a length of -1 and
-                    ' throws, which ends the whole scan in the Catch.
+                    ' A field with no "=" (a blank line included) gives j1 = 0 and an empty key,
+                    ' so it is skipped.
                     j1 = InStr((SA(j)).ToUpper, "=")
-                    sa1 = Mid(SA(j), 1, j1 - 1)
+                    sa1 = Mid(SA(j), 1, Math.Max(j1 - 1, 0))
                     scmp = sa1.ToUpper
                     Select Case scmp
                         Case "DEVICE"
@@ -180,7 +180,7 @@ Partial Public Class Form1
                 n = String.Empty
                 For j = 0 To SA.Length - 1
                     j1 = InStr((SA(j)).ToUpper, "=")
-                    sa1 = Mid(SA(j), 1, j1 - 1)
+                    sa1 = Mid(SA(j), 1, Math.Max(j1 - 1, 0))
                     scmp = sa1.ToUpper
                     Select Case scmp
                         Case "DEVICE"

@@ -445,6 +445,17 @@ Public Class StartTests
     End Sub
 
     <Fact>
+    Public Sub RunAs_FindsTheDevicesLoginAfterABlankLine()
+        ' A blank line in MyLogins.ini: the device's login after it is still found and tried (the
+        ' logon itself needs Windows, so it fails here with ImpersonateUser's error).
+        Dim f As Form1 = MainWindow()
+        File.WriteAllLines(GLobals.DefDir & "MyLogins.ini", {"", String.Join(vbTab, {"DEVICE=PC1", "NAME=u", "DOMAIN=d", "PASS=p"})})
+        Dim shown As List(Of String) = LicTests.Messages(Sub() GetType(Form1).GetMethod("RunAs", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {"PC1"}))
+        f.Close()
+        Assert.Contains("ImpersonateUser", shown.Single())
+    End Sub
+
+    <Fact>
     Public Sub InsertDevice_ExitWithoutSavingLeavesTheIncludeList()
         Dim f As Form1 = MainWindow()
         Dim inc As String = GLobals.DefDir & "Incdev.ini"
