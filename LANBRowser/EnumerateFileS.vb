@@ -195,8 +195,8 @@ Friend Class EnumerateFileS
     End Sub
 
     ''' <summary>
-    ''' A path is excluded when it appears, ignoring case, anywhere inside an exclusion entry, so
-    ''' "docs\old" matches an entry "docs\old\archive".
+    ''' A path is excluded when an exclusion entry appears, ignoring case, anywhere inside it, so
+    ''' "docs\old" matches an entry "docs\old" or "old", but not "docs\old\archive".
     ''' </summary>
     Private Function NotInExclusions(ByVal TheString As String) As Object
         Dim i As Integer
@@ -208,17 +208,16 @@ Friend Class EnumerateFileS
         End If
 
         For i = 0 To Exclusions.GetUpperBound(0)
-            If InStr(Exclusions(i).ToUpper, TheString.ToUpper) > 0 Then
+            If InStr(TheString.ToUpper, Exclusions(i).ToUpper) > 0 Then
                 Return False
             End If
         Next
 
         a = TheString.Split(New Char() {"\"c})
-        ' The last segment is also tested, e.g. "docs\old" is excluded by any entry containing
-        ' "old".
+        ' The last segment is also tested, e.g. "docs\old" is excluded by an entry "old".
         filename = a(a.GetUpperBound(0))
         For i = 0 To Exclusions.GetUpperBound(0)
-            If InStr(Exclusions(i).ToUpper, filename.ToUpper) > 0 Then
+            If InStr(filename.ToUpper, Exclusions(i).ToUpper) > 0 Then
                 Return False
             End If
         Next

@@ -1067,9 +1067,9 @@ Friend Class FileCompare
     End Function
 
     ''' <summary>
-    ''' Returns False when the path, or its last segment, occurs inside any exclusion entry,
-    ''' ignoring case. The test is whether the entry contains the path, not the reverse. With the
-    ''' entry "BACKUP\OLD", the paths "backup\old" and "x\old" are both excluded, and so is "x\ol".
+    ''' Returns False when any exclusion entry occurs inside the path, or its last segment,
+    ''' ignoring case. With the entry "BACKUP\OLD", the paths "backup\old" and "backup\old\x" are
+    ''' excluded, but "backup" and "x\ol" are not.
     ''' </summary>
     Private Function NotInExclusions(ByVal TheString As String)
         If Exclusions Is Nothing Then
@@ -1077,7 +1077,7 @@ Friend Class FileCompare
         Else
             Dim x As Integer
             For x = 0 To Exclusions.GetUpperBound(0)
-                If InStr(Exclusions(x).ToUpper, TheString.ToUpper) > 0 Then
+                If InStr(TheString.ToUpper, Exclusions(x).ToUpper) > 0 Then
                     Return False
                 End If
             Next
@@ -1086,7 +1086,7 @@ Friend Class FileCompare
             Dim newstr As Object
             newstr = testf(testf.GetUpperBound(0))
             For x = 0 To Exclusions.GetUpperBound(0)
-                If InStr(Exclusions(x).ToUpper, newstr.ToUpper()) > 0 Then
+                If InStr(newstr.ToUpper(), Exclusions(x).ToUpper) > 0 Then
                     Return False
                 End If
             Next

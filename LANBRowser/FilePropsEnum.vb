@@ -106,8 +106,8 @@ Friend Class FilePropsEnum
     End Sub
 
     ''' <summary>
-    ''' False when the relative path, or its last folder name, occurs (ignoring case) inside an
-    ''' exclusion line.
+    ''' False when an exclusion line occurs (ignoring case) inside the relative path, or its last
+    ''' folder name.
     ''' </summary>
     Private Function NotInExclusions(ByVal TheString As String) As Boolean
         If Exclusions Is Nothing Then Return True
@@ -115,8 +115,8 @@ Friend Class FilePropsEnum
         Dim lastname As String = x(x.GetUpperBound(0)).ToUpper
         Dim ex As String
         For Each ex In Exclusions
-            If InStr(ex.ToUpper, TheString.ToUpper) > 0 Then Return False
-            If InStr(ex.ToUpper, lastname) > 0 Then Return False
+            If InStr(TheString.ToUpper, ex.ToUpper) > 0 Then Return False
+            If InStr(lastname, ex.ToUpper) > 0 Then Return False
         Next
         Return True
     End Function

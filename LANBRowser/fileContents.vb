@@ -265,9 +265,10 @@ Friend Class FileContents
     End Sub
 
     ''' <summary>
-    ''' Returns False when the whole relative path, or just its last folder name, occurs
-    ''' case-insensitively inside any exclusion line. Exclusion "data\temp\old" therefore excludes
-    ''' both "data\temp" and any folder named "temp". With no exclusions loaded, everything passes.
+    ''' Returns False when any exclusion line occurs case-insensitively inside the whole relative
+    ''' path, or just its last folder name. Exclusion "data\temp" therefore excludes "data\temp"
+    ''' but not "data", and "temp" excludes any folder named "temp". With no exclusions loaded,
+    ''' everything passes.
     ''' </summary>
     Private Function NotInExclusions(ByVal TheString As String) As Object
 
@@ -279,7 +280,7 @@ Friend Class FileContents
 
         For i = 0 To Exclusions.GetUpperBound(0)
 
-            If InStr(Exclusions(i).ToUpper, TheString.ToUpper) > 0 Then Return False
+            If InStr(TheString.ToUpper, Exclusions(i).ToUpper) > 0 Then Return False
         Next
 
         x = TheString.Split("\"c, "/"c)
@@ -287,7 +288,7 @@ Friend Class FileContents
 
         For i = 0 To Exclusions.GetUpperBound(0)
 
-            If InStr(Exclusions(i).ToUpper, val.ToUpper) > 0 Then
+            If InStr(val.ToUpper, Exclusions(i).ToUpper) > 0 Then
                 Return False
             End If
 

@@ -764,4 +764,25 @@ Public Class JoinsTests
         Assert.NotEqual(one, two)
     End Sub
 
+    ''' <summary>
+    ''' The folder filter of the file searches (file security, properties, contents and compare): a
+    ''' folder is left out when an exclusion entry is found in its path, so the parents of a deep entry
+    ''' and a folder whose name is a piece of an entry are still searched.
+    ''' </summary>
+    <Theory>
+    <InlineData("EnumerateFileS")>
+    <InlineData("FilePropsEnum")>
+    <InlineData("FileContents")>
+    <InlineData("FileCompare")>
+    Public Sub FileSearchExclusions_LeaveOutOnlyTheFoldersOfAnEntry(ByVal className As String)
+        Dim t As Type = GetType(Form1).Assembly.GetType("LANBRowser." & className)
+        Dim search As Object = Activator.CreateInstance(t, True)
+        t.GetField("Exclusions", Flags).SetValue(search, New String() {"data\old\archive", "tmp"})
+        Dim passes As Func(Of String, Boolean) = Function(p As String) CBool(t.GetMethod("NotInExclusions", Flags).Invoke(search, New Object() {p}))
+        Assert.True(passes("data\old"))
+        Assert.True(passes("data\ol"))
+        Assert.False(passes("data\old\archive"))
+        Assert.False(passes("data\Tmp"))
+    End Sub
+
 End Class
