@@ -318,7 +318,9 @@ Public Class ListViewColumnSort1
             Case 3, 0
                 compareResult = ObjectCompare.Compare(listviewX.SubItems(ColumnToSort).Text, listviewY.SubItems(ColumnToSort).Text)
             Case 2
-                compareResult = ObjectCompare.Compare(listviewX.SubItems(ColumnToSort).Text, listviewY.SubItems(ColumnToSort).Text)
+                ' Modified holds LastWriteTime.ToString from ShowFiles, so CDate reads it back in
+                ' the same culture and the rows sort by time, not by text.
+                compareResult = ObjectCompare.Compare(CDate(listviewX.SubItems(ColumnToSort).Text), CDate(listviewY.SubItems(ColumnToSort).Text))
         End Select
         ' Calculate correct return value based on object comparison
         If (OrderOfSort = System.Windows.Forms.SortOrder.Ascending) Then

@@ -785,4 +785,27 @@ Public Class JoinsTests
         Assert.False(passes("data\Tmp"))
     End Sub
 
+    ''' <summary>
+    ''' Select Files (the copy job's file picker): a click on the Modified header orders the files by
+    ''' their time, a file of December 2023 before one of January 2024.
+    ''' </summary>
+    <Fact>
+    Public Sub SelectFiles_ModifiedHeaderSortsTheFilesByTime()
+        Dim dir As String = Path.Combine(Path.GetTempPath(), "joinstests", "sf")
+        Directory.CreateDirectory(dir)
+        IO.File.WriteAllText(Path.Combine(dir, "new.txt"), "n")
+        IO.File.SetLastWriteTime(Path.Combine(dir, "new.txt"), New Date(2024, 1, 5, 9, 0, 0))
+        IO.File.WriteAllText(Path.Combine(dir, "old.txt"), "o")
+        IO.File.SetLastWriteTime(Path.Combine(dir, "old.txt"), New Date(2023, 12, 5, 9, 0, 0))
+        Dim fs As New frmSelfiles
+        Try
+            fs.Show()
+            fs.ShowFiles(dir)
+            GetType(frmSelfiles).GetMethod("fileView_ColumnClick", Flags).Invoke(fs, New Object() {fs.fileView, New ColumnClickEventArgs(2)})
+            Assert.Equal({"old.txt", "new.txt"}, fs.fileView.Items.Cast(Of ListViewItem)().Select(Function(i) i.Text))
+        Finally
+            fs.Dispose()
+        End Try
+    End Sub
+
 End Class
