@@ -72,15 +72,17 @@ Public Class FrmCreateUsers
             Case 0
                 If TextBox1.Text.Length = 0 Then
                     MsgBox("No username has been entered")
-                    ' Only this check and the empty specific-password check below leave the
-                    ' handler. The bound and list messages only warn, and creation continues.
+                    ' This check, the bound checks and the empty specific-password check below
+                    ' leave the handler. The list message only warns, and creation continues.
                     Exit Sub
                 End If
                 If slow.Text.Length = 0 Then
                     MsgBox("No lower bound value was entered in the from field")
+                    Exit Sub
                 End If
                 If shigh.Text.Length = 0 Then
                     MsgBox("No upper bound value was entered in the to field")
+                    Exit Sub
                 End If
             Case 1
                 If ListView2.Items.Count = 0 Then

@@ -445,9 +445,13 @@ Partial Public Class frmCreateGroups
                 End If
                 If slow.Text.Length = 0 Then
                     MsgBox("No lower bound value was entered in the from field")
+                    Cursor = Cursors.Default
+                    Exit Sub
                 End If
                 If shigh.Text.Length = 0 Then
                     MsgBox("No upper bound value was entered in the to field")
+                    Cursor = Cursors.Default
+                    Exit Sub
                 End If
 
             Case 1  'list

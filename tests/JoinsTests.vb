@@ -808,4 +808,46 @@ Public Class JoinsTests
         End Try
     End Sub
 
+    ''' <summary>Runs act and closes each window of type T it shows; True when one was shown.</summary>
+    Private Shared Function Shows(Of T As Form)(ByVal act As Action) As Boolean
+        Dim shown As Boolean = False
+        Dim tm As New Timer With {.Interval = 200}
+        AddHandler tm.Tick, Sub()
+                                For Each frm As T In Application.OpenForms.OfType(Of T)().Where(Function(x) x.Visible).ToList()
+                                    shown = True
+                                    frm.Close()
+                                Next
+                            End Sub
+        tm.Start()
+        Try
+            act()
+        Finally
+            tm.Stop()
+            tm.Dispose()
+        End Try
+        Return shown
+    End Function
+
+    ''' <summary>
+    ''' Sequential creation of groups or users with the From field emptied: after the warning nothing
+    ''' is created, and no result window opens.
+    ''' </summary>
+    <Fact>
+    Public Sub CreateGroupsAndUsers_SequentialWithoutFromStopsAtTheWarning()
+        LANBmain.MainForm = NewForm()
+        Dim cg As New frmCreateGroups
+        cg.Show()
+        cg.grname.Text = "GRP$N"
+        cg.slow.Text = ""
+        Dim shown As Boolean
+        Assert.Equal({"No lower bound value was entered in the from field"}, LicTests.Messages(Sub() shown = Shows(Of frmCreGroupsResp)(Sub() cg.Button1.PerformClick())))
+        Assert.False(shown)
+        Dim cu As New FrmCreateUsers
+        cu.Show()
+        cu.TextBox1.Text = "user$n"
+        cu.slow.Text = ""
+        Assert.Equal({"No lower bound value was entered in the from field"}, LicTests.Messages(Sub() shown = Shows(Of frmcreateUserResp)(Sub() cu.Button1.PerformClick())))
+        Assert.False(shown)
+    End Sub
+
 End Class
