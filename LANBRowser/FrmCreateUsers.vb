@@ -242,16 +242,15 @@ Public Class FrmCreateUsers
                     End If
 
                 Else
-                    ' Rows before index nStart in ListView2 are skipped, so a From value of 1
-                    ' ignores the first imported row. Val gives 0 for empty or non-numeric text,
-                    ' so then every row is used.
+                    ' Every imported row is used, as for local targets. The From and To fields
+                    ' are hidden in file mode, so nStart and nEnd do not limit the rows.
                     Dim nStart, nEnd As Integer
                     nStart = Val(slow.Text)
                     nEnd = Val(shigh.Text)
                     Dim fc As Integer
                     Dim nomore As Boolean = False
                     Dim strDomain As String = ListView1.Items(0).Text
-                    For fc = nStart To ListView2.Items.Count - 1
+                    For fc = 0 To ListView2.Items.Count - 1
                         ' Names(1) should contain the username (SamAccountName )
                         ' Names(2) should contain the full name
 

@@ -850,4 +850,22 @@ Public Class JoinsTests
         Assert.False(shown)
     End Sub
 
+    ''' <summary>
+    ''' Directory users from a file, after a From value was typed in sequential mode: the hidden
+    ''' From field skips no imported row, so each row is tried (and fails here, with no directory).
+    ''' </summary>
+    <Fact>
+    Public Sub CreateUsers_FromFileTriesEveryRowWhateverTheHiddenFrom()
+        LANBmain.MainForm = NewForm()
+        Dim cu As New FrmCreateUsers
+        cu.Show()
+        cu.slow.Text = "1"
+        cu.creselect.SelectedIndex = 1
+        cu.ListView2.Items.Add("alice")
+        cu.ListView2.Items.Add("bob")
+        cu.ListView1.Items.Add(New ListViewItem(New String() {"127.0.0.1/CN=Users,DC=example,DC=com", "Domain"}))
+        Dim msgs As List(Of String) = LicTests.Messages(Sub() Shows(Of frmcreateUserResp)(Sub() cu.Button1.PerformClick()))
+        Assert.Equal({"alice", "bob"}, msgs.Where(Function(m) m.StartsWith("CreatedFailed")).Select(Function(m) m.Split(" "c)(3)))
+    End Sub
+
 End Class
