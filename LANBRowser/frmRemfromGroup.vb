@@ -33,6 +33,9 @@ Public Class frmRemfromGroup
 
 	Private WithEvents x1 As selSearch
 	Private WithEvents flc As frmSelCorrect
+	Private Delegate Sub AddItemDelegate(ByVal lv As ListView, ByVal lvi As ListViewItem)
+	Private Delegate Sub SetSortingDelegate(ByVal lv As ListView, ByVal order As SortOrder)
+	Private Delegate Function DomainTextDelegate() As String
 	Const ADS_GROUP_TYPE_DOMAIN_LOCAL_GROUP = 4
 	Const ADS_GROUP_TYPE_GLOBAL_GROUP = 2
 	Const ADS_GROUP_TYPE_UNIVERSAL_GROUP = 8
@@ -218,6 +221,35 @@ Dim lpszNetBIOSDomainName As String
 
 	End Sub
 
+	''' <summary>
+	''' DoUsers and DoGroups run on worker threads, so they reach the form's controls through
+	''' AddItem, SetSorting and DomainText, which do the work on the form's thread. Invoke waits
+	''' for it, so the lists are complete when a worker sets its done flag.
+	''' </summary>
+	Private Sub AddItem(ByVal lv As ListView, ByVal lvi As ListViewItem)
+		If Me.InvokeRequired Then
+			Me.Invoke(New AddItemDelegate(AddressOf AddItem), New Object() {lv, lvi})
+		Else
+			lv.Items.Add(lvi)
+		End If
+	End Sub
+
+	Private Sub SetSorting(ByVal lv As ListView, ByVal order As SortOrder)
+		If Me.InvokeRequired Then
+			Me.Invoke(New SetSortingDelegate(AddressOf SetSorting), New Object() {lv, order})
+		Else
+			lv.Sorting = order
+		End If
+	End Sub
+
+	Private Function DomainText() As String
+		If Me.InvokeRequired Then
+			Return CStr(Me.Invoke(New DomainTextDelegate(AddressOf DomainText)))
+		Else
+			Return cbdomains.Text
+		End If
+	End Function
+
 	<System.Diagnostics.DebuggerStepThrough()> _
 	Private Sub DoUsers()
 		Try
@@ -232,13 +264,13 @@ Dim lpszNetBIOSDomainName As String
 			Dim MailEnable As Boolean
 			Dim C1 As Integer
 			UsersDone = False
-			ListView2.Sorting = 1
+			SetSorting(ListView2, 1)
 			' Runs on a worker thread started by Doit2. SizeLimit caps this search at 1000 users,
 			' while DoGroups pages through all groups.
-			Dim objADAM As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry("LDAP://" + cbdomains.Text)
+			Dim objADAM As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry("LDAP://" + DomainText())
 			Dim objSearcher As System.DirectoryServices.DirectorySearcher = New System.DirectoryServices.DirectorySearcher(objADAM)
 			Dim sr As SearchResult
-			objSearcher.SearchRoot.Path = "LDAP://" & cbdomains.Text
+			objSearcher.SearchRoot.Path = "LDAP://" & DomainText()
 			objSearcher.Filter = "(&(objectClass=User)(objectCategory=Person))"
 			objSearcher.SizeLimit = 1000
 			Dim value As Object
@@ -283,18 +315,18 @@ Dim lpszNetBIOSDomainName As String
 					' FixLDAPPath.
 					lvi.Tag = sname
 					lvi.ImageIndex = 2
-					lvUsersAndGroups.Items.Add(lvi)
+					AddItem(lvUsersAndGroups, lvi)
 
 				End If
 
 
 			Next
 		Catch ex As Exception
-			lvUsersAndGroups.Items.Add("Error " & ex.Message)
+			AddItem(lvUsersAndGroups, New ListViewItem("Error " & ex.Message))
 		End Try
 		' UsersDone is set after the Catch, so the wait loop in Doit2 also ends when the search
 		' fails.
-		lvUsersAndGroups.Sorting = 0
+		SetSorting(lvUsersAndGroups, 0)
 		UsersDone = True
 	End Sub
 
@@ -312,10 +344,10 @@ Dim lpszNetBIOSDomainName As String
 			Dim C1 As Integer
 			Dim I As Integer
 			GroupsDone = False
-			Dim objADAM As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry("LDAP://" + cbdomains.Text)
+			Dim objADAM As System.DirectoryServices.DirectoryEntry = New System.DirectoryServices.DirectoryEntry("LDAP://" + DomainText())
 			Dim objSearcher As System.DirectoryServices.DirectorySearcher = New System.DirectoryServices.DirectorySearcher(objADAM)
 			Dim sr As SearchResult
-			objSearcher.SearchRoot.Path = "LDAP://" & cbdomains.Text
+			objSearcher.SearchRoot.Path = "LDAP://" & DomainText()
 			objSearcher.Filter = "(objectCategory=group)"
 			objSearcher.PageSize = 1000
 			Dim value As Object
@@ -362,13 +394,13 @@ Dim lpszNetBIOSDomainName As String
 					lvi = New ListViewItem(entries1)
 					lvi.Tag = sname
 					lvi.ImageIndex = 1
-					ListView3.Items.Add(lvi)
+					AddItem(ListView3, lvi)
 
 				End If
 			Next
 
 		Catch ex As Exception
-			ListView3.Items.Add("Error " & ex.Message)
+			AddItem(ListView3, New ListViewItem("Error " & ex.Message))
 		End Try
 		InSearch = False
 		GroupsDone = True
@@ -447,7 +479,11 @@ Dim lpszNetBIOSDomainName As String
 		Dim t1 As New Threading.Thread(AddressOf DoUsers)
 
 		t1.Start()
-		t1.Join()
+		' DoUsers fills the lists through this thread, so it is waited for with DoEvents, as in
+		' Doit2, rather than with Join.
+		Do
+			Application.DoEvents()
+		Loop While t1.IsAlive
 
 		If DMGroupsBranch = 0 Then
 			Try

@@ -868,4 +868,40 @@ Public Class JoinsTests
         Assert.Equal({"alice", "bob"}, msgs.Where(Function(m) m.StartsWith("CreatedFailed")).Select(Function(m) m.Split(" "c)(3)))
     End Sub
 
+    ''' <summary>A combo box that notes the thread of each read of its text.</summary>
+    Private Class ThreadCombo
+        Inherits ComboBox
+        Public ReadOnly Threads As New System.Collections.Concurrent.ConcurrentBag(Of Integer)
+        Public Overrides Property Text As String
+            Get
+                Threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+                Return MyBase.Text
+            End Get
+            Set(ByVal value As String)
+                MyBase.Text = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' Remove from group loads the directory's users and groups on two worker threads (here they find
+    ''' no directory): they read the chosen domain, and fill the lists, on the window's thread.
+    ''' </summary>
+    <Fact>
+    Public Sub RemoveFromGroup_WorkersReachTheControlsOnTheWindowsThread()
+        Dim f As New frmRemfromGroup
+        Try
+            Dim h As IntPtr = f.Handle
+            Dim cb As New ThreadCombo
+            cb.Text = "127.0.0.1"
+            f.cbdomains = cb
+            GetType(frmRemfromGroup).GetMethod("Timer1_Tick", Flags).Invoke(f, New Object() {f, EventArgs.Empty})
+            Assert.StartsWith("Error ", f.lvUsersAndGroups.Items.Cast(Of ListViewItem)().Single().Text)
+            Assert.NotEmpty(cb.Threads)
+            Assert.All(cb.Threads, Sub(id As Integer) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, id))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
 End Class
