@@ -77,6 +77,9 @@ Public Class frmAddToGroup
 
     Private WithEvents x1 As selSearch
     Private WithEvents flc As frmSelCorrect
+    Private Delegate Sub AddItemDelegate(ByVal lv As ListView, ByVal lvi As ListViewItem)
+    Private Delegate Sub SetSortingDelegate(ByVal lv As ListView, ByVal order As SortOrder)
+    Private Delegate Function DomainTextDelegate() As String
     Public Sub New()
         MyBase.New()
         '
@@ -247,15 +250,44 @@ Public Class frmAddToGroup
         End If
     End Sub
 
+    ''' <summary>
+    ''' DoUsers and DoGroups run on worker threads, so they reach the form's controls through
+    ''' AddItem, SetSorting and DomainText, which do the work on the form's thread. Invoke waits
+    ''' for it, so the lists are complete when a worker sets its done flag.
+    ''' </summary>
+    Private Sub AddItem(ByVal lv As ListView, ByVal lvi As ListViewItem)
+        If Me.InvokeRequired Then
+            Me.Invoke(New AddItemDelegate(AddressOf AddItem), New Object() {lv, lvi})
+        Else
+            lv.Items.Add(lvi)
+        End If
+    End Sub
+
+    Private Sub SetSorting(ByVal lv As ListView, ByVal order As SortOrder)
+        If Me.InvokeRequired Then
+            Me.Invoke(New SetSortingDelegate(AddressOf SetSorting), New Object() {lv, order})
+        Else
+            lv.Sorting = order
+        End If
+    End Sub
+
+    Private Function DomainText() As String
+        If Me.InvokeRequired Then
+            Return CStr(Me.Invoke(New DomainTextDelegate(AddressOf DomainText)))
+        Else
+            Return cbdomains.Text
+        End If
+    End Function
+
     <System.Diagnostics.DebuggerStepThrough()> Private Sub DoUsers()
 
         Try
             UsersDone = False
-            ListView2.Sorting = SortOrder.Ascending
-            Dim dmd As New DirectoryServices.DirectoryEntry("LDAP://" & cbdomains.Text)
+            SetSorting(ListView2, SortOrder.Ascending)
+            Dim dmd As New DirectoryServices.DirectoryEntry("LDAP://" & DomainText())
             Dim SearchTree As New DirectoryServices.DirectorySearcher(dmd)
 
-            SearchTree.SearchRoot.Path = "LDAP://" & cbdomains.Text
+            SearchTree.SearchRoot.Path = "LDAP://" & DomainText()
             SearchTree.Filter = "(&(objectClass=User)(objectCategory=Person))"
             ' SizeLimit caps the user list at 1000 results, while the group search in DoGroups
             ' sets PageSize and pages through all of them.
@@ -297,12 +329,12 @@ Public Class frmAddToGroup
                 Dim lvitm As New ListViewItem(t2)
                 lvitm.Tag = d
                 lvitm.ImageIndex = 2
-                lvUsersAndGroups.Items.Add(lvitm)
+                AddItem(lvUsersAndGroups, lvitm)
             Next
         Catch ex As Exception
-            lvUsersAndGroups.Items.Add("Error " & ex.Message)
+            AddItem(lvUsersAndGroups, New ListViewItem("Error " & ex.Message))
         End Try
-        lvUsersAndGroups.Sorting = SortOrder.None
+        SetSorting(lvUsersAndGroups, SortOrder.None)
         UsersDone = True
     End Sub
 
@@ -310,9 +342,9 @@ Public Class frmAddToGroup
 
         Try
             GroupsDone = False
-            Dim dmd As New DirectoryServices.DirectoryEntry("LDAP://" & cbdomains.Text)
+            Dim dmd As New DirectoryServices.DirectoryEntry("LDAP://" & DomainText())
             Dim SearchTree As New DirectoryServices.DirectorySearcher(dmd)
-            SearchTree.SearchRoot.Path = "LDAP://" & cbdomains.Text
+            SearchTree.SearchRoot.Path = "LDAP://" & DomainText()
             SearchTree.Filter = "(objectCategory=group)"
             SearchTree.PageSize = 1000
             For Each ux As DirectoryServices.SearchResult In SearchTree.FindAll
@@ -362,7 +394,7 @@ Public Class frmAddToGroup
                     Dim lvitm As New ListViewItem(t2)
                     lvitm.Tag = d
                     lvitm.ImageIndex = 1
-                    ListView3.Items.Add(lvitm)
+                    AddItem(ListView3, lvitm)
 
 
                 End If
@@ -370,7 +402,7 @@ Public Class frmAddToGroup
 
             Next
         Catch ex As Exception
-            ListView3.Items.Add("Error " & ex.Message)
+            AddItem(ListView3, New ListViewItem("Error " & ex.Message))
 
         End Try
 
@@ -469,7 +501,11 @@ Public Class frmAddToGroup
 
         Dim thrdusers As New Threading.Thread(AddressOf DoUsers)
         thrdusers.Start()
-        thrdusers.Join()
+        ' DoUsers fills the lists through this thread, so it is waited for with DoEvents, as in
+        ' Doit2, rather than with Join.
+        Do
+            Application.DoEvents()
+        Loop While thrdusers.IsAlive
         If DMGroupsBranch = 0 Then
             Try
 

@@ -884,19 +884,24 @@ Public Class JoinsTests
     End Class
 
     ''' <summary>
-    ''' Remove from group loads the directory's users and groups on two worker threads (here they find
-    ''' no directory): they read the chosen domain, and fill the lists, on the window's thread.
+    ''' Add to group and Remove from group load the directory's users and groups on two worker threads
+    ''' (here they find no directory): they read the chosen domain, and fill the lists, on the window's
+    ''' thread.
     ''' </summary>
-    <Fact>
-    Public Sub RemoveFromGroup_WorkersReachTheControlsOnTheWindowsThread()
-        Dim f As New frmRemfromGroup
+    <Theory>
+    <InlineData("frmAddToGroup")>
+    <InlineData("frmRemfromGroup")>
+    Public Sub AddOrRemoveFromGroup_WorkersReachTheControlsOnTheWindowsThread(ByVal className As String)
+        Dim t As Type = GetType(Form1).Assembly.GetType("LANBRowser." & className)
+        Dim f As Form = CType(Activator.CreateInstance(t), Form)
         Try
             Dim h As IntPtr = f.Handle
             Dim cb As New ThreadCombo
             cb.Text = "127.0.0.1"
-            f.cbdomains = cb
-            GetType(frmRemfromGroup).GetMethod("Timer1_Tick", Flags).Invoke(f, New Object() {f, EventArgs.Empty})
-            Assert.StartsWith("Error ", f.lvUsersAndGroups.Items.Cast(Of ListViewItem)().Single().Text)
+            t.GetProperty("cbdomains", Flags).SetValue(f, cb)
+            t.GetMethod("Timer1_Tick", Flags).Invoke(f, New Object() {f, EventArgs.Empty})
+            Dim lv As ListView = CType(t.GetProperty("lvUsersAndGroups", Flags).GetValue(f), ListView)
+            Assert.StartsWith("Error ", lv.Items.Cast(Of ListViewItem)().Single().Text)
             Assert.NotEmpty(cb.Threads)
             Assert.All(cb.Threads, Sub(id As Integer) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, id))
         Finally
