@@ -257,13 +257,14 @@ Partial Public Class ADUsers
                         Catch ex As Exception
                             hpage = "N/A"
                         End Try
-                        ' Group names are appended back to back with no separator. The list stays
-                        ' empty if the group lookup fails.
+                        ' Group names are joined with commas, with the comma only between names. The
+                        ' list stays empty if the group lookup fails.
                         MemberList = ""
                         Try
                             groupUser = GetObject(theuser.ADsPath)
                             zGroups = groupUser.Groups()
                             For Each Zgroup In zGroups
+                                If MemberList.Length > 0 Then MemberList = MemberList & ","
                                 MemberList = MemberList & Zgroup.Name
                             Next Zgroup
                         Catch ex As Exception

@@ -235,8 +235,8 @@ Partial Public Class ADUsers2
                         Catch ex As Exception
                             Homepage = "N/A"
                         End Try
-                        ' Group names are appended with no separator. If reading the groups fails,
-                        ' the text gathered so far is kept.
+                        ' Group names are joined with commas, with the comma only between names. If
+                        ' reading the groups fails, the text gathered so far is kept.
                         Groupsxx = ""
                         Try
 
@@ -244,6 +244,7 @@ Partial Public Class ADUsers2
                             usergroups = oUser2.Groups
 
                             For Each group In usergroups
+                                If Groupsxx.Length > 0 Then Groupsxx = Groupsxx & ","
                                 Groupsxx = Groupsxx & group.Name
                             Next
                         Catch ex As Exception
