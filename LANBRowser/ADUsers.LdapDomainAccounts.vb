@@ -138,7 +138,7 @@ Partial Public Class ADUsers
                         userDetailWinNTNew(13) = ""
                     End Try
                     Try
-                        userDetailWinNTNew(14) = userEntry.Properties("badPWCount").Value
+                        userDetailWinNTNew(14) = userEntry.Properties("badPwdCount").Value
                     Catch ex As Exception
                         userDetailWinNTNew(14) = ""
                     End Try

@@ -210,7 +210,7 @@ Partial Public Class ADUsers
                     Case "BADLOGINADDRESS"
                         ' When badLoginAddress is present, it is always shown as "N/A".
                         UserList(13) = "N/A"
-                    Case "BADPWCOUNT"
+                    Case "BADPWDCOUNT"
                         UserList(14) = CategoryValues2(j)
                     Case "ACCOUNTEXPIRES"
                         UserList(15) = CategoryValues2(j)

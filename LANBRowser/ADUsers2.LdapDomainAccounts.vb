@@ -166,7 +166,7 @@ Partial Public Class ADUsers2
                     End Try
                     'badPwdCount
                     Try
-                        TheInfo(14) = mydomain.Properties("badPWCount").Value
+                        TheInfo(14) = mydomain.Properties("badPwdCount").Value
                     Catch ex As Exception
                         TheInfo(14) = ""
                     End Try

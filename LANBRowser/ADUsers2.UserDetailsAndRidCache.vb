@@ -277,7 +277,7 @@ Partial Public Class ADUsers2
                     Case "BADLOGINADDRESS"
                         ' Always shown as "N/A", whatever value the directory holds.
                         Aus(13) = "N/A"
-                    Case "BADPWCOUNT"
+                    Case "BADPWDCOUNT"
                         Aus(14) = valpropertiesa(idx)
                     Case "ACCOUNTEXPIRES"
                         Aus(15) = valpropertiesa(idx)
