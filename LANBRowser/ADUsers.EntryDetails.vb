@@ -163,7 +163,7 @@ Partial Public Class ADUsers
             End Try
             Try
                 tempvalue = z.Properties("accountExpires").Value
-                Temparr(15) = GetDatefromLarge(tempvalue)
+                Temparr(15) = GetDatefromLarge(tempvalue, True)
                 ' A Nothing result from GetDatefromLarge is shown as "Never".
                 If Temparr(15) Is Nothing Then
                     Temparr(15) = "Never"

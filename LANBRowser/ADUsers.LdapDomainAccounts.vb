@@ -145,7 +145,7 @@ Partial Public Class ADUsers
                     Try
                         Dim o As Object
                         o = userEntry.Properties("accountExpires").Value
-                        userDetailWinNTNew(15) = GetDatefromLarge(o)
+                        userDetailWinNTNew(15) = GetDatefromLarge(o, True)
                     Catch ex As Exception
                         userDetailWinNTNew(15) = ""
                     End Try

@@ -3,9 +3,10 @@ Imports System.DirectoryServices
 Partial Public Class ADUsers
     ''' <summary>
     ''' Turns an ADSI LargeInteger file time into a local date string, or an empty string when the
-    ''' value is unset.
+    ''' value is unset. LastDay is for accountExpires, which marks the start of the day after the
+    ''' last usable day: one day is taken off to show that last day.
     ''' </summary>
-    Public Shared Function GetDatefromLarge(ByVal ob As Object) As String
+    Public Shared Function GetDatefromLarge(ByVal ob As Object, Optional ByVal LastDay As Boolean = False) As String
         Dim o As ActiveDs.LargeInteger
         Dim low As Long
         Dim high As Long
@@ -23,9 +24,9 @@ Partial Public Class ADUsers
         ' LowPart 5 gives 4294967301 ticks of 100 ns since 1601 UTC.
         value = CType((o.HighPart * (2 ^ 32)) + (o.LowPart And &HFFFFFFFFL), Long)
         theold = System.DateTime.FromFileTimeUtc(value)
-        ' Every date from here is shown one day earlier than the stored UTC instant, then moved to
-        ' the local zone.
-        theold = DateAdd(DateInterval.Day, -1, theold)
+        ' With LastDay the date is taken one day back from the stored UTC instant; then it is moved
+        ' to the local zone.
+        If LastDay Then theold = DateAdd(DateInterval.Day, -1, theold)
         zone = System.TimeZone.CurrentTimeZone
         thedate = zone.ToLocalTime(theold)
         ' The date is month/day/year with no leading zeros and no time of day.
@@ -151,7 +152,6 @@ Partial Public Class ADUsers
                     value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart And &HFFFFFFFFL), Long)
                     theold = System.DateTime.FromFileTimeUtc(value)
                     zone = System.TimeZone.CurrentTimeZone
-                    theold = DateAdd(DateInterval.Day, -1, theold)
                     thedate = zone.ToLocalTime(theold)
                     ' Unlike the other dates, this one includes hours, minutes and seconds, also
                     ' without leading zeros.
@@ -169,7 +169,7 @@ Partial Public Class ADUsers
             End Try
             Try
                 Dim theobj As Object = obj.Properties("accountExpires").Value
-                objProps(15) = GetDatefromLarge(theobj)
+                objProps(15) = GetDatefromLarge(theobj, True)
                 If objProps(15) = "" Then
                     objProps(15) = "Never"
                 End If
@@ -204,7 +204,6 @@ Partial Public Class ADUsers
                 value = CType((valio.HighPart * (2 ^ 32)) + (valio.LowPart And &HFFFFFFFFL), Long)
                 theold = System.DateTime.FromFileTimeUtc(value)
                 zone = System.TimeZone.CurrentTimeZone
-                theold = DateAdd(DateInterval.Day, -1, theold)
                 thedate = zone.ToLocalTime(theold)
                 objProps(17) = thedate.Month.ToString & "/" & thedate.Day.ToString & "/" & thedate.Year.ToString
             Catch ex As Exception

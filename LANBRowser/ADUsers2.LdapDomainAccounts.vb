@@ -173,7 +173,7 @@ Partial Public Class ADUsers2
                     'accountExpires
                     Try
                         liStuff = mydomain.Properties("accountExpires").Value
-                        TheInfo(15) = GetDatefromLarge(liStuff)
+                        TheInfo(15) = GetDatefromLarge(liStuff, True)
                     Catch ex As Exception
                         TheInfo(15) = ""
                     End Try

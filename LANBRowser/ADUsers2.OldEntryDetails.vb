@@ -133,7 +133,7 @@ Partial Public Class ADUsers2
             End Try
             Try
                 Dim Tx04 As Object = Ds1.Properties("accountExpires").Value
-                ss(15) = GetDatefromLarge(Tx04)
+                ss(15) = GetDatefromLarge(Tx04, True)
                 If String.IsNullOrEmpty(ss(15)) Then ss(15) = "Never"
             Catch ex As Exception
                 ss(15) = ""
@@ -341,9 +341,10 @@ Partial Public Class ADUsers2
     ''' <summary>
     ''' Converts an ActiveDs LargeInteger file time to a local month/day/year string. A value that
     ''' is not a LargeInteger throws an invalid cast, which every caller catches and turns into an
-    ''' empty string.
+    ''' empty string. LastDay is for accountExpires, which marks the start of the day after the
+    ''' last usable day: one day is taken off to show that last day.
     ''' </summary>
-    Public Shared Function GetDatefromLarge(ByVal ob As Object) As String
+    Public Shared Function GetDatefromLarge(ByVal ob As Object, Optional ByVal LastDay As Boolean = False) As String
         Dim hlar As ActiveDs.LargeInteger = DirectCast(ob, ActiveDs.LargeInteger)
         Dim marJ As Long = hlar.HighPart
         Dim marJ2 As Long = hlar.LowPart
@@ -356,9 +357,9 @@ Partial Public Class ADUsers2
             ' of 100 ns.
             Dim fti As Long = hlar.HighPart * 2L ^ 32 + (CLng(hlar.LowPart) And &HFFFFFFFFL)
             Dim tid As Date = Date.FromFileTimeUtc(fti)
-            ' The day is taken off before the local-time shift, and only the date part is
-            ' returned.
-            tid = DateAdd(DateInterval.Day, -1, tid)
+            ' With LastDay the day is taken off before the local-time shift, and only the date
+            ' part is returned.
+            If LastDay Then tid = DateAdd(DateInterval.Day, -1, tid)
             Dim zone As TimeZone = TimeZone.CurrentTimeZone
             Dim tod = zone.ToLocalTime(tid)
             Return tod.Month.ToString & "/" & tod.Day.ToString & "/" & tod.Year.ToString

@@ -252,7 +252,7 @@ Partial Public Class ADUsers2
                     Case "ACCOUNTEXPIRES"
                         Try
                             Dim ae = de.Properties("accountExpires").Value
-                            propvalues(i) = GetDatefromLarge(ae)
+                            propvalues(i) = GetDatefromLarge(ae, True)
                             ' Only a Nothing result from GetDatefromLarge is shown as "Never". An
                             ' exception gives an empty column.
                             If propvalues(i) Is Nothing Then propvalues(i) = "Never"

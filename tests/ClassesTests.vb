@@ -66,8 +66,7 @@ Public Class ClassesTests
         Dim li As New ActiveDs.LargeInteger
         li.HighPart = CInt(ft >> 32)
         li.LowPart = BitConverter.ToInt32(BitConverter.GetBytes(ft), 0)
-        ' The day taken off is GetDatefromLarge's own (accountExpires names the day after).
-        Assert.Equal("6/14/2020", ADUsers2.GetDatefromLarge(li))
+        Assert.Equal("6/15/2020", ADUsers2.GetDatefromLarge(li))
     End Sub
     <Fact>
     Public Sub LogWatch_StartedOnAnEmptyLog_ShowsTheLinesAddedLater()
@@ -88,6 +87,16 @@ Public Class ClassesTests
         m.Stopit()
         Assert.Equal({"added"}, shown.ToArray())
         Directory.Delete(d, True)
+    End Sub
+
+    <Fact>
+    Public Sub UserDates_ALastLogonGivesItsOwnDay()
+        ' A last logon at noon local time, as lastLogon holds it.
+        Dim ft As Long = New DateTime(2020, 6, 15, 12, 0, 0, DateTimeKind.Local).ToFileTimeUtc()
+        Dim li As New ActiveDs.LargeInteger
+        li.HighPart = CInt(ft >> 32)
+        li.LowPart = BitConverter.ToInt32(BitConverter.GetBytes(ft), 0)
+        Assert.Equal("6/15/2020", ADUsers.GetDatefromLarge(li))
     End Sub
 
 End Class
