@@ -452,11 +452,15 @@ Public Class frmFavorits
     End Sub
 
     Private Sub Favs_top_Select(ByVal sender As Object, ByVal e As System.EventArgs) Handles Favs_top.Select
-        delete_favs.Enabled = True
-        Rename_Favs.Enabled = True
-        run_favs.Enabled = True
-        edit_favs.Enabled = True
-        move_favs.Enabled = True
+        ' Until a node is selected (as after Refresh reloads the tree) no action on a node applies.
+        Dim picked As Boolean = TreeView1.SelectedNode IsNot Nothing
+        delete_favs.Enabled = picked
+        Rename_Favs.Enabled = picked
+        run_favs.Enabled = picked
+        edit_favs.Enabled = picked
+        move_favs.Enabled = picked
+        NewFolder_favs.Enabled = picked
+        If Not picked Then Exit Sub
         ' The root allows only New Folder. Folders can't be run or edited. Files can't hold a new
         ' folder.
         Select Case TreeView1.SelectedNode.ImageIndex

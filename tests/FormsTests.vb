@@ -417,4 +417,22 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' The Favorites menu opened after Refresh, before any node of the reloaded tree is selected: it
+    ''' opens, and offers none of the actions on a node.
+    ''' </summary>
+    <Fact>
+    Public Sub Favourites_MenuOpenedBeforeAnyNodeIsSelected_OffersNoNodeAction()
+        Dim saved As String = GLobals.DefDir
+        Dim fv As frmFavorits = OpenFavourites("formstests_favnone")
+        Try
+            fv.mnrefresh.PerformClick()
+            fv.Favs_top.PerformSelect()
+            Assert.False(fv.delete_favs.Enabled Or fv.NewFolder_favs.Enabled)
+        Finally
+            fv.Dispose()
+            GLobals.DefDir = saved
+        End Try
+    End Sub
+
 End Class
