@@ -53,11 +53,11 @@ Public Class frmDWEntries
                 System.Threading.Thread.Sleep(100)
             End While
 
-            ' Reading stops as soon as no bytes are buffered. The 50 ms sleep gives the next chunk
-            ' time to arrive; a pause longer than that ends the read with only part of the reply.
-            While stream.DataAvailable
+            ' Reading goes on until the service closes the connection, which it does once the whole
+            ' reply is written, so a pause between two chunks does not cut the reply short.
+            Dim bytes As Int32 = -1
+            While bytes <> 0
                 ' Read the first batch of the TcpServer response bytes.
-                Dim bytes As Int32
                 Try
                     bytes = stream.Read(data, 0, data.Length)
                     ' ASCII decoding turns any byte above 127 into "?".
@@ -66,6 +66,7 @@ Public Class frmDWEntries
                     System.Threading.Thread.Sleep(50)
                 Catch e As Exception
                     mySB.Panels(1).Text = "Exception during receive " & e.Message
+                    bytes = 0
                 End Try
 
             End While

@@ -176,4 +176,41 @@ Public Class DwClientTests
             l.Stop()
         End Try
     End Sub
+
+    ''' <summary>
+    ''' The entries reply arriving in two parts 300 ms apart, the service closing the connection after
+    ''' it as it does: the whole reply is read, and the entry in the file it names is listed.
+    ''' </summary>
+    <Fact>
+    Public Sub EntriesReplyInTwoPartsIsReadWhole()
+        Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath).Close()
+        Dim file As String = Path.GetTempFileName()
+        IO.File.WriteAllText(file, String.Join(vbTab, {"PC1", "PING", "ok", "Y", "", "", "", "", "test", "N", "-", "-", "-", "000030", "000000", "0", "000000", "SUNMON", "0", "1"}) & vbCrLf)
+        Dim reply() As Byte = Text.Encoding.ASCII.GetBytes("REQUESTENTRIES:" & file & Chr(27))
+        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 13000)
+        l.Start()
+        Dim serve As New Thread(Sub()
+                                    Try
+                                        Using c As Net.Sockets.TcpClient = l.AcceptTcpClient()
+                                            Dim buf(255) As Byte
+                                            c.GetStream().Read(buf, 0, buf.Length)
+                                            c.GetStream().Write(reply, 0, 20)
+                                            Thread.Sleep(300)
+                                            c.GetStream().Write(reply, 20, reply.Length - 20)
+                                        End Using
+                                    Catch ex As Exception
+                                        ' The client was gone.
+                                    End Try
+                                End Sub)
+        serve.IsBackground = True
+        serve.Start()
+        Try
+            Dim en As New frmDWEntries
+            en.Show()
+            Assert.Equal(1, en.ListView1.Items.Count)
+            en.Close()
+        Finally
+            l.Stop()
+        End Try
+    End Sub
 End Class
