@@ -537,15 +537,16 @@ Friend Class DBICMP
         saddr2 = s
         For b = 0 To 2
             x = InStr(1, saddr2, ".")
-            If x > 0 Then
+            If x > 0 AndAlso Val(Mid(saddr2, 1, x - 1)) <= 255 Then
                 caddr2(b) = Val(Mid(saddr2, 1, x - 1))
                 saddr2 = Mid(saddr2, x + 1, Len(saddr2))
             Else
-                ' A string with fewer than three dots comes back as the string "00000000", which
-                ' converts to the Integer 0.
+                ' A string with fewer than three dots, or with an octet above 255 (no byte holds
+                ' it), comes back as the string "00000000", which converts to the Integer 0.
                 Return "00000000"
             End If
         Next b
+        If Val(saddr2) > 255 Then Return "00000000"
         caddr2(3) = saddr2
         saddr2 = ""
         For a = 3 To 0 Step -1

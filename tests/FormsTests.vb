@@ -435,4 +435,14 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' A dotted address with an octet above 255 (it passes the IP check) converts to no address
+    ''' rather than overflowing the byte it is put in.
+    ''' </summary>
+    <Fact>
+    Public Sub Icmp_AddressWithAnOctetAbove255_ConvertsToNoAddress()
+        Assert.Equal(0, New DBICMP().convert("10.0.300.1"))
+        Assert.Equal(0, New DBICMP().convert("10.0.0.300"))
+    End Sub
+
 End Class
