@@ -87,7 +87,7 @@ Class WProcess
             myproc = System.Diagnostics.Process.GetProcesses(DevName)
             Dim CNT As Integer
             For Each x In myproc
-                RaiseEvent ProcessString(DevName, x.ProcessName, x.Id.ToString, x.PrivilegedProcessorTime.ToString, x.TotalProcessorTime.ToString, x.PrivateMemorySize.ToString, "N/A", mytask)
+                RaiseEvent ProcessString(DevName, x.ProcessName, x.Id.ToString, ProcTime(x, False), ProcTime(x, True), x.PrivateMemorySize.ToString, "N/A", mytask)
             Next
         Catch ex As Exception
             RaiseEvent ProcessString(DevName, "ERROR", ex.Message, "", "", "", "", mytask)
@@ -101,10 +101,19 @@ Class WProcess
             myproc = System.Diagnostics.Process.GetProcesses(DevName)
             Dim CNT As Integer
             For Each x In myproc
-                RaiseEvent ProcessString2(DevName, x.ProcessName, x.Id.ToString, x.PrivilegedProcessorTime.ToString, x.TotalProcessorTime.ToString, x.PrivateMemorySize.ToString, "N/A", 0)
+                RaiseEvent ProcessString2(DevName, x.ProcessName, x.Id.ToString, ProcTime(x, False), ProcTime(x, True), x.PrivateMemorySize.ToString, "N/A", 0)
             Next
         Catch ex As Exception
             RaiseEvent ProcessString(DevName, "ERROR", ex.Message, "", "", "", "", 0)
+        End Try
+    End Function
+
+    Private Shared Function ProcTime(ByVal p As System.Diagnostics.Process, ByVal total As Boolean) As String
+        Try
+            If total Then Return p.TotalProcessorTime.ToString
+            Return p.PrivilegedProcessorTime.ToString
+        Catch ex As Exception
+            Return "N/A"
         End Try
     End Function
 End Class

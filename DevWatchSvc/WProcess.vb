@@ -99,8 +99,8 @@ Friend Class WProcess
 
 	''' <summary>
 	''' Results arrive only through ProcessString, and the return value is always False. The
-	''' Cpupcnt slot carries privileged processor time. A failure sends one row named "ERROR"
-	''' with the message in the pid slot.
+	''' Cpupcnt slot carries privileged processor time, "N/A" where it can't be read (a remote
+	''' device's processes). A failure sends one row named "ERROR" with the message in the pid slot.
 	''' </summary>
 	Public Function GetProcesses(ByVal DevName As String, ByVal mytask As Integer) As Boolean
 
@@ -111,7 +111,7 @@ Friend Class WProcess
 			ProcList = Process.GetProcesses(DevName)
 
 			For Each pro In ProcList
-				RaiseEvent ProcessString(DevName, pro.ProcessName, pro.Id.ToString, pro.PrivilegedProcessorTime.ToString, pro.TotalProcessorTime.ToString, pro.PrivateMemorySize.ToString, "N/A", mytask)
+				RaiseEvent ProcessString(DevName, pro.ProcessName, pro.Id.ToString, ProcTime(pro, False), ProcTime(pro, True), pro.PrivateMemorySize.ToString, "N/A", mytask)
 			Next
 
 		Catch ex As Exception
@@ -128,13 +128,22 @@ Friend Class WProcess
 			ProcList = Process.GetProcesses(DevName)
 
 			For Each pro In ProcList
-				RaiseEvent ProcessString2(DevName, pro.ProcessName, pro.Id.ToString, pro.PrivilegedProcessorTime.ToString, pro.TotalProcessorTime.ToString, pro.PrivateMemorySize.ToString, "N/A", 0)
+				RaiseEvent ProcessString2(DevName, pro.ProcessName, pro.Id.ToString, ProcTime(pro, False), ProcTime(pro, True), pro.PrivateMemorySize.ToString, "N/A", 0)
 			Next
 
 		Catch ex As Exception
 			' Failures go out as ProcessString, so a handler on ProcessString2 alone never
 			' sees them.
 			RaiseEvent ProcessString(DevName, "ERROR", ex.Message, "", "", "", "", 0)
+		End Try
+	End Function
+
+	Private Shared Function ProcTime(ByVal p As Process, ByVal total As Boolean) As String
+		Try
+			If total Then Return p.TotalProcessorTime.ToString
+			Return p.PrivilegedProcessorTime.ToString
+		Catch ex As Exception
+			Return "N/A"
 		End Try
 	End Function
 End Class
