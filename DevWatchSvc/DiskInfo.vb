@@ -172,29 +172,29 @@ Friend Class DiskInfo
 
 
     ''' <summary>
-    ''' RB is total bytes after a successful read and zero after a failed one.
+    ''' Rt is total free bytes after a successful read and zero after a failed one.
     ''' </summary>
     Public Function GetBytesFree() As String
 
         'asks fixnum to put this in format
         If Formatz Then
-            Return fixnum(RB)
+            Return fixnum(Rt)
         Else
-            Return Str(RB)
+            Return Str(Rt)
         End If
 
     End Function
 
     ''' <summary>
-    ''' Rt is total free bytes after a successful read and zero after a failed one.
+    ''' RB is total bytes after a successful read and zero after a failed one.
     ''' </summary>
     Public Function GetTotalSpace() As String
 
         ' asks fixnum to put this in format
         If Formatz Then
-            Return fixnum(Rt)
+            Return fixnum(RB)
         Else
-            Return Str(Rt)
+            Return Str(RB)
         End If
 
     End Function

@@ -133,9 +133,9 @@ Class DiskInfo
 
     Public Function GetBytesFree() As String
         If Formatz Then
-            GetBytesFree = fixnum(RB)
+            GetBytesFree = fixnum(Rt)
         Else
-            GetBytesFree = Str(RB)
+            GetBytesFree = Str(Rt)
         End If
     End Function
     ''' <summary>

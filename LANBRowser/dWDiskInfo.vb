@@ -159,9 +159,9 @@ Friend Class dWDiskInfo
     End Function
     Public Function GetBytesFree() As String
         If Formatz = True Then
-            Return fixnum(RB)
+            Return fixnum(Rt)
         Else
-            Return Str(RB)
+            Return Str(Rt)
         End If
     End Function
     ''' <summary>
@@ -175,9 +175,9 @@ Friend Class dWDiskInfo
 
     Public Function GetTotalSpace() As String
         If Formatz = True Then
-            Return fixnum(Rt)
+            Return fixnum(RB)
         Else
-            Return Str(Rt)
+            Return Str(RB)
         End If
     End Function
     ''' <summary>
