@@ -230,7 +230,7 @@ Partial Public Class frmLoUser
 
             'set initial program
             If Not tsInitialProgram.ToUpper = tbInitprogram.Text.ToUpper Then
-                ret4 = WTS.SetTSProfileString(sParts(0), sParts(1), WTS.WTS_CONFIG_CLASS.WTSUserConfiginherititinitialProgram, tbInitprogram.Text)
+                ret4 = WTS.SetTSProfileString(sParts(0), sParts(1), WTS.WTS_CONFIG_CLASS.WTSUserConfigInitialProgram, tbInitprogram.Text)
             End If
 
             'set starting directory
