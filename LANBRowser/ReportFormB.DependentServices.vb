@@ -492,7 +492,7 @@ Partial Public Class ReportFormB
             Done = sname.Status = ServiceControllerStatus.Stopped
             If Done = False Then
                 db.CancelIT()
-                Exit Try
+                Return False
             End If
             Call UpdateStatus(sname.MachineName, sname.DisplayName, "")
 
