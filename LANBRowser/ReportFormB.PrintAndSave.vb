@@ -235,10 +235,10 @@ Partial Public Class ReportFormB
                     For x = 0 To ListView1.Columns.Count - 1
                         If x = 0 Then
                             ' Column 0 is the item's own Text. The other columns come from
-                            ' SubItems at the same index.
+                            ' SubItems at the same index, empty past a short row's last one.
                             tstr = ListView1.Items(r).Text
                         Else
-                            If ListView1.Items(r).SubItems(x).Text IsNot Nothing Then
+                            If x < ListView1.Items(r).SubItems.Count AndAlso ListView1.Items(r).SubItems(x).Text IsNot Nothing Then
                                 tstr = tstr & ListView1.Items(r).SubItems(x).Text
                             Else
                                 tstr = tstr & ""

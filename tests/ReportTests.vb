@@ -130,6 +130,27 @@ Public Class ReportTests
     End Sub
 
     <Fact>
+    Public Sub ServicesReport_SaveWithAShortRow_WritesEveryRow()
+        Dim rb As ReportFormB = OpenReport("SERVICES", "PC1" & vbTab & "Spooler" & vbTab & "Started" & vbTab & "Automatic" & vbTab & "LocalSystem", "PC2" & vbTab & "Fax" & vbTab & "" & vbTab & "Manual")
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
+        key.SetValue("SaveDelimChar", ";")
+        key.SetValue("SaveCols", "0")
+        key.SetValue("SaveTitle", "0")
+        key.Close()
+        Dim saved As String = Path.Combine(Path.GetTempPath(), "reporttests_short.txt")
+        Dim drv As New FormsTests.Driver
+        drv.When("DialogForm", Sub(f As Form)
+                                   f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
+                                   Click(f, "Save")
+                               End Sub)
+        Dim shown As Generic.List(Of String) = LicTests.Messages(AddressOf rb.MenuItem2.PerformClick)
+        drv.Done()
+        rb.Close()
+        Assert.Empty(shown)
+        Assert.Equal({"PC1;Spooler;Started;Automatic;LocalSystem", "PC2;Fax;;Manual;"}, File.ReadAllLines(saved))
+    End Sub
+
+    <Fact>
     Public Sub SelectColumns_HidesTheUncheckedColumnsButNotTheMandatoryOnes()
         Dim rb As ReportFormB = OpenReport("SERVICES", "PC1" & vbTab & "Spooler" & vbTab & "Started" & vbTab & "Automatic" & vbTab & "LocalSystem")
         Dim drv As New FormsTests.Driver
