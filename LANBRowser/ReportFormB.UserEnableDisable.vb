@@ -654,9 +654,8 @@ Partial Public Class ReportFormB
                 For i = 0 To items.Length - 1
                     dpath = GetUserLDAPPathfromIndex(items(i))
                     If UserChanges.UnlockDomainUser(dpath) Then
-                        ' On success the row gets image 17, the same image the enable, disable and
-                        ' delete handlers refuse.
-                        lvwTemp.Items(items(i)).ImageIndex = 17
+                        ' Unlocking changes neither image the report gives a user row (0 disabled,
+                        ' 1 enabled), so on success the row keeps its image.
                     Else
                         lvwTemp.Items(items(i)).ImageIndex = 1
                     End If
@@ -676,9 +675,8 @@ Partial Public Class ReportFormB
                 For i = 0 To itemsA.Length - 1
                     dpath = GetUserLDAPPathfromIndex(itemsA(i))
                     If UserChanges.UnlockLocalUser(dpath) Then
-                        ' On success the row gets image 17, the same image the enable, disable and
-                        ' delete handlers refuse.
-                        lvwTemp.Items(itemsA(i)).ImageIndex = 17
+                        ' Unlocking changes neither image the report gives a user row (0 disabled,
+                        ' 1 enabled), so on success the row keeps its image.
                     Else
                         lvwTemp.Items(itemsA(i)).ImageIndex = 1
                     End If
