@@ -448,6 +448,9 @@ Public Class frmAddToGroup
 
     Private Sub Doit2()
         InSearch = True
+        ' No other domain can be picked until both searches are done: a pick would start Doit2
+        ' again from the wait loop below, into the same lists and flags.
+        cbdomains.Enabled = False
         lvUsersAndGroups.Items.Clear()
         ListView2.Items.Clear()
         ListView3.Items.Clear()
@@ -471,6 +474,7 @@ Public Class frmAddToGroup
         Do
             Application.DoEvents()
         Loop While Not UsersDone Or Not GroupsDone
+        cbdomains.Enabled = True
         lvUsersAndGroups.Sorting = SortOrder.None
         ' Groups are gathered in the hidden ListView3 and appended after the users, so the visible
         ' list shows users first, then groups.

@@ -868,13 +868,15 @@ Public Class JoinsTests
         Assert.Equal({"alice", "bob"}, msgs.Where(Function(m) m.StartsWith("CreatedFailed")).Select(Function(m) m.Split(" "c)(3)))
     End Sub
 
-    ''' <summary>A combo box that notes the thread of each read of its text.</summary>
+    ''' <summary>A combo box that notes the thread of each read of its text, and whether it took picks then.</summary>
     Private Class ThreadCombo
         Inherits ComboBox
         Public ReadOnly Threads As New System.Collections.Concurrent.ConcurrentBag(Of Integer)
+        Public ReadOnly EnabledAtRead As New System.Collections.Concurrent.ConcurrentBag(Of Boolean)
         Public Overrides Property Text As String
             Get
                 Threads.Add(Threading.Thread.CurrentThread.ManagedThreadId)
+                EnabledAtRead.Add(Enabled)
                 Return MyBase.Text
             End Get
             Set(ByVal value As String)
@@ -904,6 +906,27 @@ Public Class JoinsTests
             Assert.StartsWith("Error ", lv.Items.Cast(Of ListViewItem)().Single().Text)
             Assert.NotEmpty(cb.Threads)
             Assert.All(cb.Threads, Sub(id As Integer) Assert.Equal(Threading.Thread.CurrentThread.ManagedThreadId, id))
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
+    ''' Add to group: while the chosen domain's users and groups load, the domain box takes no other
+    ''' pick (it would start a second load into the same lists); once they are in, it does again.
+    ''' </summary>
+    <Fact>
+    Public Sub AddToGroup_DomainBoxTakesNoPickWhileTheListsLoad()
+        Dim f As New frmAddToGroup
+        Try
+            Dim h As IntPtr = f.Handle
+            Dim cb As New ThreadCombo
+            cb.Text = "127.0.0.1"
+            GetType(frmAddToGroup).GetProperty("cbdomains", Flags).SetValue(f, cb)
+            GetType(frmAddToGroup).GetMethod("Timer1_Tick", Flags).Invoke(f, New Object() {f, EventArgs.Empty})
+            Assert.NotEmpty(cb.EnabledAtRead)
+            Assert.DoesNotContain(True, cb.EnabledAtRead)
+            Assert.True(cb.Enabled)
         Finally
             f.Dispose()
         End Try
