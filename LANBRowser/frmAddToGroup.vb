@@ -833,14 +833,15 @@ Public Class frmAddToGroup
     End Function
 
     ''' <summary>
-    ''' A backslash at position 3 or later means the name is qualified. A leading "\\" is stripped
-    ''' first so "\\server\name" splits into server and name. Anything after a second backslash is
-    ''' ignored. If this block throws, the name falls through to the unqualified search below.
+    ''' A backslash at position 3 or later, or a leading "\\", means the name is qualified. The
+    ''' leading "\\" is stripped first so "\\server\name" splits into server and name. Anything after a
+    ''' second backslash is ignored. If this block throws, the name falls through to the unqualified
+    ''' search below.
     ''' </summary>
     Private Function VerifyDomainUser(ByVal Username As String) As String
 
         Try
-            If InStr(Username, "\") > 2 Then
+            If InStr(Username, "\") > 2 Or InStr(Username, "\\") = 1 Then
                 'splits domain\Username
                 Dim tt As String
                 tt = Username

@@ -764,9 +764,10 @@ Dim lpszNetBIOSDomainName As String
 		Dim s3 As String
 		Dim curdom As String
 		Try
-			' Only a backslash at position 3 or later takes the direct check. Example: "CORP\ann"
-			' has it at 5, so VerifyUser("CORP", "ann") is called.
-			If InStr(Username, "\") > 2 Then
+			' Only a backslash at position 3 or later, or a leading "\\", takes the direct check.
+			' Example: "CORP\ann" has it at 5, so VerifyUser("CORP", "ann") is called, and
+			' "\\PC1\ann" calls VerifyUser("PC1", "ann").
+			If InStr(Username, "\") > 2 Or InStr(Username, "\\") = 1 Then
 				s3 = Username
 				If InStr(s3, "\\") = 1 Then s3 = s3.Replace("\\", "")
 				datafields = s3.Split("\")

@@ -912,6 +912,31 @@ Public Class JoinsTests
     End Sub
 
     ''' <summary>
+    ''' Check with a computer's account typed as \\computer\name: the name is checked on that computer
+    ''' (which is not found here, so it stays as typed), not searched for in the domains.
+    ''' </summary>
+    <Theory>
+    <InlineData("frmAddToGroup")>
+    <InlineData("frmRemfromGroup")>
+    Public Sub AddOrRemoveFromGroup_CheckTakesAComputersAccountAsQualified(ByVal className As String)
+        Dim t As Type = GetType(Form1).Assembly.GetType("LANBRowser." & className)
+        Dim f As Form = CType(Activator.CreateInstance(t), Form)
+        Try
+            Dim h As IntPtr = f.Handle
+            CType(t.GetProperty("cbdomains", Flags).GetValue(f), ComboBox).Items.AddRange(New Object() {"example.com", "example.org"})
+            Dim tb As TextBox = CType(t.GetProperty("sgroups", Flags).GetValue(f), TextBox)
+            tb.Text = "\\PC1\ann"
+            Dim searched As Boolean
+            LicTests.Messages(Sub() Shows(Of frmSelCorrect)(
+                Sub() searched = Shows(Of selSearch)(Sub() t.GetMethod("Button1_Click", Flags).Invoke(f, New Object() {f, EventArgs.Empty}))))
+            Assert.False(searched)
+            Assert.Equal("\\PC1\ann", tb.Text)
+        Finally
+            f.Dispose()
+        End Try
+    End Sub
+
+    ''' <summary>
     ''' Add to group: while the chosen domain's users and groups load, the domain box takes no other
     ''' pick (it would start a second load into the same lists); once they are in, it does again.
     ''' </summary>
