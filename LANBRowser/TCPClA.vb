@@ -35,7 +35,7 @@ Friend Class TCPClA
 
             ' Send the message to the connected TcpServer. 
             stream.Write(data, 0, data.Length)
-            Dim bytes As Int32 = 0
+            Dim bytes As Int32 = -1
             ' VB array bounds are upper indexes, so this buffer holds 2049 bytes.
             data = New [Byte](2048) {}
 
@@ -57,9 +57,9 @@ Friend Class TCPClA
                 RaiseEvent Eventmsg("Timed out waiting for response")
                 Exit Sub
             End If
-            ' Reading stops once nothing is buffered; the 50 ms pause gives further bytes time to
-            ' arrive.
-            While stream.DataAvailable = True
+            ' Reading goes on until the service closes the connection, which it does once the whole
+            ' reply is written, so a pause between two chunks does not cut the reply short.
+            While bytes <> 0
                 Try
                     bytes = stream.Read(data, 0, data.Length)
                     responseData = System.Text.Encoding.ASCII.GetString(data, 0, bytes)
@@ -67,6 +67,7 @@ Friend Class TCPClA
                     System.Threading.Thread.Sleep(50)
                 Catch ex As Exception
                     RaiseEvent Eventmsg("Exception during receive " & ex.Message())
+                    bytes = 0
                 End Try
             End While
             ' Records in the reply are separated by ESC (character 27).

@@ -25,7 +25,7 @@ Friend Class TCPCli
             UnicodeChar = System.Text.Encoding.ASCII.GetBytes(Message)
             Dim stream As NetworkStream = client.GetStream()
             stream.Write(UnicodeChar, 0, UnicodeChar.Length)
-            MyCount = 0
+            MyCount = -1
             UnicodeChar = New [Byte](2048) {}
             Dim TimedOut As Int32 = 30000 ' 30 second timeout
             StringRead = "" ' begin with empty string
@@ -46,8 +46,9 @@ Friend Class TCPCli
                 RaiseEvent EventMsg("Timed out waiting for response")
                 Exit Sub
             End If
-            ' The 50 ms pause lets more of the reply arrive before DataAvailable is checked again.
-            While stream.DataAvailable
+            ' Reading goes on until the service closes the connection, which it does once the whole
+            ' reply is written, so a pause between two chunks does not cut the reply short.
+            While MyCount <> 0
 
                 Try
                     MyCount = stream.Read(UnicodeChar, 0, UnicodeChar.Length) 'read byte buffer
@@ -56,6 +57,7 @@ Friend Class TCPCli
                     System.Threading.Thread.Sleep(50)
                 Catch ex As Exception
                     RaiseEvent EventMsg("Exception during receive " & ex.Message)
+                    MyCount = 0
 
                 End Try
             End While

@@ -752,7 +752,7 @@ Friend Class frmDWAdd
             Dim stream As NetworkStream = client.GetStream()
 
             stream.Write(data, 0, data.Length)
-            Dim bytes As Int32 = 0
+            Dim bytes As Int32 = -1
             ReDim data(2048)
             Dim responseData As String = String.Empty
             ' Waits for the first reply byte in 100 ms steps for at most 3000 ms (30 polls).
@@ -773,10 +773,10 @@ Friend Class frmDWAdd
                 ZAddtolog("Timed out while trying to send information to DEVWatch")
                 Exit Sub
             End If
-            ' Reading stops the first time no bytes are buffered. The 50 ms pause after each read
-            ' gives the rest of a reply time to arrive. Each read takes up to 2049 bytes, the size
-            ' that ReDim data(2048) gives.
-            While stream.DataAvailable
+            ' Reading goes on until the service closes the connection, which it does once the whole
+            ' reply is written, so a pause between two chunks does not cut the reply short. Each
+            ' read takes up to 2049 bytes, the size that ReDim data(2048) gives.
+            While bytes <> 0
                 Try
                     bytes = stream.Read(data, 0, data.Length)
                     responseData = System.Text.Encoding.ASCII.GetString(data, 0, bytes)
@@ -784,6 +784,7 @@ Friend Class frmDWAdd
                     Thread.Sleep(50)
                 Catch ex As Exception
                     MsgBox("Exception during receive " & ex.Message)
+                    bytes = 0
                 End Try
             End While
             ' Chr(27) (ESC) separates records in the reply. Example: "Entry added" & ESC &

@@ -685,17 +685,19 @@ Friend Class frmDWAddMulti
         Application.DoEvents()
         Thread.Sleep(100)
       End While
-      ' Reading stops the first time no bytes are buffered after the 50 ms pause. Only what has
-      ' arrived by then is treated as the reply.
-      While stream.DataAvailable
+      ' Reading goes on until the service closes the connection, which it does once the whole
+      ' reply is written, so a pause between two chunks does not cut the reply short.
+      Dim bytes As Int32 = -1
+      While bytes <> 0
         Try
           ' Read the first batch of the TcpServer response bytes.
-          Dim bytes As Int32 = stream.Read(data, 0, data.Length)
+          bytes = stream.Read(data, 0, data.Length)
           retmsg = Encoding.ASCII.GetString(data, 0, bytes)
           reply += retmsg
           Thread.Sleep(50)
         Catch ex As Exception
           MsgBox("Exception during receive " + ex.Message)
+          bytes = 0
         End Try
       End While
 
