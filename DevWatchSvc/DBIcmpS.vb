@@ -773,19 +773,18 @@ Friend Class DBIcmpS
 
         For x1 = 0 To 2
             xpos = CType(InStr(1, s2, ".", CompareMethod.Binary), Short)
-            If xpos > 0 Then
-                ' Val gives 0 for non-numeric text, and values over 255 throw on the Byte
-                ' conversion.
+            If xpos > 0 AndAlso Val(Mid$(s2, 1, xpos - 1)) <= 255 Then
+                ' Val gives 0 for non-numeric text.
                 ip(x1) = CType(Val(Mid$(s2, 1, xpos - 1)), Byte)
                 s2 = Mid$(s2, xpos + 1, Len(s2))
             Else
-                ' Fewer than three dots gives 0.
+                ' Fewer than three dots, or an octet above 255 (no Byte holds it), gives 0.
                 Return CType("00000000", Integer)
             End If
 
         Next x1
-        ' The last octet uses CType, so non-numeric text throws InvalidCastException and
-        ' values over 255 throw OverflowException.
+        If Val(s2) > 255 Then Return CType("00000000", Integer)
+        ' The last octet uses CType, so non-numeric text throws InvalidCastException.
         ip(3) = CType(s2, Byte)
         s2 = ""
         x1 = 3

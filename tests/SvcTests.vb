@@ -211,6 +211,17 @@ Public Class SvcTests
     End Sub
 
     ''' <summary>
+    ''' A PING entry's dotted address with an octet above 255 (it passes the IP check) converts to no
+    ''' address rather than overflowing the byte it is put in (icmp.dll, which comes next, is Windows').
+    ''' </summary>
+    <Fact>
+    Public Sub PingAddressWithAnOctetAbove255ConvertsToNoAddress()
+        Dim convert As Reflection.MethodInfo = GetType(DevWatchSvc.DBIcmpS).GetMethod("convert", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static)
+        Assert.Equal(0, CInt(convert.Invoke(Nothing, New Object() {"10.0.300.1"})))
+        Assert.Equal(0, CInt(convert.Invoke(Nothing, New Object() {"10.0.0.300"})))
+    End Sub
+
+    ''' <summary>
     ''' A one-message SMTP server: answers each command and keeps what the client sent. A listener
     ''' stopped before any mail, or a client gone mid-session, ends it quietly (it runs on a thread of its own).
     ''' </summary>
