@@ -123,6 +123,9 @@ Partial Public Class Form1
         SetTaskStatus(mtasknum, TaskStatuses.running)
         scollection = Nothing
         shares = New EnumerateFileS
+        AddHandler shares.FError, AddressOf Shares_FError
+        AddHandler shares.FoundFile, AddressOf shares_FoundFile
+        AddHandler shares.SearchSubDir, AddressOf Shares_SearchSubDir
         shares.GetExclusions("FILEQUERY1")
         ' Termination is checked only after a server's scan returns, so a stop request takes
         ' effect between servers. The status is set to finished either way.
@@ -139,11 +142,11 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Shares_FError(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer) Handles shares.FError
+    Private Sub Shares_FError(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer)
         NTFSWriteToFIle(server, share, Errormessage, "-", "-", tasknum)
     End Sub
 
-    Private Sub shares_FoundFile(ByVal server As String, ByVal share As String, ByVal FileName As String, ByVal mytasknumber As Integer) Handles shares.FoundFile
+    Private Sub shares_FoundFile(ByVal server As String, ByVal share As String, ByVal FileName As String, ByVal mytasknumber As Integer)
 
         Dim p As Int32
         Dim w As String
@@ -175,7 +178,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub Shares_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As NTFSPermStruct, ByVal mytasknumber As Integer) Handles shares.SearchSubDir
+    Private Sub Shares_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As NTFSPermStruct, ByVal mytasknumber As Integer)
 
         Dim Tdata As SearchParameters
         Dim SA() As String
@@ -298,6 +301,8 @@ Partial Public Class Form1
         SetTaskStatus(mtasknum, TaskStatuses.running)
         scollection = Nothing
         W32Fileprops = New FilePropsEnum
+        AddHandler W32Fileprops.Finfo, AddressOf W32FileProps_Finfo
+        AddHandler W32Fileprops.SearchSubDir, AddressOf W32FileProps_SearchSubDir
         W32Fileprops.GetExclusions("FILEQUERY2")
         For Each servercurr In items
             Dim server As String = servercurr
@@ -313,7 +318,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub W32FileProps_Finfo(ByVal server As String, ByVal Filename As String, ByVal name As String, ByVal productname As String, ByVal productversion As String, ByVal companyname As String, ByVal fileversion As String, ByVal Filedescription As String, ByVal originalfilename As String, ByVal legalCopyRight As String, ByVal internalname As String, ByVal isdebug As String, ByVal fsize As String, ByVal created As String, ByVal modified As String, ByVal tasknum As Integer) Handles W32Fileprops.Finfo
+    Private Sub W32FileProps_Finfo(ByVal server As String, ByVal Filename As String, ByVal name As String, ByVal productname As String, ByVal productversion As String, ByVal companyname As String, ByVal fileversion As String, ByVal Filedescription As String, ByVal originalfilename As String, ByVal legalCopyRight As String, ByVal internalname As String, ByVal isdebug As String, ByVal fsize As String, ByVal created As String, ByVal modified As String, ByVal tasknum As Integer)
         ' Strips "\\", the server name and the next "\" from the path. Example: server "SRV1" or
         ' "\\SRV1" and "\\SRV1\c$\x\a.dll" start at character 8, giving "c$\x\a.dll".
         Dim rfilename As String = Mid(Filename, Len(server.TrimStart("\"c)) + 4, Len(Filename))
@@ -350,7 +355,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub W32FileProps_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As FilePropertyStruct, ByVal mytasknumber As Integer) Handles W32Fileprops.SearchSubDir
+    Private Sub W32FileProps_SearchSubDir(ByVal servername As String, ByVal filename As String, ByRef ntinfo As FilePropertyStruct, ByVal mytasknumber As Integer)
         W32Fileprops.SearchDrive(servername, filename, ntinfo, mytasknumber)
     End Sub
 #Region "FileContents"
@@ -369,7 +374,7 @@ Partial Public Class Form1
     Private Sub filecont_fileserv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filecont_fileserv.Click
         DoFileContents()
     End Sub
-    Private Sub W32FoundFile_FoundFile(ByVal server As String, ByVal share As String, ByVal findstring As String, ByVal tasknum As Integer) Handles W32FileContents.FoundFile
+    Private Sub W32FoundFile_FoundFile(ByVal server As String, ByVal share As String, ByVal findstring As String, ByVal tasknum As Integer)
         Dim p As Int32
         Dim v() As String
         Dim w As String
@@ -416,7 +421,7 @@ Partial Public Class Form1
 
     End Sub
 
-    Private Sub w32filecontents_SearchSubDir(ByVal server As String, ByVal filename As String, ByRef FPropInfo As FileContentStruct, ByVal tasknum As Integer) Handles W32FileContents.SearchSubDir
+    Private Sub w32filecontents_SearchSubDir(ByVal server As String, ByVal filename As String, ByRef FPropInfo As FileContentStruct, ByVal tasknum As Integer)
         W32FileContents.SearchDrive(server, filename, FPropInfo, tasknum)
     End Sub
 
@@ -488,6 +493,8 @@ Partial Public Class Form1
         ' A new FileContents object is created for each task, and InitStuff runs before any drive
         ' is searched.
         W32FileContents = New FileContents
+        AddHandler W32FileContents.FoundFile, AddressOf W32FoundFile_FoundFile
+        AddHandler W32FileContents.SearchSubDir, AddressOf w32filecontents_SearchSubDir
         w32filecontents.InitStuff()
         For Each servercurr In items
             Dim server As String = servercurr
@@ -606,13 +613,17 @@ Partial Public Class Form1
 
 #End Region
 #Region "Shares"
-    Private WithEvents shares As EnumerateFileS
+    ' One per task thread, so a task started later does not replace the one an earlier task still
+    ' walks with.
+    <ThreadStatic()> Private Shared shares As EnumerateFileS
 
 
 #End Region
 #Region "FileProps"
-    Private WithEvents W32Fileprops As FilePropsEnum
+    ' One per task thread, as shares is.
+    <ThreadStatic()> Private Shared W32Fileprops As FilePropsEnum
 #End Region
-    Private WithEvents W32FileContents As FileContents
+    ' One per task thread, as shares is.
+    <ThreadStatic()> Private Shared W32FileContents As FileContents
 
 End Class

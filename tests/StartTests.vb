@@ -475,4 +475,48 @@ Public Class StartTests
         Assert.Equal(lines, File.ReadAllLines(inc))
     End Sub
 
+    ''' <summary>
+    ''' A file job restarted on a folder of many folders, and the same job restarted on another folder
+    ''' while the first still runs: the first job's log still holds the file of each of its folders.
+    ''' </summary>
+    <Theory>
+    <InlineData("FILESECURITY", "*.txt" & vbTab & "True" & vbTab & "False" & vbTab & "0" & vbTab & "True")>
+    <InlineData("FILEPROPERTIES", "*.txt" & vbTab & "True" & vbTab & "False" & vbTab & "0")>
+    <InlineData("FILECONTENT", "*.txt" & vbTab & "True" & vbTab & "False" & vbTab & "0|needle|0" & vbTab & "0")>
+    Public Sub FileJob_SecondStartedWhileTheFirstRuns_LeavesTheFirstAllItsFolders(ByVal type As String, ByVal parms As String)
+        Dim f As Form1 = MainWindow()
+        Dim dir As String = GLobals.DefDir.TrimEnd("\"c)
+        GLobals.Refreshdir = dir & "\tmp"
+        For n As Integer = 1 To 200
+            Directory.CreateDirectory(Path.Combine(dir, "a", "d" & n))
+            File.WriteAllText(Path.Combine(dir, "a", "d" & n, "f.txt"), "needle")
+        Next
+        Directory.CreateDirectory(Path.Combine(dir, "b", "d1"))
+        File.WriteAllText(Path.Combine(dir, "b", "d1", "g.txt"), "needle")
+        Dim restart As Func(Of String, Integer) = Function(folder As String)
+                                                      Dim task As Integer = GLobals.AddtoTaskList("x", type, "NORMAL")
+                                                      File.WriteAllLines(Path.Combine(dir, "tmp", "refresh" & task), {"DEVICE=tmp"}.Concat((dir.Substring(5).Replace("/", "\") & "\" & folder & vbTab & parms).Split("|"c).Select(Function(p) "PARMS=" & p)))
+                                                      GetType(Form1).GetMethod("RestartTask", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, {Array.FindIndex(GLobals.Tasks, Function(t) t.taskid = task)})
+                                                      Return task
+                                                  End Function
+        Dim after As Integer = restart("a")
+        Dim jobs As Func(Of GLobals.TaskStuff()) = Function() If(GLobals.Tasks, {}).Where(Function(t) t.taskid > after).ToArray()
+        Dim until As Date = Date.Now.AddSeconds(30)
+        Do Until (jobs().Length = 1 AndAlso File.Exists(jobs()(0).taskfile)) Or Date.Now > until
+            Application.DoEvents()
+        Loop
+        Dim first As String = jobs()(0).taskfile
+        restart("b")
+        Do Until (jobs().Length = 2 AndAlso jobs().All(Function(t) t.taskStatus = GLobals.TaskStatuses.finished Or t.taskStatus = GLobals.TaskStatuses.Completed)) Or Date.Now > until
+            Application.DoEvents()
+            Threading.Thread.Sleep(20)
+        Loop
+        Dim found As Integer = File.ReadAllLines(first).Count(Function(l) l.Contains("f.txt"))
+        f.Close()
+        For Each r As ReportFormB In Application.OpenForms.OfType(Of ReportFormB)().ToList()
+            r.Close()
+        Next
+        Assert.Equal(200, found)
+    End Sub
+
 End Class
