@@ -86,12 +86,13 @@ Public Class frmFileCompare
         Dim nindex As Integer
         s = tbsourcedir.Text
         ' The last path segment is the file mask only if it contains "*". For C$\Data\*.txt the
-        ' mask is "*.txt", and the path is the first 13 - (5 + 1) = 7 characters, "C$\Data".
+        ' mask is "*.txt", and the path is the first 13 - (5 + 1) = 7 characters, "C$\Data". A mask
+        ' alone, such as "*.txt", gives an empty path.
         sl = s.Split("\")
         nindex = sl.GetUpperBound(0)
         If InStr(1, sl(nindex), "*") > 0 Then
             TempFileComp.DeviceMask = sl(nindex)
-            TempFileComp.DevicePaths = Mid$(s, 1, Len(s) - (Len(sl(nindex)) + 1))
+            TempFileComp.DevicePaths = Mid$(s, 1, Math.Max(0, Len(s) - (Len(sl(nindex)) + 1)))
         Else
             TempFileComp.DevicePaths = s
             ' With no wildcard, including an empty box, the whole text is the path and every file
@@ -150,7 +151,7 @@ Public Class frmFileCompare
         nindex = sl.GetUpperBound(0)
         If InStr(1, sl(nindex), "*") > 0 Then
             TempPR.DeviceMask = sl(nindex)
-            TempPR.DevicePaths = Mid$(s, 1, Len(s) - (Len(sl(nindex)) + 1))
+            TempPR.DevicePaths = Mid$(s, 1, Math.Max(0, Len(s) - (Len(sl(nindex)) + 1)))
         Else
             TempPR.DevicePaths = s
             TempPR.DeviceMask = "*.*"

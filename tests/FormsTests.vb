@@ -445,4 +445,24 @@ Public Class FormsTests
         Assert.Equal(0, New DBICMP().convert("10.0.0.300"))
     End Sub
 
+    ''' <summary>A source directory that is only a file mask, with no folder before it, is taken by OK.</summary>
+    <Fact>
+    Public Sub FileCompare_SourceMaskWithoutFolder_IsTakenByOk()
+        Settings()
+        Dim fc As New frmFileCompare
+        fc.Show()
+        fc.tbsource.Text = "PC1"
+        fc.tbsourcedir.Text = "*.txt"
+        fc.rbrecall.Checked = True
+        fc.ListView1.Items.Add(New ListViewItem({"PC2", "*.txt"}))
+        Try
+            fc.Button8.PerformClick()
+            Assert.Equal(DialogResult.OK, fc.DialogResult)
+            Assert.Equal("*.txt", GLobals.TempFileComp.DeviceMask)
+        Finally
+            GLobals.GlobalCollection.Clear()
+            fc.Dispose()
+        End Try
+    End Sub
+
 End Class
