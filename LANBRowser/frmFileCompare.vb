@@ -445,6 +445,8 @@ Public Class frmFileCompare
         Dim lbf As New LBFavs
         Dim sps As SearchParameters
         sps = GetSearchparms()
+        ' No parameters come back when GetSearchparms has refused the recursion count.
+        If sps.OtherParameters Is Nothing Then Exit Sub
         If ListView1.Items.Count = 0 Then Exit Sub
         'Save the list of selected devices in an array:
         Dim ax() As String

@@ -465,4 +465,32 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>
+    ''' Recurse only with no count: Save to Favorites shows the message and asks for no name, so no
+    ''' favourite is saved without its parameters.
+    ''' </summary>
+    <Fact>
+    Public Sub FileCompare_RecurseOnlyWithoutCount_SavesNoFavorite()
+        Settings()
+        Dim fc As New frmFileCompare
+        fc.Show()
+        fc.rbreconly.Checked = True
+        fc.tbRecurseCount.Text = ""
+        fc.ListView1.Items.Add(New ListViewItem({"PC2", "*.txt"}))
+        Dim asked As Boolean = False
+        Dim drv As New Driver
+        drv.When("frmAddFavs", Sub(f As Form)
+                                   asked = True
+                                   f.Close()
+                               End Sub)
+        Try
+            Dim msgs As List(Of String) = LicTests.Messages(Sub() fc.bnFav.PerformClick())
+            Assert.Equal({"The recursive count must be at least 1"}, msgs.ToArray())
+            Assert.False(asked)
+        Finally
+            drv.Done()
+            fc.Dispose()
+        End Try
+    End Sub
+
 End Class
