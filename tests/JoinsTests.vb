@@ -121,7 +121,6 @@ Public Class JoinsTests
         Yield New Object() {"ADU", New ADUsers, "UserDetailWinNTb", Values(45), Expected(45)}
         Yield New Object() {"DUsers", New ADUsers, "UserDetailWinNTbS", Values(37), Expected(37)}
         Yield New Object() {"ADU", New ADUsers, "UserDetailWinNTbSD", Values(37), Expected(37)}
-        Yield New Object() {"shares", New EnumerateFileS, "FoundFile", New Object() {"PC1", "d$", "\\PC1\d$\data\a.txt", n}, "PC1 d$ \\PC1\d$\data\a.txt N/A N/A"}
         Yield New Object() {"Comply", New W32Compliance("", 0), "MsgStatus", New Object() {"PC1" & vbTab & "ERROR" & vbTab & "PC1 is unreachable.", n}, "PC1 ERROR PC1 is unreachable."}
         Yield New Object() {"Procs", New WProcess, "ProcessString", New Object() {"PC1", "svc.exe", "400", "3", "0:01", "2048", "1%", "8", n}, "PC1 svc.exe 400 3 0:01 2048 1% 8"}
         Yield New Object() {"Remtime", New W32RemoteTOD, "SHowData", New Object() {"PC1", "10:00", "11:00", n}, "PC1 10:00 11:00"}

@@ -76,6 +76,8 @@ Public Class StartTests
         Dim k As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
         k.SetValue("AutoLoad", "0")
         k.Close()
+        ' Tasks that earlier tests left are dropped: the main window's timer would open their reports.
+        GLobals.Tasks = Nothing
         Dim f As New Form1
         f.Show()
         Return f
@@ -421,8 +423,6 @@ Public Class StartTests
     Public Sub RestartedTask_AndAJobStartedRightAfter_EachKeepTheirOwnDevice()
         ' A System Uptime task on PC1 restarts, and Tools > System Uptime on the selected PC2 follows
         ' at once: each new task's refresh file lists its own device only.
-        ' Tasks that earlier tests left are dropped: the main window's timer would open their reports.
-        GLobals.Tasks = Nothing
         Dim f As Form1 = MainWindow()
         GLobals.Refreshdir = GLobals.DefDir & "tmp"
         Dim task As Integer = GLobals.AddtoTaskList("System Uptime(PC1 ..", "SYSTEM UPTIME", "NORMAL")
