@@ -138,9 +138,9 @@ Public Class DwClientTests
     End Sub
 
     <Fact>
-    Public Sub ReplyWhoseLastRecordHasNoSeparatorIsRaisedOnce()
-        ' A reply read in one go whose last record has no ESC after it, the connection closed after
-        ' it as the services do: each client must raise that record once and return.
+    Public Sub ReplyInTwoPartsWhoseLastRecordHasNoSeparatorIsRaisedOnceWhole()
+        ' A reply in two parts 300 ms apart whose last record has no ESC after it, the connection
+        ' closed after it as the services do: each client must raise that whole record once and return.
         Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 13000)
         l.Start()
         Dim serve As New Thread(Sub()
@@ -149,7 +149,9 @@ Public Class DwClientTests
                                             Using c As Net.Sockets.TcpClient = l.AcceptTcpClient()
                                                 Dim buf(255) As Byte
                                                 c.GetStream().Read(buf, 0, buf.Length)
-                                                c.GetStream().Write(Text.Encoding.ASCII.GetBytes(r), 0, r.Length)
+                                                c.GetStream().Write(Text.Encoding.ASCII.GetBytes(r), 0, 15)
+                                                Thread.Sleep(300)
+                                                c.GetStream().Write(Text.Encoding.ASCII.GetBytes(r), 15, r.Length - 15)
                                             End Using
                                         Next
                                     Catch ex As Exception
@@ -211,43 +213,4 @@ Public Class DwClientTests
         End Try
     End Sub
 
-    ''' <summary>
-    ''' The same for the alarms and events replies (TCPClA, TCPCli): the whole file path is raised.
-    ''' </summary>
-    <Fact>
-    Public Sub AlarmsAndEventsRepliesInTwoPartsAreReadWhole()
-        Dim l As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 13000)
-        l.Start()
-        Dim serve As New Thread(Sub()
-                                    Try
-                                        For Each r As String In New String() {"SENDALARMS: /tmp/a.txt" & Chr(27), "SENDEVENTS: /tmp/e.txt" & Chr(27)}
-                                            Using c As Net.Sockets.TcpClient = l.AcceptTcpClient()
-                                                Dim buf(255) As Byte
-                                                c.GetStream().Read(buf, 0, buf.Length)
-                                                c.GetStream().Write(Text.Encoding.ASCII.GetBytes(r), 0, 15)
-                                                Thread.Sleep(300)
-                                                c.GetStream().Write(Text.Encoding.ASCII.GetBytes(r), 15, r.Length - 15)
-                                            End Using
-                                        Next
-                                    Catch ex As Exception
-                                        ' The listener was stopped.
-                                    End Try
-                                End Sub)
-        serve.IsBackground = True
-        serve.Start()
-        Try
-            GLobals.DWAlarmForm = New Form
-            GLobals.DWEventForm = New Form
-            Dim got As New List(Of String)
-            Dim a As New TCPClA
-            AddHandler a.AddAlarms, Sub(s) got.Add(s)
-            a.SendTCP("SENDALARMS:")
-            Dim e As New TCPCli
-            AddHandler e.Addevents, Sub(s) got.Add(s)
-            e.SendTCP("SENDEVENTS:")
-            Assert.Equal(New String() {"/tmp/a.txt", "/tmp/e.txt"}, got.ToArray)
-        Finally
-            l.Stop()
-        End Try
-    End Sub
 End Class
