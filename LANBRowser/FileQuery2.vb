@@ -890,13 +890,13 @@ Public Class FileQuery2
         Dim S As String = tbQueryString.Text
         ' The last backslash segment is the file mask only if it contains "*". "C$\Logs\*.log"
         ' gives DevicePaths "C$\Logs" and DeviceMask "*.log". "C$\Logs" gives DevicePaths
-        ' "C$\Logs" and mask "*.*".
+        ' "C$\Logs" and mask "*.*". A mask alone, such as "*.dll", gives an empty path.
         Dim DevPath() As String = S.Split("\")
         Dim I As Integer = DevPath.GetUpperBound(0)
 
         If InStr(1, DevPath(I), "*") > 0 Then
             F.DeviceMask = DevPath(I)
-            F.DevicePaths = Mid(S, 1, Len(S) - (Len(DevPath(I)) + 1))
+            F.DevicePaths = Mid(S, 1, Math.Max(0, Len(S) - (Len(DevPath(I)) + 1)))
 
         Else
             F.DevicePaths = S

@@ -493,4 +493,26 @@ Public Class FormsTests
         End Try
     End Sub
 
+    ''' <summary>A file properties query that is only a file mask, with no folder before it, is taken by OK.</summary>
+    <Fact>
+    Public Sub FileProps_QueryMaskWithoutFolder_IsTakenByOk()
+        Settings()
+        GLobals.DetailedQuery = "FILEPROPS"
+        LANBmain.MainForm = New Form1
+        Dim q As New FileQuery2
+        q.Show()
+        q.ListView2.Items.Add(New ListViewItem({"PC1", "NT"}))
+        q.tbQueryString.Text = "*.dll"
+        q.rbrecall.Checked = True
+        Try
+            Assert.Empty(LicTests.Messages(Sub() q.bnOk.PerformClick()))
+            Assert.Equal(DialogResult.OK, q.DialogResult)
+            Assert.StartsWith(vbTab & "*.dll" & vbTab, GLobals.SearchStuff.OtherParameters(0))
+        Finally
+            GLobals.GlobalCollection.Clear()
+            q.Dispose()
+            LANBmain.MainForm.Dispose()
+        End Try
+    End Sub
+
 End Class
