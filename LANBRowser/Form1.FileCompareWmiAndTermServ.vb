@@ -18,7 +18,9 @@ Partial Public Class Form1
 #Region " Windows Form Designer generated code "
 #End Region
 
-    Private WithEvents W32FileComp As FileCompare
+    ' One per task thread, so a compare task started later does not replace the one an earlier task
+    ' still compares with.
+    <ThreadStatic()> Private Shared W32FileComp As FileCompare
 
     <System.Diagnostics.DebuggerStepThrough()> _
     Private Sub FileCompThread1()
@@ -105,6 +107,8 @@ Partial Public Class Form1
         GLobals.SetTaskStatus(tasknumber, GLobals.TaskStatuses.running)
         mmparms = Nothing
         W32FileComp = New FileCompare
+        AddHandler W32FileComp.FError, AddressOf W32FileComp_Ferror
+        AddHandler W32FileComp.FoundFile2, AddressOf w32FileCOmp_FoundFile2
         ' This temp file is shared by every machine in the loop as the first file passed to
         ' CompareFiles. It is deleted only after the loop ends.
         Dim TmpFileName As String = GLobals.GetTempFileName()

@@ -535,7 +535,7 @@ Partial Public Class Form1
     Private Sub filecomp_fileserv_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles filecomp_fileserv.Click
         dofilecompare()
     End Sub
-    Private Sub W32FileComp_Ferror(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer) Handles W32FileComp.FError
+    Private Sub W32FileComp_Ferror(ByVal server As String, ByVal share As String, ByVal Errormessage As String, ByVal tasknum As Integer)
         Dim p As Int32
         Dim v() As String
         Dim w As String
@@ -574,7 +574,7 @@ Partial Public Class Form1
     ''' <summary>
     ''' Compare results skip SearchOk, so every difference reported for the task is logged.
     ''' </summary>
-    Private Sub w32FileCOmp_FoundFile2(ByVal server As String, ByVal dserver As String, ByVal share As String, ByVal comppath As String, ByVal FileName As String, ByVal reason As String, ByVal fsize As String, ByVal fdate As String, ByVal tasknum As Integer) Handles W32FileComp.FoundFile2
+    Private Sub w32FileCOmp_FoundFile2(ByVal server As String, ByVal dserver As String, ByVal share As String, ByVal comppath As String, ByVal FileName As String, ByVal reason As String, ByVal fsize As String, ByVal fdate As String, ByVal tasknum As Integer)
         Dim p As Int32
         Dim v() As String
         Dim w As String
