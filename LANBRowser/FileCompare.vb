@@ -224,6 +224,7 @@ Friend Class FileCompare
                 ZAddtolog("One of the source directories is empty")
                 Exit Sub
             End If
+            If src Is Nothing Then src = New String() {}
             For x = 0 To dst.Length - 1
                 parsed2 = dst(x).Split(ControlChars.Tab)
                 If parsed2.Length <> 2 Then
@@ -296,6 +297,7 @@ Friend Class FileCompare
                 ZAddtolog("One of the source directories is empty")
                 Exit Sub
             End If
+            If dst Is Nothing Then dst = New String() {}
             For x = 0 To src.Length - 1
                 parsed1 = src(x).Split(ControlChars.Tab)
                 ' The same rule as for folders, but with four fields. The writer emits "FILE "
@@ -380,6 +382,7 @@ Friend Class FileCompare
                 ZAddtolog("One of the source directories is empty")
                 Exit Sub
             End If
+            If src Is Nothing Then src = New String() {}
             For x = 0 To dst.Length - 1
                 parsed2 = dst(x).Split(ControlChars.Tab)
                 If parsed2.Length <> 4 Then
@@ -639,7 +642,8 @@ Friend Class FileCompare
         Else
             For pass = 0 To 1
                 ' The lists are rebuilt for each pass. A pass with no matching lines leaves its
-                ' list as Nothing, and each check then ends with a log entry.
+                ' list as Nothing: a check with nothing of that side to walk ends with a log entry,
+                ' and one that looks into that side takes it as empty.
                 srclist = Nothing
                 dstlist = Nothing
                 srccount = 0

@@ -641,6 +641,40 @@ Public Class JoinsTests
         report.Close()
     End Sub
 
+    ''' <summary>
+    ''' A source of files only compared with a folder holding only a folder: the file missing on the
+    ''' compared device and the folder missing on the source are both reported.
+    ''' </summary>
+    <Fact>
+    Public Sub FileCompare_ReportsWhatASideLacksWhenItHoldsNothingOfThatKind()
+        Dim f As Form1 = NewForm()
+        Dim root As String = Path.Combine(Path.GetTempPath(), "joinstests")
+        For Each d As String In {"fsrc", "fdst"}
+            If Directory.Exists(Path.Combine(root, d)) Then Directory.Delete(Path.Combine(root, d), True)
+        Next
+        Directory.CreateDirectory(Path.Combine(root, "fsrc"))
+        Directory.CreateDirectory(Path.Combine(root, "fdst", "sub"))
+        IO.File.WriteAllText(Path.Combine(root, "fsrc", "a.txt"), "x")
+        GLobals.GlobalCollection.Clear()
+        Answer(Of frmFileCompare)(Sub(fc As frmFileCompare)
+                                      fc.tbsource.Text = "tmp"
+                                      fc.tbsourcedir.Text = "joinstests\fsrc\*.*"
+                                      fc.ListView1.Items.Clear()
+                                      fc.ListView1.Items.Add(New ListViewItem(New String() {"tmp", "joinstests\fdst\*.*"}))
+                                      fc.ifd.Checked = False
+                                      fc.ifs.Checked = False
+                                      fc.rbrecall.Checked = True
+                                      fc.Button8.PerformClick()
+                                  End Sub)
+        f.filecomp_fileserv.PerformClick()
+        Dim report As Form = Nothing
+        LicTests.Messages(Sub() report = ReportOf(f, "FileCompare", 10))
+        Dim r() As String = Rows(TaskOf(report))
+        report.Close()
+        Assert.Contains(r, Function(l) l.Contains("a.txt") AndAlso l.Contains("REMOTE FILE NOT FOUND"))
+        Assert.Contains(r, Function(l) l.Contains("sub"))
+    End Sub
+
     <Fact>
     Public Sub DetailedQuery_WhereLineWithoutValueKeepsTheDialogAndFreesTheTargets()
         LANBmain.MainForm = NewForm()
