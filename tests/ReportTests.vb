@@ -138,6 +138,7 @@ Public Class ReportTests
         key.SetValue("SaveTitle", "0")
         key.Close()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "reporttests_short.txt")
+        File.Delete(saved)
         Dim drv As New FormsTests.Driver
         drv.When("DialogForm", Sub(f As Form)
                                    f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
