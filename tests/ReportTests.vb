@@ -233,6 +233,8 @@ Public Class ReportTests
         GLobals.Refreshdir = GLobals.DefDir & "tmp"
         File.WriteAllLines(Path.GetFullPath((GLobals.Refreshdir & "\refresh" & GLobals.ReportTaskId).Replace("\", "/")), {"DEVICE=PC1", "QTYPE=DISK INFORMATION", "OPTION FIELD1=Drive", "OPTION OP==", "OPTION FIELD2=C:", "OPTION ANDOR=1", "OPTION FIELD1=Label", "OPTION OP==", "OPTION FIELD2=System", "OPTION ANDOR=0"})
         Dim favDir As String = Path.GetFullPath((GLobals.DefDir & "Favorites").Replace("\", "/"))
+        ' A favourite of that name left by an earlier run would make the dialog ask to overwrite it.
+        If Directory.Exists(favDir) Then Array.ForEach(Directory.GetFiles(favDir, "twoopts", SearchOption.AllDirectories), AddressOf File.Delete)
         Dim drv As New FormsTests.Driver
         drv.When("frmAddFavs", Sub(f As Form)
                                    CType(f, frmAddFavs).fName.Text = "twoopts"
