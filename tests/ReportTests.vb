@@ -55,6 +55,28 @@ Public Class ReportTests
     End Sub
 
     ''' <summary>
+    ''' Saves the report through File > Save, fields split by ";", no title, column headers if
+    ''' saveCols is "1", answering the save dialog with the file saved (removed first, so the dialog
+    ''' asks no overwrite question). Returns the messages the save showed.
+    ''' </summary>
+    Private Shared Function SaveThroughDialog(ByVal rb As ReportFormB, ByVal saveCols As String, ByVal saved As String) As Generic.List(Of String)
+        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
+        key.SetValue("SaveDelimChar", ";")
+        key.SetValue("SaveCols", saveCols)
+        key.SetValue("SaveTitle", "0")
+        key.Close()
+        File.Delete(saved)
+        Dim drv As New FormsTests.Driver
+        drv.When("DialogForm", Sub(f As Form)
+                                   f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
+                                   Click(f, "Save")
+                               End Sub)
+        SaveThroughDialog = LicTests.Messages(AddressOf rb.MenuItem2.PerformClick)
+        drv.Done()
+        Assert.Equal(0, drv.Pending)
+    End Function
+
+    ''' <summary>
     ''' Runs print (a File > Print click) and returns the lines of the document the print dialog was
     ''' given; the dialog is cancelled (no printer here).
     ''' </summary>
@@ -76,26 +98,13 @@ Public Class ReportTests
         Dim rb As ReportFormB = OpenReport("EVENTLOG", Record("PC1", "Application", "disk full"), Record("PC2", "System", "late"))
         Assert.Equal({"PC1|Application|disk full", "PC2|System|late"}, rb.ListView1.Items.Cast(Of ListViewItem).Select(Function(i) i.Text & "|" & i.SubItems(1).Text & "|" & i.SubItems(10).Text).ToArray())
 
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
-        key.SetValue("SaveDelimChar", ";")
-        key.SetValue("SaveCols", "1")
-        key.SetValue("SaveTitle", "0")
-        key.Close()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "reporttests_saved.txt")
-        File.Delete(saved)
-        Dim drv As New FormsTests.Driver
-        drv.When("DialogForm", Sub(f As Form)
-                                   f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
-                                   Click(f, "Save")
-                               End Sub)
-        rb.MenuItem2.PerformClick()
-        drv.Done()
+        SaveThroughDialog(rb, "1", saved)
         Dim tmpFiles() As String = Directory.GetFiles(Path.Combine(GLobals.DefDir, "tmp"))
         Dim printed() As String = PrintedLines(AddressOf rb.MenuItem3.PerformClick)
         rb.Close()
 
         Assert.Equal(tmpFiles, Directory.GetFiles(Path.Combine(GLobals.DefDir, "tmp")))
-        Assert.Equal(0, drv.Pending)
         Dim lines() As String = File.ReadAllLines(saved)
         Assert.Equal("Device;Eventlog;Status", String.Join(";", lines(0).Split(";"c).Take(3)))
         Assert.Equal({"PC1;Application;Error", "PC2;System;Error"}, lines.Skip(1).Select(Function(l) String.Join(";", l.Split(";"c).Take(3))).ToArray())
@@ -132,20 +141,8 @@ Public Class ReportTests
     <Fact>
     Public Sub ServicesReport_SaveWithAShortRow_WritesEveryRow()
         Dim rb As ReportFormB = OpenReport("SERVICES", "PC1" & vbTab & "Spooler" & vbTab & "Started" & vbTab & "Automatic" & vbTab & "LocalSystem", "PC2" & vbTab & "Fax" & vbTab & "" & vbTab & "Manual")
-        Dim key As Microsoft.Win32.RegistryKey = Microsoft.Win32.Registry.LocalMachine.CreateSubKey(GLobals.AppRegParmPath)
-        key.SetValue("SaveDelimChar", ";")
-        key.SetValue("SaveCols", "0")
-        key.SetValue("SaveTitle", "0")
-        key.Close()
         Dim saved As String = Path.Combine(Path.GetTempPath(), "reporttests_short.txt")
-        File.Delete(saved)
-        Dim drv As New FormsTests.Driver
-        drv.When("DialogForm", Sub(f As Form)
-                                   f.Controls.OfType(Of ComboBox).First(Function(c) c.DropDownStyle = ComboBoxStyle.DropDown).Text = saved
-                                   Click(f, "Save")
-                               End Sub)
-        Dim shown As Generic.List(Of String) = LicTests.Messages(AddressOf rb.MenuItem2.PerformClick)
-        drv.Done()
+        Dim shown As Generic.List(Of String) = SaveThroughDialog(rb, "0", saved)
         rb.Close()
         Assert.Empty(shown)
         Assert.Equal({"PC1;Spooler;Started;Automatic;LocalSystem", "PC2;Fax;;Manual;"}, File.ReadAllLines(saved))
