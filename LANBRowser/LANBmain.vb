@@ -343,9 +343,9 @@ Module LANBmain
     ''' </summary>
     Private Function GetLastCheckRun() As String
         Dim valuename As String = "LastUpdateRun"
-        Dim rk As RegistryKey = Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath, True)
 
         Try
+            Dim rk As RegistryKey = Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath, True)
             Dim lastcheck As String = rk.GetValue(valuename)
             If lastcheck Is Nothing Then
                 Return CStr(DateAdd("d", -8, DateTime.Now))
@@ -368,12 +368,12 @@ Module LANBmain
         Dim valuename As String = "LastUpdateRun"
         Dim valuedata As String = DateTime.Now.ToString()
 
-        Dim rk As RegistryKey = Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath, True)
         Try
+            Dim rk As RegistryKey = Registry.LocalMachine.OpenSubKey(GLobals.AppRegParmPath, True)
             rk.SetValue(valuename, valuedata)
+            rk.Close()
         Catch ex As Exception
         End Try
-        rk.Close()
 
     End Sub
 
