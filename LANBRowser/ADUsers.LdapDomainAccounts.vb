@@ -443,6 +443,7 @@ Partial Public Class ADUsers
             dom1 = TheDevOrDomain
             Dim newdom As New DirectoryEntry("LDAP://" + TheDevOrDomain)
             Dim srch As New DirectorySearcher(newdom)
+            srch.PageSize = 1000
             ' Unlike the newer search, this filter also returns computer accounts, because they
             ' have objectClass user.
             srch.Filter = "(objectclass= User)"

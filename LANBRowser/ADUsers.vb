@@ -331,6 +331,9 @@ Partial Public Class ADUsers
             Dim ObjTypes As String
             Rusers = New DirectoryEntry("LDAP://" & TheDevOrDomain)
             Surusers = New System.DirectoryServices.DirectorySearcher(Rusers)
+            ' A nonzero PageSize makes FindAll page through results, so domains with more users
+            ' than the server's size limit are listed whole.
+            Surusers.PageSize = 1000
             Dim theComputer As DirectoryEntry
 
 

@@ -418,6 +418,9 @@ Partial Public Class ADUsers2
             Dim domainagain As String = TheDevOrDomain
             Using entry As New DirectoryEntry("LDAP://" & TheDevOrDomain)
             Using searcher As New DirectorySearcher(entry)
+            ' A nonzero PageSize makes FindAll page through results, so domains with more users
+            ' than the server's size limit are listed whole.
+            searcher.PageSize = 1000
             ' Computer accounts are also of objectClass user, so objectCategory=person is needed
             ' to keep only people.
             searcher.Filter = "(&(objectClass=user)(objectCategory=person))"

@@ -283,6 +283,9 @@ Public Class frmshareAddUsers
         Dim entry As DirectoryEntry = New DirectoryEntry("LDAP://" & Container)
         Try
             Dim userSearcher As DirectorySearcher = New DirectorySearcher(entry)
+            ' A nonzero PageSize makes the searcher page through results instead of stopping at
+            ' the server's size limit.
+            userSearcher.PageSize = 1000
             ' objectCategory=person keeps computer accounts out, because their objectClass is also
             ' user.
             userSearcher.Filter = "(&(objectClass=user)(objectCategory=person))"
@@ -323,6 +326,7 @@ Public Class frmshareAddUsers
         End Try
         Try
             Dim UserSearcher2 As DirectorySearcher = New DirectorySearcher(entry)
+            UserSearcher2.PageSize = 1000
             UserSearcher2.Filter = "(&(objectClass=group)(objectCategory=group))"
 
             Dim name, fullname As String
