@@ -608,6 +608,29 @@ Public Class JoinsTests
     End Sub
 
     ''' <summary>
+    ''' File comparison from its menu of joinstests\src with joinstests\dst on device "tmp", all folders
+    ''' recursed and the sizes compared or not: the messages shown while its report opens (report).
+    ''' </summary>
+    Private Shared Function CompareFolders(ByVal f As Form1, ByVal src As String, ByVal dst As String, ByVal sizes As Boolean, ByRef report As Form) As List(Of String)
+        GLobals.GlobalCollection.Clear()
+        Answer(Of frmFileCompare)(Sub(fc As frmFileCompare)
+                                      fc.tbsource.Text = "tmp"
+                                      fc.tbsourcedir.Text = "joinstests\" & src & "\*.*"
+                                      fc.ListView1.Items.Clear()
+                                      fc.ListView1.Items.Add(New ListViewItem(New String() {"tmp", "joinstests\" & dst & "\*.*"}))
+                                      fc.ifd.Checked = False
+                                      fc.ifs.Checked = sizes
+                                      fc.rbrecall.Checked = True
+                                      fc.Button8.PerformClick()
+                                  End Sub)
+        f.filecomp_fileserv.PerformClick()
+        Dim opened As Form = Nothing
+        Dim shown As List(Of String) = LicTests.Messages(Sub() opened = ReportOf(f, "FileCompare", 10))
+        report = opened
+        Return shown
+    End Function
+
+    ''' <summary>
     ''' File comparison of two local folders with the size compared: a file of 2048 bytes against
     ''' one of 2 bytes is a size difference, though both sizes read 2 in their K and byte forms.
     ''' </summary>
@@ -621,21 +644,8 @@ Public Class JoinsTests
         Next
         IO.File.WriteAllText(Path.Combine(root, "szsrc", "a.txt"), New String("x"c, 2048))
         IO.File.WriteAllText(Path.Combine(root, "szdst", "a.txt"), "xx")
-        GLobals.GlobalCollection.Clear()
-        Answer(Of frmFileCompare)(Sub(fc As frmFileCompare)
-                                      fc.tbsource.Text = "tmp"
-                                      fc.tbsourcedir.Text = "joinstests\szsrc\*.*"
-                                      fc.ListView1.Items.Clear()
-                                      fc.ListView1.Items.Add(New ListViewItem(New String() {"tmp", "joinstests\szdst\*.*"}))
-                                      fc.ifd.Checked = False
-                                      fc.ifs.Checked = True
-                                      fc.rbrecall.Checked = True
-                                      fc.Button8.PerformClick()
-                                  End Sub)
-        f.filecomp_fileserv.PerformClick()
         Dim report As Form = Nothing
-        Dim shown As List(Of String) = LicTests.Messages(Sub() report = ReportOf(f, "FileCompare", 10))
-        Assert.Empty(shown)
+        Assert.Empty(CompareFolders(f, "szsrc", "szdst", True, report))
         Assert.NotNull(report)
         Assert.Contains(Rows(TaskOf(report)), Function(r) r.Contains("FILE SIZE DIFFERENCE") AndAlso r.Contains("a.txt"))
         report.Close()
@@ -655,20 +665,8 @@ Public Class JoinsTests
         Directory.CreateDirectory(Path.Combine(root, "fsrc"))
         Directory.CreateDirectory(Path.Combine(root, "fdst", "sub"))
         IO.File.WriteAllText(Path.Combine(root, "fsrc", "a.txt"), "x")
-        GLobals.GlobalCollection.Clear()
-        Answer(Of frmFileCompare)(Sub(fc As frmFileCompare)
-                                      fc.tbsource.Text = "tmp"
-                                      fc.tbsourcedir.Text = "joinstests\fsrc\*.*"
-                                      fc.ListView1.Items.Clear()
-                                      fc.ListView1.Items.Add(New ListViewItem(New String() {"tmp", "joinstests\fdst\*.*"}))
-                                      fc.ifd.Checked = False
-                                      fc.ifs.Checked = False
-                                      fc.rbrecall.Checked = True
-                                      fc.Button8.PerformClick()
-                                  End Sub)
-        f.filecomp_fileserv.PerformClick()
         Dim report As Form = Nothing
-        LicTests.Messages(Sub() report = ReportOf(f, "FileCompare", 10))
+        CompareFolders(f, "fsrc", "fdst", False, report)
         Dim r() As String = Rows(TaskOf(report))
         report.Close()
         Assert.Contains(r, Function(l) l.Contains("a.txt") AndAlso l.Contains("REMOTE FILE NOT FOUND"))
